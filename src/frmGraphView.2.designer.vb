@@ -1,0 +1,6 @@
+Imports DevExpress.XtraEditors
+
+Partial Class frmGraphView
+    Inherits DevExpress.XtraEditors.XtraForm
+
+End Class

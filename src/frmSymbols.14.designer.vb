@@ -1,0 +1,4 @@
+Partial Class frmSymbols
+    Inherits DevExpress.XtraEditors.XtraForm
+
+End Class
