@@ -208,13 +208,25 @@ Namespace Autodesk.AutoCAD.Interop
             End Set
         End Property
 
-        ' True when a layout's model space viewport is active (CVPORT other than the paper space viewport 1).
+        Private _msViewport As ObjectId
+
+        ' True while a layout's floating viewport is active (MSPACE); the stand-in tracks which one here and in CVPORT.
         Public Property MSpace As Boolean
             Get
-                Return Not Db.TileMode AndAlso Convert.ToInt32(ApplicationServices.Application.GetSystemVariable("CVPORT")) <> 1
+                Return Not Db.TileMode AndAlso Not _msViewport.IsNull AndAlso ActiveViewportId() = _msViewport
             End Get
             Set(value As Boolean)
-                If value Then Doc.Editor.SwitchToModelSpace() Else Doc.Editor.SwitchToPaperSpace()
+                If Db.TileMode Then Throw Fail("MSpace applies to a paper space layout only")
+                If value Then
+                    Dim vp = ActiveViewportId()
+                    If vp.IsNull Then Throw Fail("No model space viewport in the layout")
+                    _msViewport = vp
+                    Dim n = Read(Of Viewport, Integer)(vp, Function(v) v.Number)
+                    If n >= 2 Then ApplicationServices.Application.SetSystemVariable("CVPORT", n)
+                Else
+                    _msViewport = ObjectId.Null
+                    ApplicationServices.Application.SetSystemVariable("CVPORT", 1)
+                End If
             End Set
         End Property
 
@@ -226,17 +238,19 @@ Namespace Autodesk.AutoCAD.Interop
             End Get
         End Property
 
-        ' The layout viewport that model space is seen through: the current one, else the layout's first floating viewport.
+        ' The layout viewport model space is seen through: the one MSpace activated, else the current one, else the first floating one.
         Friend Function ActiveViewportId() As ObjectId
-            Dim cur = Doc.Editor.CurrentViewportObjectId
-            If Not cur.IsNull AndAlso Read(Of DBObject, Boolean)(cur, Function(o) TypeOf o Is Viewport) Then
-                If Read(Of Viewport, Integer)(cur, Function(v) v.Number) <> 1 Then Return cur
-            End If
             If Db.TileMode Then Return ObjectId.Null
             Dim lm = LayoutManager.Current
             Dim ids = Read(Of Layout, ObjectIdCollection)(lm.GetLayoutId(lm.CurrentLayout), Function(l) l.GetViewports())
-            If ids Is Nothing OrElse ids.Count < 2 Then Return ObjectId.Null
-            Return ids(1)
+            Dim floating As New List(Of ObjectId)
+            For Each i As ObjectId In ids
+                If Not i.IsErased AndAlso Read(Of Viewport, Integer)(i, Function(v) v.Number) <> 1 Then floating.Add(i)
+            Next
+            If floating.Contains(_msViewport) Then Return _msViewport
+            Dim cur = Doc.Editor.CurrentViewportObjectId
+            If floating.Contains(cur) Then Return cur
+            Return If(floating.Count > 0, floating(0), ObjectId.Null)
         End Function
 
         Public ReadOnly Property FullName As String

@@ -372,8 +372,40 @@ Namespace Autodesk.AutoCAD.Interop.Common
         End Property
     End Class
 
+    ' The stand-in's splines are defined by their fit points, so the control points read are those points.
     Public Class AcadSpline
         Inherits AcadEntity
+
+        Public ReadOnly Property NumberOfFitPoints As Integer
+            Get
+                Return Read(Of Spline, Integer)(Id, Function(sp) sp.NumFitPoints)
+            End Get
+        End Property
+
+        Public ReadOnly Property FitPoints As Object
+            Get
+                Return Read(Of Spline, Object)(Id,
+                    Function(sp)
+                        Dim r As New List(Of Double)
+                        For i = 0 To sp.NumFitPoints - 1
+                            r.AddRange(Arr(sp.GetFitPointAt(i)))
+                        Next
+                        Return r.ToArray()
+                    End Function)
+            End Get
+        End Property
+
+        Public ReadOnly Property NumberOfControlPoints As Integer
+            Get
+                Return NumberOfFitPoints
+            End Get
+        End Property
+
+        Public ReadOnly Property ControlPoints As Object
+            Get
+                Return FitPoints
+            End Get
+        End Property
     End Class
 
     ' Lightweight polyline: Coordinates are x, y pairs; Elevation gives z.

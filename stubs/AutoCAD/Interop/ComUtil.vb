@@ -235,10 +235,6 @@ Namespace Autodesk.AutoCAD.Interop.Common
         Friend Function AppOf(g As List(Of TypedValue)) As String
             Return If(g.Count > 0 AndAlso g(0).TypeCode = 1001, Convert.ToString(g(0).Value), "")
         End Function
-
-        Friend Function Matrix(p1 As Object, p2 As Object) As Matrix3d
-            Return Matrix3d.Displacement(ToPt(p1).GetVectorTo(ToPt(p2)))
-        End Function
     End Module
 
 End Namespace
