@@ -99,7 +99,7 @@ Partial Public Module AcadUtil
                 If BaseConfigurationSection.Contains("ACAD") = False Then Exit Function
 
                 Dim SupString As String = TryCast(BaseConfigurationSection.ReadProperty("ACAD", String.Empty), String)
-                SupportPaths = SupString.Split(";", StringSplitOptions.None)
+                SupportPaths = SupString.Split({";"}, StringSplitOptions.None)
 
                 ' The loop does not stop at the first hit, so the last support path ending with
                 ' lookforstring wins. The suffix test ignores case.

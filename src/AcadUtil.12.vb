@@ -209,7 +209,7 @@ Partial Public Module AcadUtil
                 Ent1 = CType(trans.GetObject(ent.ObjectId, OpenMode.ForWrite), DBObject)
                 ' This registers a fixed application name. The 1001 group below uses cat as the
                 ' application name, so cat must already be registered in the drawing.
-                AddRegAppTableRecord("SkylinePermit")
+                AddRegAppTableRec("SkylinePermit")
                 ' Group code 1001 holds the application name and 1000 holds a string value.
                 Dim resBuf As ResultBuffer = New ResultBuffer(New TypedValue(1001, cat), New TypedValue(1000, value))
                 ' Assigning XData replaces the existing data stored under the same application
@@ -385,6 +385,15 @@ Partial Public Module AcadUtil
         Catch ex As System.Exception
             Return 0.0
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Distance from pt to the nearest point of the curve ent; 0 when ent is not a curve.
+    ''' </summary>
+    Public Function ComparePointToEntity(ent As Entity, pt As Point3d) As Double
+        Dim crv As Curve = TryCast(ent, Curve)
+        If crv Is Nothing Then Return 0.0
+        Return crv.GetClosestPointTo(pt, False).DistanceTo(pt)
     End Function
 
 End Module

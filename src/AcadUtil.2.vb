@@ -91,7 +91,7 @@ Partial Public Module AcadUtil
                 Dim bear As String = firstct("Bearing")
                 ' The first entry decides the column count. For example, "12-NE" splits into two
                 ' parts, giving three columns: label, bearing and quadrant.
-                Dim bearcols() As String = bear.Split("-", StringSplitOptions.None)
+                Dim bearcols() As String = bear.Split({"-"}, StringSplitOptions.None)
 
                 ' There is one row per entry plus the header row. A quadrant goes into column 2,
                 ' which exists only when the first bearing contains a dash. Later entries must not
@@ -108,7 +108,7 @@ Partial Public Module AcadUtil
 
                     Dim lab As String = ct("Label")
                     bear = ct("Bearing")
-                    bearcols = bear.Split("-", StringSplitOptions.None)
+                    bearcols = bear.Split({"-"}, StringSplitOptions.None)
                     Dim quad As String = ""
                     ' Only the first two dash-separated parts are used; any further parts are
                     ' dropped.

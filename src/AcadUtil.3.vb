@@ -202,7 +202,7 @@ Partial Public Module AcadUtil
                 Using acLckDoc As DocumentLock = Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
                     Dim dbDic As DBDictionary = objTrans.GetObject(acCurDb.GroupDictionaryId, OpenMode.ForWrite)
                     For Each dicE As DBDictionaryEntry In dbDic
-                        Dim g As Group = TryCast(objTrans.GetObject(dicE.Value, OpenMode.ForWrite), Group)
+                        Dim g As DatabaseServices.Group = TryCast(objTrans.GetObject(dicE.Value, OpenMode.ForWrite), DatabaseServices.Group)
                         If g.Name = Groupname Then
                             AllObjectIDArray = g.GetAllEntityIds()
                             If AllObjectIDArray.Count > 0 Then

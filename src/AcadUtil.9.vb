@@ -486,4 +486,8 @@ Partial Public Module AcadUtil
         Return AcadUtil.AngleFromXAxis(lineseg.StartPoint, lineseg.EndPoint)
     End Function
 
+    Public Function AngleFromXAxis(pt1 As Point2d, pt2 As Point2d) As Double
+        Return pt1.GetVectorTo(pt2).Angle
+    End Function
+
 End Module

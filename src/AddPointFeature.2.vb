@@ -27,10 +27,4 @@ Partial Public Class AddPointFeature
 
     End Sub
 
-#Region "Global Variables"
-    Friend Property strTableName As String
-    Friend Property strCategory As String
-    Friend Property strFTType As String
-    Friend Property Overlap As Boolean
-#End Region
 End Class

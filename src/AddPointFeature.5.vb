@@ -11,9 +11,6 @@ Imports Exception = System.Exception
 Partial Public Class AddPointFeature
     Inherits XtraForm
 
-    Friend Property strTableName As String
-    Friend Property strFTType As String
-    Friend Property Overlap As Boolean
 
     ''' <summary>
     ''' Finds the material key and then writes the Material row for this station range. When Exists
@@ -34,7 +31,7 @@ Partial Public Class AddPointFeature
             End If
             ' An empty result is at EOF, so reading MatKey below raises an error and the catch
             ' path runs.
-            rsData.Open(CommandText:=strSQL, ActiveConnection:=globalDbs, CursorType:=ADODB.CursorTypeEnum.adOpenKeyset, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+            rsData.Open(Source:=strSQL, ActiveConnection:=globalDbs, CursorType:=ADODB.CursorTypeEnum.adOpenKeyset, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
 
             ' Only the first row is read, so if several MatDesc rows share the description, the
             ' first one returned is used.
@@ -88,7 +85,7 @@ Partial Public Class AddPointFeature
             If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
             Dim strSQL As String = ""
             strSQL = "SELECT Top 1 MID FROM Material ORDER BY MID DESC"
-            rsData.Open(CommandText:=strSQL, ActiveConnection:=globalDbs, CursorType:=ADODB.CursorTypeEnum.adOpenKeyset, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+            rsData.Open(Source:=strSQL, ActiveConnection:=globalDbs, CursorType:=ADODB.CursorTypeEnum.adOpenKeyset, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
 
             Dim newMid As Integer = rsData.Fields("MID").Value
             rsData.Close()
@@ -227,7 +224,7 @@ Partial Public Class AddPointFeature
             strsql = "select [Value] FROM [MenuItems] where ([Code] = '" & Replace(strTableName, "'", "''") & "' AND [Attribute] = '" & Replace(attribute, "'", "''") & "')"
 
             If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
-            rs.Open(CommandText:=strsql, ActiveConnection:=globalDbs, CursorType:=ADODB.CursorTypeEnum.adOpenKeyset, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+            rs.Open(Source:=strsql, ActiveConnection:=globalDbs, CursorType:=ADODB.CursorTypeEnum.adOpenKeyset, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
             ' The keyset cursor supplies RecordCount; a forward-only cursor could report -1 here.
             If rs.RecordCount > 0 Then
                 rs.MoveFirst()

@@ -3,10 +3,10 @@ Imports Autodesk.AutoCAD.Interop
 Imports Autodesk.AutoCAD.Interop.Common
 Public Class BSD_Alignment_Utilities
 
-    Public Function RedrawAlignment(ByVal alignPTs() As Double, ByVal alignBulg() As Double, ByVal LayerName As String) As AcadPolyline
+    Public Function RedrawAlignment(ByVal alignPTs() As Double, ByVal alignBulg() As Double, ByVal LayerName As String) As AcadLWPolyline
         Dim m_AcadDoc As AcadDocument
         m_AcadDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.GetAcadDocument
-        Dim rtnAlignPline As AcadPolyline
+        Dim rtnAlignPline As AcadLWPolyline
 
         rtnAlignPline = m_AcadDoc.ModelSpace.AddLightWeightPolyline(plinepts)
 

@@ -14,7 +14,7 @@ Imports Autodesk.AutoCAD.Interop.Common
 ''' </summary>
 Public Class BSD_DRAW
 	Dim MyDwg As Document
-	Dim MytransMan As TransactionManager
+	Dim MytransMan As Autodesk.AutoCAD.DatabaseServices.TransactionManager
 	Public Mytrans As Transaction
 	Dim MyBt As BlockTable
 	Dim MyBtr As BlockTableRecord

@@ -69,7 +69,17 @@ Public Class BSD_DataTypes
         Inches = 2
         MS_Feet_PS_Meters = 3
         MS_Meter_Ps_Mil = 4
+        English = 0
+        USServey = 0
+        USEngineering = 2
+        USER = 3
+        MetricISO = 4
 
+    End Enum
+    Public Enum ProjectType
+        Fiber = 0
+        Pipeline = 1
+        DesignBuild = 2
     End Enum
     Public Enum ConnectionType
         SQLServer = 0

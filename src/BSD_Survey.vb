@@ -15,7 +15,7 @@ Public Class BSD_Survey
         Dim rsAttributes As New ADODB.Recordset
 
         ' OpenMode.Output creates the file or empties an existing one.
-        FileOpen(1, strFilename, OpenMode.Output)
+        FileOpen(1, strFilename, Microsoft.VisualBasic.OpenMode.Output)
 
         Dim strAttSQL As String
         strAttSQL = "select * from [Attribute] order by [Column]"
@@ -24,7 +24,7 @@ Public Class BSD_Survey
         Dim strMenuSQL As String
         strMenuSQL = "select * from [MenuItems]"
 
-        If globalDbs.State = adStateClosed Then
+        If globalDbs.State = ObjectStateEnum.adStateClosed Then
             globalDbs.Open(DwgDB)
         End If
         'open recordsets
@@ -92,7 +92,7 @@ Public Class BSD_Survey
         ' FreeFile returns an unused file number, so this read does not collide with another open
         ' file.
         lngFileNum = FreeFile()
-        FileOpen(lngFileNum, strFilename, OpenMode.Input)
+        FileOpen(lngFileNum, strFilename, Microsoft.VisualBasic.OpenMode.Input)
 
         Dim strLine98
 
@@ -104,7 +104,7 @@ Public Class BSD_Survey
         strMenuSQL = "select * from [MenuItems]"
 
         ' The shared connection is opened only if it is closed. An open one is reused as is.
-        If globalDbs.State = adStateClosed Then
+        If globalDbs.State = ObjectStateEnum.adStateClosed Then
             globalDbs.Open(DwgDB)
         End If
         'open recordsets
@@ -390,7 +390,7 @@ Public Class BSD_Survey
 
         Dim lngFileNum
         lngFileNum = FreeFile()
-        FileOpen(lngFileNum, strFilename, OpenMode.Input)
+        FileOpen(lngFileNum, strFilename, Microsoft.VisualBasic.OpenMode.Input)
 
         Dim strLine98
 
@@ -401,7 +401,7 @@ Public Class BSD_Survey
         Dim strMenuSQL As String
         strMenuSQL = "select * from [MenuItems]"
 
-        If globalDbs.State = adStateClosed Then
+        If globalDbs.State = ObjectStateEnum.adStateClosed Then
             globalDbs.Open(DwgDB)
         End If
         'open recordsets
@@ -429,7 +429,7 @@ Public Class BSD_Survey
                         rsAttributes.Close()
                         rsCodes.Close()
                         rsMenu.Close()
-                        If globalDbs.State = adStateOpen Then
+                        If globalDbs.State = ObjectStateEnum.adStateOpen Then
                             globalDbs.Close()
                         End If
                         readFCLFile(strFilename)
@@ -896,7 +896,7 @@ Public Class BSD_Survey
         rsCodes.Close()
         rsMenu.Close()
         FileClose(lngFileNum)
-        If globalDbs.State = adStateOpen Then
+        If globalDbs.State = ObjectStateEnum.adStateOpen Then
             globalDbs.Close()
         End If
 
@@ -965,7 +965,7 @@ Public Class BSD_Survey
         x1(5) = "Number"
         x1(6) = "Number"
 
-        If globalDbs.State = adStateClosed Then
+        If globalDbs.State = ObjectStateEnum.adStateClosed Then
             globalDbs.Open(DwgDB)
         End If
         Dim strParentName As String = String.Empty
@@ -1527,7 +1527,7 @@ Public Class BSD_Survey
 
         End Try
 
-        If globalDbs.State = adStateOpen Then
+        If globalDbs.State = ObjectStateEnum.adStateOpen Then
             globalDbs.Close()
         End If
         Cursor.Current = Cursors.WaitCursor

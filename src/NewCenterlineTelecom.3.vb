@@ -149,7 +149,7 @@ Partial Public Class NewCenterlineTelecom
         If refID = 0 Then
             refID = glbU.CreateRefID(globalDbs, AcDoc.Name, AcDoc.Path)
         End If
-        ENTID = glbU.GetEntity(globalDbs, Align, 0, , refID, getdate)
+        ENTID = glbU.GetEntity(globalDbs, Align, 0, False, refID, getdate)
         Dim sql As String
         sql = "SELECT   * FROM [Alignment] where projid = 0 "
         Alignento.Open(sql, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)

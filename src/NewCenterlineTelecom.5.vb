@@ -154,7 +154,7 @@ Partial Public Class NewCenterlineTelecom
                     ' The bulge is the tangent of a quarter of the arc's included angle. A bulge
                     ' of 1 gives 4 * atan(1) = pi, a half circle.
                     CurAng = 4 * Math.Atan(Math.Abs(LastBulge))
-                    deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinutesSeconds, 4)
+                    deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinuteSeconds, 4)
                     ' A negative deflection is labelled LT. and a positive one RT. Zero gets no
                     ' suffix.
                     If deltaang < 0 Then
@@ -192,7 +192,7 @@ Partial Public Class NewCenterlineTelecom
 
                         ThisAng = objDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
                         deltaang = CalcDelta(LastAng, ThisAng, False)
-                        deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinutesSeconds, 4)
+                        deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinuteSeconds, 4)
                         If deltaang < 0 Then
                             deltastr = deltastr & " LT."
                         ElseIf deltaang > 0 Then
@@ -214,7 +214,7 @@ Partial Public Class NewCenterlineTelecom
 
                         ThisAng = objDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
                         deltaang = CalcDelta(LastAng, ThisAng, False)
-                        deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinutesSeconds, 4)
+                        deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinuteSeconds, 4)
                         If deltaang < 0 Then
                             deltastr = deltastr & " LT."
                         ElseIf deltaang > 0 Then
@@ -247,7 +247,7 @@ Partial Public Class NewCenterlineTelecom
                             NextPnt(2) = ppoints((x + 1) * 3 + 2)
                             ThisAng = objDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
                             deltaang = CalcDelta(LastAng, ThisAng, False)
-                            deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinutesSeconds, 4)
+                            deltastr = glbU.AngleToString(Math.Abs(deltaang), AcAngleUnits.acDegreeMinuteSeconds, 4)
                             If deltaang < 0 Then
                                 deltastr = deltastr & " LT."
                             ElseIf deltaang > 0 Then

@@ -341,7 +341,7 @@ End Sub
             ' The trailing comma is trimmed so Split yields no empty last element: "3,7," becomes
             ' {"3", "7"}, and "3,7" is what is stored in SelectedAIDs.
             selectedAID = selectedAID.TrimEnd(CChar(","))
-            aIDsChecked = selectedAID.Split(",", StringSplitOptions.None)
+            aIDsChecked = selectedAID.Split({","}, StringSplitOptions.None)
 
             If DdBorder.EditValue < 0 Then
                 MsgBox("Please select available border first.", MsgBoxStyle.Information, "Create Vetical Group")
@@ -594,7 +594,7 @@ End Sub
                 pt3d = New Point3d(firstPT(0), firstPT(1), firstPT(2))
                 pt3d2 = New Point3d(secondPT(0), secondPT(1), secondPT(2))
 
-                ptlineDirAngle = AngleFromXAxis(pt3d, pt3d2, True)
+                ptlineDirAngle = BSD_Acad_Utilities.AngleFromXAxis(pt3d, pt3d2, True)
                 ' lineDir is True for angles in [0, 135) or (315, 360). Exactly 315, and 135 up to
                 ' 315, give False.
                 If (ptlineDirAngle > 315 And ptlineDirAngle < 360) Or (ptlineDirAngle >= 0 And ptlineDirAngle < 135) Then

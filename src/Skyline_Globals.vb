@@ -322,6 +322,13 @@ Module Skyline_Globals
     Public _isLicensed As Boolean = False
     Public Enterprise As Boolean = False
     Public licenseType As Short = 0
+    Public Enum licenseTypes As Short
+        STANDARD = 0
+        ENTERPRISE = 1
+        INTEGRITY = 2
+        INTEGRITY_ENTERPRISE = 3
+        TELECOM = 4
+    End Enum
     Public licenseReports As Boolean = False
     Public AlignDBSkin As String = "Seven Classic"
     Public AutoCadExtensions As Boolean = False

@@ -4,7 +4,7 @@ Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.Geometry
 Imports System.Data.OleDb
-Imports Skyline.DataMain.clsMain
+Imports Skyline.clsMain
 
 Public Class frmPlatSheetSets
     Public Property Mainform As SkylineMain
@@ -22,7 +22,7 @@ Public Class frmPlatSheetSets
 
     Private Sub frmPlatGroup_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
-            Skyline.TORRAVIO_Form_support.SetFormTransparentcy(Me)
+            Skyline.BSD_Form_support.SetFormTransparentcy(Me)
             workingDocument = Skyline.AcadUtil.GetCurrentDocument
             ' Borders must be loaded and bound before the saved BorderName is applied below,
             ' because EditValue is matched against the lookup's bid values.
@@ -169,7 +169,7 @@ Public Class frmPlatSheetSets
             Dim adp As New OleDbDataAdapter
 
             ' On SQL Server, borders are filtered by ProjectID; other databases list every border.
-            If ConnectionType = Skyline.TORRAVIO_DataTypes.ConnectionType.SQLServer Then
+            If ConnectionType = Skyline.BSD_DataTypes.ConnectionType.SQLServer Then
                 strSQL = "Select [bid], [bordername], [path], [desc] From [border] " & "WHERE [ProjID]= " & ProjectID
             Else
                 strSQL = "Select [bid],[bordername],[path],[desc] From [border]"

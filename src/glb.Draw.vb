@@ -245,8 +245,8 @@ Partial Public Class glbDraw
 
             ' Horizontal centre of the drawing area, raised by band location 3 plus half of
             ' location 4. Example: 2 and 1 at SF 40 give 100 units up.
-            PtOffsetObj = PolarPoint(Pbasept, 0, CDbl((ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF))
-            LeadTgtPoint = PolarPoint(PtOffsetObj, D2R(90), CDbl((AllUserBandsLoc(3, k) + (AllUserBandsLoc(4, k)) * 0.5) * SF))
+            PtOffsetObj = BSD_Acad_Utilities.PolarPoint(Pbasept, 0, CDbl((ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF))
+            LeadTgtPoint = BSD_Acad_Utilities.PolarPoint(PtOffsetObj, D2R(90), CDbl((AllUserBandsLoc(3, k) + (AllUserBandsLoc(4, k)) * 0.5) * SF))
 
             ' Moves LeadTgtPoint by half the sheet length to the sheet's start station: to the
             ' left when stations run rightward, and to the right otherwise.
@@ -263,13 +263,13 @@ Partial Public Class glbDraw
                     ' without SF. Example: sheet start 1000, segment start 1100, length 50 gives
                     ' 125 units from LeadTgtPoint. PointEndR always lies 180 degrees and PointEndL
                     ' 0 degrees from it, whatever the direction.
-                    MatStaPt = PolarPoint(LeadTgtPoint, D2R(180), CDbl(MatStasLst(0, mdl) - shtStas(0, i) + (MatStasLst(2, mdl)) * 0.5))
-                    PointEndR = PolarPoint(MatStaPt, D2R(180), CDbl((MatStasLst(2, mdl)) * 0.5))
-                    PointEndL = PolarPoint(MatStaPt, 0, CDbl((MatStasLst(2, mdl)) * 0.5))
+                    MatStaPt = BSD_Acad_Utilities.PolarPoint(LeadTgtPoint, D2R(180), CDbl(MatStasLst(0, mdl) - shtStas(0, i) + (MatStasLst(2, mdl)) * 0.5))
+                    PointEndR = BSD_Acad_Utilities.PolarPoint(MatStaPt, D2R(180), CDbl((MatStasLst(2, mdl)) * 0.5))
+                    PointEndL = BSD_Acad_Utilities.PolarPoint(MatStaPt, 0, CDbl((MatStasLst(2, mdl)) * 0.5))
                 Else
-                    MatStaPt = PolarPoint(LeadTgtPoint, 0, CDbl(MatStasLst(0, mdl) - shtStas(0, i) + (MatStasLst(2, mdl)) * 0.5))
-                    PointEndR = PolarPoint(MatStaPt, D2R(180), CDbl((MatStasLst(2, mdl)) * 0.5))
-                    PointEndL = PolarPoint(MatStaPt, 0, CDbl((MatStasLst(2, mdl)) * 0.5))
+                    MatStaPt = BSD_Acad_Utilities.PolarPoint(LeadTgtPoint, 0, CDbl(MatStasLst(0, mdl) - shtStas(0, i) + (MatStasLst(2, mdl)) * 0.5))
+                    PointEndR = BSD_Acad_Utilities.PolarPoint(MatStaPt, D2R(180), CDbl((MatStasLst(2, mdl)) * 0.5))
+                    PointEndL = BSD_Acad_Utilities.PolarPoint(MatStaPt, 0, CDbl((MatStasLst(2, mdl)) * 0.5))
                 End If
 
                 'Finding begin and end points subtend rectangle for specific material category and stations
@@ -291,8 +291,8 @@ Partial Public Class glbDraw
 
                 ' Each end tick spans the band height (location 4 times SF), centred on the band
                 ' line: it starts half below and ends half above.
-                CLTgtPt2 = PolarPoint(PointEndR, D2R(270), CDbl(0.5 * AllUserBandsLoc(4, k)) * SF) 'Changed North 90 to South 270
-                CLTgtPt = PolarPoint(CLTgtPt2, D2R(90), CDbl(AllUserBandsLoc(4, k)) * SF)
+                CLTgtPt2 = BSD_Acad_Utilities.PolarPoint(PointEndR, D2R(270), CDbl(0.5 * AllUserBandsLoc(4, k)) * SF) 'Changed North 90 to South 270
+                CLTgtPt = BSD_Acad_Utilities.PolarPoint(CLTgtPt2, D2R(90), CDbl(AllUserBandsLoc(4, k)) * SF)
 
                 If CBool(AllUserBands(7, n)) = True Then
 
@@ -304,8 +304,8 @@ Partial Public Class glbDraw
 
                 End If
 
-                TxtInsPoint1 = PolarPoint(PointEndL, D2R(270), CDbl(0.5 * AllUserBandsLoc(4, k)) * SF) 'Changed North 90 to South 270
-                TxtInsPoint2 = PolarPoint(TxtInsPoint1, D2R(90), CDbl(AllUserBandsLoc(4, k)) * SF)
+                TxtInsPoint1 = BSD_Acad_Utilities.PolarPoint(PointEndL, D2R(270), CDbl(0.5 * AllUserBandsLoc(4, k)) * SF) 'Changed North 90 to South 270
+                TxtInsPoint2 = BSD_Acad_Utilities.PolarPoint(TxtInsPoint1, D2R(90), CDbl(AllUserBandsLoc(4, k)) * SF)
 
                 If CBool(AllUserBands(7, n)) = True Then
 
@@ -325,7 +325,7 @@ Partial Public Class glbDraw
                     ' the end at PointEndR gets MatEqStasLst(0, mdl); otherwise it gets
                     ' MatEqStasLst(1, mdl). Placement uses MatStasLst, but the labels use
                     ' MatEqStasLst.
-                    xOffsPt = PolarPoint(CLTgtPt2, D2R(135), CDbl(TextGap * 1.2))
+                    xOffsPt = BSD_Acad_Utilities.PolarPoint(CLTgtPt2, D2R(135), CDbl(TextGap * 1.2))
 
                     If DirectionSurvey = True Then
                         assystr = Format(MatEqStasLst(0, mdl), StaFontWC)
@@ -348,7 +348,7 @@ Partial Public Class glbDraw
                     BandAttr.Update()
                     BandAttr = Nothing
 
-                    xOffsPt = PolarPoint(TxtInsPoint1, D2R(135), CDbl(TextGap * 1.2))
+                    xOffsPt = BSD_Acad_Utilities.PolarPoint(TxtInsPoint1, D2R(135), CDbl(TextGap * 1.2))
 
                     If DirectionSurvey = True Then
                         assystr = Format(MatEqStasLst(1, mdl), StaFontWC)
@@ -375,7 +375,7 @@ Partial Public Class glbDraw
                 If CBool(AllUserBands(9, n)) = True Then
 
                     ' The description sits above the segment midpoint by half of field 8 times SF.
-                    xOffsPt = PolarPoint(MatStaPt, D2R(90), CDbl(old_Gen) * SF * 0.5)
+                    xOffsPt = BSD_Acad_Utilities.PolarPoint(MatStaPt, D2R(90), CDbl(old_Gen) * SF * 0.5)
 
                     BandAttr = ThisDrawing.PaperSpace.AddText(MatDescLst(0, mdl), xOffsPt, CDbl(old_width_factor) * SF)
                     ' For any alignment other than left, AutoCAD positions text by

@@ -118,8 +118,8 @@ Partial Public Class glbDraw
         Dim oo
         Dim d0u As Double
         Dim d1u As Double
-        oo = acadUt.TranslateCoordinates(vp, AcCoordinateSystem.acWorld, AcCoordinateSystem.acDisplay, 0)
-        oo = acadUt.TranslateCoordinates(oo, AcCoordinateSystem.acDisplay, AcCoordinateSystem.acPaperSpaceDCS, 0)
+        oo = acadUt.TranslateCoordinates(vp, AcCoordinateSystem.acWorld, AcCoordinateSystem.acDisplayDCS, 0)
+        oo = acadUt.TranslateCoordinates(oo, AcCoordinateSystem.acDisplayDCS, AcCoordinateSystem.acPaperSpaceDCS, 0)
         'convert varpoint to paper space coordinates
         'get bounding box of text
 

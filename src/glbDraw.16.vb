@@ -295,25 +295,25 @@ Partial Public Class glbDraw
             pnt1(2) = 0
             ' Moves from the border origin to the middle of the drawing area, then back half the
             ' band width, so the band is centred horizontally with width dist.
-            p1 = PolarPoint(pnt1, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF)
-            p1 = PolarPoint(p1, D2R(180), dist * 0.5)
+            p1 = BSD_Acad_Utilities.PolarPoint(pnt1, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF)
+            p1 = BSD_Acad_Utilities.PolarPoint(p1, D2R(180), dist * 0.5)
             ' pntMLText1 is the lower-left band corner, numLeftText2 the upper-left, pnt1a the
             ' lower-right and pnt2 the upper-right.
-            pntMLText1 = PolarPoint(p1, D2R(90), ActiveBorder.BdrProfYD * SF)
-            pntMLText2 = PolarPoint(p1, D2R(90), (ActiveBorder.BdrProfYD + ActiveBorder.BdrProfH * 0.5) * SF)
+            pntMLText1 = BSD_Acad_Utilities.PolarPoint(p1, D2R(90), ActiveBorder.BdrProfYD * SF)
+            pntMLText2 = BSD_Acad_Utilities.PolarPoint(p1, D2R(90), (ActiveBorder.BdrProfYD + ActiveBorder.BdrProfH * 0.5) * SF)
 
             ' Match-line texts sit at mid-height, half a text height outside each side. pnt13 adds
             ' dist plus one text height to a point already half a height left, which nets half a
             ' height right of the right edge.
-            pntMLText2 = PolarPoint(pntMLText2, D2R(180), CDbl(TextStyle.Height) * SF * 0.5)
+            pntMLText2 = BSD_Acad_Utilities.PolarPoint(pntMLText2, D2R(180), CDbl(TextStyle.Height) * SF * 0.5)
 
-            numLeftText2 = PolarPoint(p1, D2R(90), (ActiveBorder.BdrProfYD + ActiveBorder.BdrProfH) * SF)
+            numLeftText2 = BSD_Acad_Utilities.PolarPoint(p1, D2R(90), (ActiveBorder.BdrProfYD + ActiveBorder.BdrProfH) * SF)
 
-            pnt1a = PolarPoint(pntMLText1, 0, dist)
+            pnt1a = BSD_Acad_Utilities.PolarPoint(pntMLText1, 0, dist)
 
-            pnt13 = PolarPoint(pntMLText2, 0, dist + CDbl(TextStyle.Height) * SF)
+            pnt13 = BSD_Acad_Utilities.PolarPoint(pntMLText2, 0, dist + CDbl(TextStyle.Height) * SF)
 
-            pnt2 = PolarPoint(numLeftText2, 0, dist)
+            pnt2 = BSD_Acad_Utilities.PolarPoint(numLeftText2, 0, dist)
 
             ' Top and bottom edges go on the minor layer and the side edges on the major layer.
             ' The layers are created before any assignment, because assigning a missing layer name
@@ -350,13 +350,13 @@ Partial Public Class glbDraw
             ' point moves down by band height plus half a text height, then back up half a height,
             ' netting the bottom edge.
             If ShowStaLoc Then
-                pnt11 = PolarPoint(numLeftText2, D2R(90), SF * CDbl(TextStyle.Height) * 1.5)
-                pnt11a = PolarPoint(pnt2, D2R(90), SF * CDbl(TextStyle.Height) * 1.5)
+                pnt11 = BSD_Acad_Utilities.PolarPoint(numLeftText2, D2R(90), SF * CDbl(TextStyle.Height) * 1.5)
+                pnt11a = BSD_Acad_Utilities.PolarPoint(pnt2, D2R(90), SF * CDbl(TextStyle.Height) * 1.5)
             Else
-                pnt11 = PolarPoint(numLeftText2, D2R(270), (ActiveBorder.BdrProfH + CDbl(TextStyle.Height) * 0.5) * SF)
-                pnt11 = PolarPoint(pnt11, D2R(90), SF * CDbl(TextStyle.Height) * 0.5)
-                pnt11a = PolarPoint(pnt2, D2R(270), (ActiveBorder.BdrProfH + CDbl(TextStyle.Height) * 0.5) * SF)
-                pnt11a = PolarPoint(pnt11a, D2R(90), SF * CDbl(TextStyle.Height) * 0.5)
+                pnt11 = BSD_Acad_Utilities.PolarPoint(numLeftText2, D2R(270), (ActiveBorder.BdrProfH + CDbl(TextStyle.Height) * 0.5) * SF)
+                pnt11 = BSD_Acad_Utilities.PolarPoint(pnt11, D2R(90), SF * CDbl(TextStyle.Height) * 0.5)
+                pnt11a = BSD_Acad_Utilities.PolarPoint(pnt2, D2R(270), (ActiveBorder.BdrProfH + CDbl(TextStyle.Height) * 0.5) * SF)
+                pnt11a = BSD_Acad_Utilities.PolarPoint(pnt11a, D2R(90), SF * CDbl(TextStyle.Height) * 0.5)
             End If
 
             BegStaEQ = sht("Beg_StaEq")
@@ -394,8 +394,8 @@ Partial Public Class glbDraw
             If ShowStaOFF = False Then
 
                 If CDbl(TextStyle.Offset) <> 0 Then
-                    pnt11 = PolarPoint(pnt11, D2R(90), CDbl(TextStyle.Offset) * SF)
-                    pnt11a = PolarPoint(pnt11a, D2R(90), CDbl(TextStyle.Offset) * SF)
+                    pnt11 = BSD_Acad_Utilities.PolarPoint(pnt11, D2R(90), CDbl(TextStyle.Offset) * SF)
+                    pnt11a = BSD_Acad_Utilities.PolarPoint(pnt11a, D2R(90), CDbl(TextStyle.Offset) * SF)
                 End If
 
                 ' Removes any literal NULL from the formatted text, leaving an empty or shorter
@@ -539,8 +539,8 @@ Partial Public Class glbDraw
 
             ' pntb1 and pntb2 start at the lower band corners and are stepped upward as grid lines
             ' are added.
-            pntb1 = PolarPoint(pntMLText1, D2R(90), 0)
-            pntb2 = PolarPoint(pnt1a, D2R(90), 0)
+            pntb1 = BSD_Acad_Utilities.PolarPoint(pntMLText1, D2R(90), 0)
+            pntb2 = BSD_Acad_Utilities.PolarPoint(pnt1a, D2R(90), 0)
 
             ' shtProfStPt holds the band's lower-left corner. The top-up loop below stops at its Y
             ' plus profHei.
@@ -609,8 +609,8 @@ Partial Public Class glbDraw
                     line1 = ThisDrawing.PaperSpace.AddLine(pntb1, pntb2)
                     line1.Layer = MajorGrid
                     line1.SetXData(xDataType, xDataValue)
-                    increment = PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
-                    pnt2c = PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                    increment = BSD_Acad_Utilities.PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                    pnt2c = BSD_Acad_Utilities.PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
 
                     For iMinor = 1 To ltReq
                         System.Windows.Forms.Application.DoEvents()
@@ -618,12 +618,12 @@ Partial Public Class glbDraw
                         line1 = ThisDrawing.PaperSpace.AddLine(increment, pnt2c)
                         line1.Layer = MinorGrid
                         line1.SetXData(xDataType, xDataValue)
-                        increment = PolarPoint(increment, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
-                        pnt2c = PolarPoint(pnt2c, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                        increment = BSD_Acad_Utilities.PolarPoint(increment, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                        pnt2c = BSD_Acad_Utilities.PolarPoint(pnt2c, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
                     Next
 
-                    pntb1 = PolarPoint(pntb1, D2R(90), vsc * trueScale)
-                    pntb2 = PolarPoint(pntb2, D2R(90), vsc * trueScale)
+                    pntb1 = BSD_Acad_Utilities.PolarPoint(pntb1, D2R(90), vsc * trueScale)
+                    pntb2 = BSD_Acad_Utilities.PolarPoint(pntb2, D2R(90), vsc * trueScale)
                     line1 = Nothing
                     line1 = ThisDrawing.PaperSpace.AddLine(pntb1, pntb2)
                     line1.Layer = MajorGrid
@@ -673,8 +673,8 @@ Partial Public Class glbDraw
                         minorStep = vsc / (ltReq + 1)
                         extraLines = Fix((profHei - vprof * vsc) / (minorStep * trueScale))
                         If extraLines > 0 Then
-                            increment = PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
-                            pnt2c = PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                            increment = BSD_Acad_Utilities.PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                            pnt2c = BSD_Acad_Utilities.PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
                             For iMinor = 1 To extraLines
                                 System.Windows.Forms.Application.DoEvents()
                                 If increment(1) > shtProfStPt(1) + profHei Then Exit For
@@ -682,8 +682,8 @@ Partial Public Class glbDraw
                                 line1 = ThisDrawing.PaperSpace.AddLine(increment, pnt2c)
                                 line1.Layer = MinorGrid
                                 line1.SetXData(xDataType, xDataValue)
-                                increment = PolarPoint(increment, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
-                                pnt2c = PolarPoint(pnt2c, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                                increment = BSD_Acad_Utilities.PolarPoint(increment, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                                pnt2c = BSD_Acad_Utilities.PolarPoint(pnt2c, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
                             Next
                         End If
                     End If
@@ -692,8 +692,8 @@ Partial Public Class glbDraw
                         minorStep = vsc / (ltReq + 1)
                         extraLines = Fix((profHei - vprof * vsc / CDbl(sht("Scale"))) / (minorStep * trueScale))
                         If extraLines > 0 Then
-                            increment = PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
-                            pnt2c = PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                            increment = BSD_Acad_Utilities.PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                            pnt2c = BSD_Acad_Utilities.PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
                             For iMinor = 1 To extraLines
                                 System.Windows.Forms.Application.DoEvents()
                                 If increment(1) > shtProfStPt(1) + profHei Then Exit For
@@ -701,8 +701,8 @@ Partial Public Class glbDraw
                                 line1 = ThisDrawing.PaperSpace.AddLine(increment, pnt2c)
                                 line1.Layer = MinorGrid
                                 line1.SetXData(xDataType, xDataValue)
-                                increment = PolarPoint(increment, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
-                                pnt2c = PolarPoint(pnt2c, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                                increment = BSD_Acad_Utilities.PolarPoint(increment, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
+                                pnt2c = BSD_Acad_Utilities.PolarPoint(pnt2c, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
                             Next
                         End If
                     End If
@@ -722,28 +722,28 @@ Partial Public Class glbDraw
                             ' Forward sheets measure from the left edge, and reversed sheets from
                             ' the right edge with dirAngle 180.
                             If sheetExtractDir Then
-                                p6 = PolarPoint(pntMLText1, dirAngle, valShift)
-                                p7 = PolarPoint(numLeftText2, dirAngle, valShift)
+                                p6 = BSD_Acad_Utilities.PolarPoint(pntMLText1, dirAngle, valShift)
+                                p7 = BSD_Acad_Utilities.PolarPoint(numLeftText2, dirAngle, valShift)
                             Else
-                                p6 = PolarPoint(pnt1a, dirAngle, valShift)
-                                p7 = PolarPoint(pnt2, dirAngle, valShift)
+                                p6 = BSD_Acad_Utilities.PolarPoint(pnt1a, dirAngle, valShift)
+                                p7 = BSD_Acad_Utilities.PolarPoint(pnt2, dirAngle, valShift)
                             End If
                         Else
                             scaledShift = ((1.0 - ((sht("Beg_Sta") / hsc) - Fix(sht("Beg_Sta") / hsc))) * hsc) / CDbl(sht("Scale"))
                             If sheetExtractDir Then
-                                p6 = PolarPoint(pntMLText1, dirAngle, scaledShift)
-                                p7 = PolarPoint(numLeftText2, dirAngle, scaledShift)
+                                p6 = BSD_Acad_Utilities.PolarPoint(pntMLText1, dirAngle, scaledShift)
+                                p7 = BSD_Acad_Utilities.PolarPoint(numLeftText2, dirAngle, scaledShift)
                             Else
-                                p6 = PolarPoint(pnt1a, dirAngle, scaledShift)
-                                p7 = PolarPoint(pnt2, dirAngle, scaledShift)
+                                p6 = BSD_Acad_Utilities.PolarPoint(pnt1a, dirAngle, scaledShift)
+                                p7 = BSD_Acad_Utilities.PolarPoint(pnt2, dirAngle, scaledShift)
                             End If
                         End If
 
                         If ShowStaLoc = True Then
-                            pntStaText = PolarPoint(p7, D2R(TotalVLines + 90), SF * CDbl(TextStyle.Height) * 1.5)
+                            pntStaText = BSD_Acad_Utilities.PolarPoint(p7, D2R(TotalVLines + 90), SF * CDbl(TextStyle.Height) * 1.5)
                         Else
-                            p5 = PolarPoint(p7, D2R(270), (ActiveBorder.BdrProfH + CDbl(TextStyle.Height) * 0.5) * SF)
-                            pntStaText = PolarPoint(p5, D2R(TotalVLines + 90), SF * CDbl(TextStyle.Height) * 0.5)
+                            p5 = BSD_Acad_Utilities.PolarPoint(p7, D2R(270), (ActiveBorder.BdrProfH + CDbl(TextStyle.Height) * 0.5) * SF)
+                            pntStaText = BSD_Acad_Utilities.PolarPoint(p5, D2R(TotalVLines + 90), SF * CDbl(TextStyle.Height) * 0.5)
                         End If
                         Text1 = Nothing
 
@@ -790,8 +790,8 @@ Partial Public Class glbDraw
                                 ' drawn only if it still lands inside the band. Example: valShift
                                 ' 70 with hsc 100 puts it 20 from the border.
                                 If valShift > (hsc * 0.5) Then
-                                    p3 = PolarPoint(p6, dirAngle + D2R(180), hsc * 0.5)
-                                    p4 = PolarPoint(p7, dirAngle + D2R(180), hsc * 0.5)
+                                    p3 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle + D2R(180), hsc * 0.5)
+                                    p4 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle + D2R(180), hsc * 0.5)
                                     line1 = Nothing
                                     line1 = ThisDrawing.PaperSpace.AddLine(p3, p4)
                                     line1.Layer = MinorGrid
@@ -799,8 +799,8 @@ Partial Public Class glbDraw
                                 End If
                             Else
                                 If scaledShift > (hsc / CDbl(sht("Scale")) * 0.5) Then
-                                    p3 = PolarPoint(p6, dirAngle + D2R(180), (hsc / sht("Scale")) * 0.5)
-                                    p4 = PolarPoint(p7, dirAngle + D2R(180), (hsc / sht("Scale")) * 0.5)
+                                    p3 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle + D2R(180), (hsc / sht("Scale")) * 0.5)
+                                    p4 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle + D2R(180), (hsc / sht("Scale")) * 0.5)
                                     line1 = Nothing
                                     line1 = ThisDrawing.PaperSpace.AddLine(p3, p4)
                                     line1.Layer = MinorGrid
@@ -813,18 +813,18 @@ Partial Public Class glbDraw
                     ' Every pass, the first included, steps one hsc further and draws the next
                     ' line. That line is skipped once its station reaches End_Sta.
                     If bViewportScale Then
-                        p6 = PolarPoint(p6, dirAngle, hsc)
-                        p7 = PolarPoint(p7, dirAngle, hsc)
+                        p6 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle, hsc)
+                        p7 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle, hsc)
                     Else
-                        p6 = PolarPoint(p6, dirAngle, hsc / CDbl(sht("Scale")))
-                        p7 = PolarPoint(p7, dirAngle, hsc / CDbl(sht("Scale")))
+                        p6 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle, hsc / CDbl(sht("Scale")))
+                        p7 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle, hsc / CDbl(sht("Scale")))
                     End If
 
                     If ShowStaLoc = True Then
                         pntStaText = ThisDrawing.Utility.PolarPoint(p7, D2R(TotalVLines + 90), SF * CDbl(TextStyle.Height) * 1.5)
                     Else
                         p5 = ThisDrawing.Utility.PolarPoint(p7, D2R(270), (ActiveBorder.BdrProfH + CDbl(TextStyle.Height) * 0.5) * SF)
-                        pntStaText = PolarPoint(p5, D2R(TotalVLines + 90), SF * CDbl(TextStyle.Height) * 0.5)
+                        pntStaText = BSD_Acad_Utilities.PolarPoint(p5, D2R(TotalVLines + 90), SF * CDbl(TextStyle.Height) * 0.5)
                     End If
 
                     itemp_Sta += hsc
@@ -870,11 +870,11 @@ Partial Public Class glbDraw
                         ' once the raw station passes End_StaEq.
                         If itemp_Sta > EndStaEQ Then Exit For
                         If bViewportScale Then
-                            p3 = PolarPoint(p6, dirAngle + D2R(180), hsc * 0.5)
-                            p4 = PolarPoint(p7, dirAngle + D2R(180), hsc * 0.5)
+                            p3 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle + D2R(180), hsc * 0.5)
+                            p4 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle + D2R(180), hsc * 0.5)
                         Else
-                            p3 = PolarPoint(p6, dirAngle + D2R(180), hsc / CDbl(sht("Scale")) * 0.5)
-                            p4 = PolarPoint(p7, dirAngle + D2R(180), hsc / CDbl(sht("Scale")) * 0.5)
+                            p3 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle + D2R(180), hsc / CDbl(sht("Scale")) * 0.5)
+                            p4 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle + D2R(180), hsc / CDbl(sht("Scale")) * 0.5)
                         End If
                         line1 = Nothing
                         line1 = ThisDrawing.PaperSpace.AddLine(p3, p4)
@@ -889,11 +889,11 @@ Partial Public Class glbDraw
                     ' still falls before End_Sta.
                     If itemp_Sta + (hsc * 0.5) < sht("End_Sta") Then 'extra horizontal line
                         If bViewportScale Then
-                            p3 = PolarPoint(p6, dirAngle, hsc * 0.5)
-                            p4 = PolarPoint(p7, dirAngle, hsc * 0.5)
+                            p3 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle, hsc * 0.5)
+                            p4 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle, hsc * 0.5)
                         Else
-                            p3 = PolarPoint(p6, dirAngle, hsc / CDbl(sht("Scale")) * 0.5)
-                            p4 = PolarPoint(p7, dirAngle, hsc / CDbl(sht("Scale")) * 0.5)
+                            p3 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle, hsc / CDbl(sht("Scale")) * 0.5)
+                            p4 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle, hsc / CDbl(sht("Scale")) * 0.5)
                         End If
 
                         line1 = Nothing
@@ -945,17 +945,17 @@ Partial Public Class glbDraw
                 ' label on the +X side of the equation line is therefore pushed out one extra text
                 ' height, and which side that is swaps with direction.
                 If sheetExtractDir Then
-                    eqPt1 = PolarPoint(pntMLText1, 0, 0)
+                    eqPt1 = BSD_Acad_Utilities.PolarPoint(pntMLText1, 0, 0)
                     EQTextDown = (ltLS.Width / 2 + CDbl(ltTS.Offset)) * SF
                     EqText2 = (ltLS.Width / 2 + CDbl(ltTS.Offset) + CDbl(ltTS.Height)) * SF
                 Else
-                    eqPt1 = PolarPoint(pnt1a, 0, 0)
+                    eqPt1 = BSD_Acad_Utilities.PolarPoint(pnt1a, 0, 0)
                     EQTextDown = (ltLS.Width / 2 + CDbl(ltTS.Offset) + CDbl(ltTS.Height)) * SF
                     EqText2 = (ltLS.Width / 2 + CDbl(ltTS.Offset)) * SF
                 End If
 
                 ' The equation line runs the full band height up from the bottom edge.
-                eqPt2 = PolarPoint(eqPt1, D2R(90), ActiveBorder.BdrProfH * SF)
+                eqPt2 = BSD_Acad_Utilities.PolarPoint(eqPt1, D2R(90), ActiveBorder.BdrProfH * SF)
 
                 spaceEq = 0
                 eqFlg = False
@@ -975,8 +975,8 @@ Partial Public Class glbDraw
                         spaceEq = eqList.Item(eqIdx).StaBehind - eqList.Item(eqIdx - 1).StaBehind
                     End If
 
-                    eqPt1 = PolarPoint(eqPt1, dirAngle, spaceEq)
-                    eqPt2 = PolarPoint(eqPt2, dirAngle, spaceEq)
+                    eqPt1 = BSD_Acad_Utilities.PolarPoint(eqPt1, dirAngle, spaceEq)
+                    eqPt2 = BSD_Acad_Utilities.PolarPoint(eqPt2, dirAngle, spaceEq)
 
                     Dim eqssPts(5) As Double
 

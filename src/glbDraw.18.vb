@@ -207,10 +207,10 @@ Partial Public Class glbDraw
                 ' Starting from the sheet insertion point, this moves right by half the border
                 ' drawing length plus its X offset, back by half of TDist, then up by the profile
                 ' Y offset. The zero-length step leaves pt4 equal to pt3.
-                npt = PolarPoint(pt2, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * sf)
-                npt = PolarPoint(npt, D2R(180), TDist * 0.5)
-                pt3 = PolarPoint(npt, D2R(90), ActiveBorder.BdrProfYD * sf)
-                pt4 = PolarPoint(pt3, D2R(90), 0)
+                npt = BSD_Acad_Utilities.PolarPoint(pt2, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * sf)
+                npt = BSD_Acad_Utilities.PolarPoint(npt, D2R(180), TDist * 0.5)
+                pt3 = BSD_Acad_Utilities.PolarPoint(npt, D2R(90), ActiveBorder.BdrProfYD * sf)
+                pt4 = BSD_Acad_Utilities.PolarPoint(pt3, D2R(90), 0)
 
                 shtProfStPt(0) = pt4(0)
                 shtProfStPt(1) = pt4(1)
@@ -286,11 +286,11 @@ Partial Public Class glbDraw
                 If SurfFeatureNo > 0 And SurfFeatureNo <= UBound(SurfFeatureLst, 2) Then
                     If IsABSDStationDir = True Then
                         If (pt2(0) - lastSFPt(0) <= GridStaTxtHt * sf) Then
-                            leftstationPt = PolarPoint(pt2, D2R(90), GridStaTxtHt * sf)
+                            leftstationPt = BSD_Acad_Utilities.PolarPoint(pt2, D2R(90), GridStaTxtHt * sf)
                             If (pt2(0) - lastSFPt(0) > 0) Then
-                                rightstationPt = PolarPoint(leftstationPt, D2R(0), GridStaTxtHt * sf * 1.75)
+                                rightstationPt = BSD_Acad_Utilities.PolarPoint(leftstationPt, D2R(0), GridStaTxtHt * sf * 1.75)
                             Else
-                                rightstationPt = PolarPoint(leftstationPt, D2R(0), GridStaTxtHt * sf * 2.25 - (pt2(0) - lastSFPt(0)))
+                                rightstationPt = BSD_Acad_Utilities.PolarPoint(leftstationPt, D2R(0), GridStaTxtHt * sf * 2.25 - (pt2(0) - lastSFPt(0)))
                             End If
                             ' The shifted point becomes the reference instead of the feature, so a
                             ' run of close features keeps stepping along rather than piling up.
@@ -309,11 +309,11 @@ Partial Public Class glbDraw
                         If lastSFPt(0) - pt2(0) <= GridStaTxtHt * sf Then
                             ' The reversed direction steps left by twice the height and treats
                             ' overlaps the same way.
-                            leftstationPt = PolarPoint(pt2, D2R(90), GridStaTxtHt * sf)
+                            leftstationPt = BSD_Acad_Utilities.PolarPoint(pt2, D2R(90), GridStaTxtHt * sf)
                             If lastSFPt(0) - pt2(0) > 0 Then
-                                rightstationPt = PolarPoint(leftstationPt, D2R(180), GridStaTxtHt * sf * 2)
+                                rightstationPt = BSD_Acad_Utilities.PolarPoint(leftstationPt, D2R(180), GridStaTxtHt * sf * 2)
                             Else
-                                rightstationPt = PolarPoint(leftstationPt, D2R(180), GridStaTxtHt * sf * 2 - (lastSFPt(0) - pt2(0)))
+                                rightstationPt = BSD_Acad_Utilities.PolarPoint(leftstationPt, D2R(180), GridStaTxtHt * sf * 2 - (lastSFPt(0) - pt2(0)))
                             End If
                             lastSFPt(0) = rightstationPt(0)
                             lastSFPt(1) = rightstationPt(1)
@@ -333,29 +333,29 @@ Partial Public Class glbDraw
                 If IsAdjustFirstPoint = False Then
                     If SurfFeatureLst(7, SurfFeatureNo) = True Then
                         If bViewportScale Then
-                            TextPt = PolarPoint(pt2, D2R(90), GridStaTxtHt * CDbl(HorScale))
+                            TextPt = BSD_Acad_Utilities.PolarPoint(pt2, D2R(90), GridStaTxtHt * CDbl(HorScale))
                         Else
-                            TextPt = PolarPoint(pt2, D2R(90), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))))
+                            TextPt = BSD_Acad_Utilities.PolarPoint(pt2, D2R(90), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))))
                         End If
                     Else
                         If bViewportScale Then
-                            TextPt = PolarPoint(pt2, D2R(270), GridStaTxtHt * CDbl(HorScale))
+                            TextPt = BSD_Acad_Utilities.PolarPoint(pt2, D2R(270), GridStaTxtHt * CDbl(HorScale))
                         Else
-                            TextPt = PolarPoint(pt2, D2R(270), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))))
+                            TextPt = BSD_Acad_Utilities.PolarPoint(pt2, D2R(270), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))))
                         End If
                     End If
                 Else
                     If SurfFeatureLst(7, SurfFeatureNo) = True Then
                         If bViewportScale Then
-                            TextPt = PolarPoint(rightstationPt, D2R(90), GridStaTxtHt * CDbl(HorScale))
+                            TextPt = BSD_Acad_Utilities.PolarPoint(rightstationPt, D2R(90), GridStaTxtHt * CDbl(HorScale))
                         Else
-                            TextPt = PolarPoint(rightstationPt, D2R(90), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))))
+                            TextPt = BSD_Acad_Utilities.PolarPoint(rightstationPt, D2R(90), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))))
                         End If
                     Else
                         If bViewportScale Then
-                            TextPt = PolarPoint(rightstationPt, D2R(270), GridStaTxtHt * CDbl(HorScale) * 1.5)
+                            TextPt = BSD_Acad_Utilities.PolarPoint(rightstationPt, D2R(270), GridStaTxtHt * CDbl(HorScale) * 1.5)
                         Else
-                            TextPt = PolarPoint(rightstationPt, D2R(270), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))) * 1.5)
+                            TextPt = BSD_Acad_Utilities.PolarPoint(rightstationPt, D2R(270), GridStaTxtHt * (CDbl(HorScale) / CDbl(sht("scale"))) * 1.5)
                         End If
                     End If
                 End If
@@ -467,9 +467,9 @@ Partial Public Class glbDraw
                         ' down from the feature for labels below and up for labels above.
                         pointDist = Dis2D(TextMinPnt.X, TextMinPnt.Y, TextMaxPnt.X, TextMaxPnt.Y)
                         If SurfFeatureLst(7, SurfFeatureNo) = False Then
-                            DownArr = PolarPoint(UpPt, D2R(270), pointDist)
+                            DownArr = BSD_Acad_Utilities.PolarPoint(UpPt, D2R(270), pointDist)
                         Else
-                            DownArr = PolarPoint(UpPt, D2R(90), pointDist)
+                            DownArr = BSD_Acad_Utilities.PolarPoint(UpPt, D2R(90), pointDist)
                         End If
                         DownPt(0) = DownArr(0)
                         DownPt(1) = DownArr(1)
@@ -600,7 +600,7 @@ Partial Public Class glbDraw
                         UpPt(2) = pt2(2)
                         pointDist = Dis2D(TextMinPnt.X, TextMinPnt.Y, TextMaxPnt.X, TextMaxPnt.Y)
                         ' In this branch the leader always runs upward, whatever column 7 says.
-                        DownArr = PolarPoint(UpPt, D2R(90), pointDist)
+                        DownArr = BSD_Acad_Utilities.PolarPoint(UpPt, D2R(90), pointDist)
                         DownPt(0) = DownArr(0)
                         DownPt(1) = DownArr(1)
                         DownPt(2) = DownArr(2)

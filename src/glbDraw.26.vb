@@ -183,19 +183,19 @@ Partial Public Class glbDraw
         ' Centre of the sheet drawing area, shifted left by half the band length so the band is
         ' centred. dist is used unscaled, while heights and text sizes are multiplied by sf.
         pt(0) = X : pt(1) = Y : pt(2) = 0
-        pt1 = PolarPoint(pt, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * sf)
-        pt1 = PolarPoint(pt1, D2R(180), dist * 0.5)
+        pt1 = BSD_Acad_Utilities.PolarPoint(pt, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * sf)
+        pt1 = BSD_Acad_Utilities.PolarPoint(pt1, D2R(180), dist * 0.5)
         ' pt2 and PtTemp2 are the bottom-left and top-left band corners. pt4 and pt6 are the
         ' matching right corners.
-        pt2 = PolarPoint(pt1, D2R(90), BandY * sf)
-        pt3 = PolarPoint(pt1, D2R(90), (BandY + bandht * 0.5) * sf)
+        pt2 = BSD_Acad_Utilities.PolarPoint(pt1, D2R(90), BandY * sf)
+        pt3 = BSD_Acad_Utilities.PolarPoint(pt1, D2R(90), (BandY + bandht * 0.5) * sf)
         ' End labels sit at mid-height. The left one is set in by half a text height, and the
         ' right one sits 1.75 text heights past the right border.
-        pt3 = PolarPoint(pt3, D2R(180), GVTEXTSTYLEScale * sf * 0.5)
-        PtTemp2 = PolarPoint(pt1, D2R(90), (BandY + bandht) * sf)
-        pt4 = PolarPoint(pt2, 0.0#, dist)
-        pt5 = PolarPoint(pt3, 0.0#, dist + GVTEXTSTYLEScale * 1.75 * sf)
-        pt6 = PolarPoint(PtTemp2, 0.0#, dist)
+        pt3 = BSD_Acad_Utilities.PolarPoint(pt3, D2R(180), GVTEXTSTYLEScale * sf * 0.5)
+        PtTemp2 = BSD_Acad_Utilities.PolarPoint(pt1, D2R(90), (BandY + bandht) * sf)
+        pt4 = BSD_Acad_Utilities.PolarPoint(pt2, 0.0#, dist)
+        pt5 = BSD_Acad_Utilities.PolarPoint(pt3, 0.0#, dist + GVTEXTSTYLEScale * 1.75 * sf)
+        pt6 = BSD_Acad_Utilities.PolarPoint(PtTemp2, 0.0#, dist)
 
         LineLayerObj = ThisDrawing.Layers.Add(Trim(LineLayer))
         TxtLayerObj = ThisDrawing.Layers.Add(Trim(TxtLayer))
@@ -264,24 +264,24 @@ Partial Public Class glbDraw
 
         StartLabel = 12
 
-        pt8 = PolarPoint(pt2, D2R(90), 0.0#)
-        pt9 = PolarPoint(pt4, D2R(90), 0.0#)
+        pt8 = BSD_Acad_Utilities.PolarPoint(pt2, D2R(90), 0.0#)
+        pt9 = BSD_Acad_Utilities.PolarPoint(pt4, D2R(90), 0.0#)
         ' Records the bottom-left band corner at z = 0.
         shtProfStPt(0) = pt8(0)
         shtProfStPt(1) = pt8(1)
         shtProfStPt(2) = 0
 
         i2 = 0
-        pt10 = PolarPoint(pt8, D2R(180), sf * GVTEXTSTYLEScale * 1.25)
-        pt11 = PolarPoint(pt9, 0.0#, sf * GVTEXTSTYLEScale * 1.25)
+        pt10 = BSD_Acad_Utilities.PolarPoint(pt8, D2R(180), sf * GVTEXTSTYLEScale * 1.25)
+        pt11 = BSD_Acad_Utilities.PolarPoint(pt9, 0.0#, sf * GVTEXTSTYLEScale * 1.25)
         YTxtStr = Format(i2, "###0")
 
         If StartLabel > 0 Then
             ' Twelve evenly spaced grid lines at bandht / 12, numbered 1 to 12. The twelfth lies
             ' on the top edge of the band.
             For i1 = 1 To StartLabel
-                pt8 = PolarPoint(pt8, D2R(90), Hext / 12)
-                pt9 = PolarPoint(pt9, D2R(90), Hext / 12)
+                pt8 = BSD_Acad_Utilities.PolarPoint(pt8, D2R(90), Hext / 12)
+                pt9 = BSD_Acad_Utilities.PolarPoint(pt9, D2R(90), Hext / 12)
                 LineObj = Nothing
                 LineObj = ThisDrawing.PaperSpace.AddLine(pt8, pt9)
                 LineObj.layer = Trim(LineLayer)
@@ -289,8 +289,8 @@ Partial Public Class glbDraw
 
                 i2 += GVTEXTSTYLEAddY
 
-                pt10 = PolarPoint(pt8, D2R(180), sf * GVTEXTSTYLEScale * 1.5)
-                pt11 = PolarPoint(pt9, 0.0#, sf * GVTEXTSTYLEScale * 1.5)
+                pt10 = BSD_Acad_Utilities.PolarPoint(pt8, D2R(180), sf * GVTEXTSTYLEScale * 1.5)
+                pt11 = BSD_Acad_Utilities.PolarPoint(pt9, 0.0#, sf * GVTEXTSTYLEScale * 1.5)
 
                 YTxtStr = Format(i2, "###0")
                 If YAxis = "Left" Or YAxis = "Both" Then
@@ -327,14 +327,14 @@ Partial Public Class glbDraw
                     intDistToInterval = (1 - ((Sta1 / deltho) - Fix(Sta1 / deltho))) * deltho
 
                     If Direction = True Then
-                        pt7 = PolarPoint(pt2, StaRotation, intDistToInterval)
-                        pt12 = PolarPoint(PtTemp2, StaRotation, intDistToInterval)
+                        pt7 = BSD_Acad_Utilities.PolarPoint(pt2, StaRotation, intDistToInterval)
+                        pt12 = BSD_Acad_Utilities.PolarPoint(PtTemp2, StaRotation, intDistToInterval)
                     Else
-                        pt7 = PolarPoint(pt4, StaRotation, intDistToInterval)
-                        pt12 = PolarPoint(pt6, StaRotation, intDistToInterval)
+                        pt7 = BSD_Acad_Utilities.PolarPoint(pt4, StaRotation, intDistToInterval)
+                        pt12 = BSD_Acad_Utilities.PolarPoint(pt6, StaRotation, intDistToInterval)
                     End If
 
-                    pt34 = PolarPoint(pt12, D2R(Txtnt + 90), sf * GVTEXTSTYLESta1 * 0.5)
+                    pt34 = BSD_Acad_Utilities.PolarPoint(pt12, D2R(Txtnt + 90), sf * GVTEXTSTYLESta1 * 0.5)
                     atext = Nothing
                     CurSta = Sta1 + intDistToInterval
 
@@ -370,8 +370,8 @@ Partial Public Class glbDraw
                         ' the start border is wider than half an interval, so the mark stays
                         ' inside the band.
                         If intDistToInterval > deltho * 0.5 Then
-                            PtTemp = PolarPoint(pt7, StaRotation + D2R(180), deltho * 0.5)
-                            PtTemp3 = PolarPoint(pt12, StaRotation + D2R(180), deltho * 0.5)
+                            PtTemp = BSD_Acad_Utilities.PolarPoint(pt7, StaRotation + D2R(180), deltho * 0.5)
+                            PtTemp3 = BSD_Acad_Utilities.PolarPoint(pt12, StaRotation + D2R(180), deltho * 0.5)
                             LineObj = Nothing
                             LineObj = ThisDrawing.PaperSpace.AddLine(PtTemp, PtTemp3)
                             LineObj.layer = Trim(TxtLayer)
@@ -380,9 +380,9 @@ Partial Public Class glbDraw
                     End If
                 End If
 
-                pt7 = PolarPoint(pt7, StaRotation, deltho)
-                pt12 = PolarPoint(pt12, StaRotation, deltho)
-                pt34 = PolarPoint(pt12, D2R(Txtnt + 90), sf * GVTEXTSTYLESta1 * 0.5)
+                pt7 = BSD_Acad_Utilities.PolarPoint(pt7, StaRotation, deltho)
+                pt12 = BSD_Acad_Utilities.PolarPoint(pt12, StaRotation, deltho)
+                pt34 = BSD_Acad_Utilities.PolarPoint(pt12, D2R(Txtnt + 90), sf * GVTEXTSTYLESta1 * 0.5)
 
                 CurSta += deltho
 
@@ -416,8 +416,8 @@ Partial Public Class glbDraw
                 If GVTEXTSTYLECurve Then 'Curve
                     ' Once past the end station, stop, so no half mark is drawn outside the band.
                     If CurSta > Sta2 Then Exit For
-                    PtTemp = PolarPoint(pt7, StaRotation + D2R(180), deltho * 0.5)
-                    PtTemp3 = PolarPoint(pt12, StaRotation + D2R(180), deltho * 0.5)
+                    PtTemp = BSD_Acad_Utilities.PolarPoint(pt7, StaRotation + D2R(180), deltho * 0.5)
+                    PtTemp3 = BSD_Acad_Utilities.PolarPoint(pt12, StaRotation + D2R(180), deltho * 0.5)
 
                     LineObj = Nothing
                     LineObj = ThisDrawing.PaperSpace.AddLine(PtTemp, PtTemp3)
@@ -430,8 +430,8 @@ Partial Public Class glbDraw
                 ' Trailing half mark after the last tick, drawn only if it still falls short of
                 ' the end station.
                 If CurSta + (deltho * 0.5) < Sta2 Then
-                    PtTemp = PolarPoint(pt7, StaRotation, deltho * 0.5)
-                    PtTemp3 = PolarPoint(pt12, StaRotation, deltho * 0.5)
+                    PtTemp = BSD_Acad_Utilities.PolarPoint(pt7, StaRotation, deltho * 0.5)
+                    PtTemp3 = BSD_Acad_Utilities.PolarPoint(pt12, StaRotation, deltho * 0.5)
 
                     LineObj = Nothing
                     LineObj = ThisDrawing.PaperSpace.AddLine(PtTemp, PtTemp3)

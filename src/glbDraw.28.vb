@@ -122,11 +122,11 @@ Partial Public Class glbDraw
 
         If sfdir <> True Then 'start to the right
 
-            ss = PolarPoint(shtProfStPt, 0, shtProfWidth)  'right end of band
+            ss = BSD_Acad_Utilities.PolarPoint(shtProfStPt, 0, shtProfWidth)  'right end of band
 
         Else
 
-            ss = PolarPoint(shtProfStPt, D2R(180), TextSize * CDbl(GroupScale) * 0.25)  'left end of band
+            ss = BSD_Acad_Utilities.PolarPoint(shtProfStPt, D2R(180), TextSize * CDbl(GroupScale) * 0.25)  'left end of band
         End If
 
         Dim points(2) As Double
@@ -405,14 +405,14 @@ Partial Public Class glbDraw
             End If
         End If
         If sfdir <> True Then 'start to the right
-            ss = PolarPoint(shtProfStPt, 0, shtProfWidth)  'right end of band
+            ss = BSD_Acad_Utilities.PolarPoint(shtProfStPt, 0, shtProfWidth)  'right end of band
         Else
-            ss = PolarPoint(shtProfStPt, D2R(180), TextSize * CDbl(GrpScale) * 0.25)  'left end of band
+            ss = BSD_Acad_Utilities.PolarPoint(shtProfStPt, D2R(180), TextSize * CDbl(GrpScale) * 0.25)  'left end of band
         End If
 
         ssObj = Nothing
 
-        ss = PolarPoint(shtProfStPt, D2R(90), 0)
+        ss = BSD_Acad_Utilities.PolarPoint(shtProfStPt, D2R(90), 0)
         ' The label is the first profile elevation to two decimals, placed at p2 on the "_Value"
         ' layer.
         str1 = Format(shtProfPts(1, 0), "####0.00")

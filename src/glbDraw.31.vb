@@ -59,7 +59,7 @@ Partial Public Class glbDraw
             End If
 
             ' The count covers the same station range used for the depth.
-            MHCount = CountMHs(shtStas(0, i), shtStas(1, i))
+            MHCount = glbu1.CountMHs(shtStas(0, i), shtStas(1, i))
 
             Try
                 ' With no active document this call throws. The routine then leaves before any
@@ -128,7 +128,7 @@ Partial Public Class glbDraw
             ' 0.25 = 2.75 above the start and row 2 sits 2.25 above it, both scaled by SF.
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((1 / NoLines) * 0.5 * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             ' The text layer must exist before any text is assigned to it. The same trimmed name
             ' is used for creation and assignment.
@@ -155,7 +155,7 @@ Partial Public Class glbDraw
             'Move to point below to draw second line
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((1.5 / NoLines) * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             MatBlock = ThisDrawing.PaperSpace.AddText(Line2, InsPt, CDbl(DefFontHt) * SF)
             MatBlock.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentMiddle
@@ -173,7 +173,7 @@ Partial Public Class glbDraw
             'Move to point below to draw third line
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((2.5 / NoLines) * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             MatBlock = ThisDrawing.PaperSpace.AddText(Line3, InsPt, CDbl(DefFontHt) * SF)
             MatBlock.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentMiddle
@@ -191,7 +191,7 @@ Partial Public Class glbDraw
             'Move to point below to draw a fourth line
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((3.5 / NoLines) * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             ' The fourth row always holds a single space.
             MatBlock = ThisDrawing.PaperSpace.AddText(" ", InsPt, CDbl(DefFontHt) * SF)
@@ -215,7 +215,7 @@ Partial Public Class glbDraw
             ' 50.
             TextPos = Format((MatDepth * Line5), "#####0" & Chr(39))
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             MatBlock = ThisDrawing.PaperSpace.AddText("(" & TextPos & ") - (" & Line5 & ") " & Line5Pref, InsPt, CDbl(DefFontHt) * SF)
             MatBlock.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentMiddle
@@ -233,7 +233,7 @@ Partial Public Class glbDraw
             'Move to point below to draw a sixth line
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((5.5 / NoLines) * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             MatBlock = ThisDrawing.PaperSpace.AddText(Line6, InsPt, CDbl(DefFontHt) * SF)
             MatBlock.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentMiddle
@@ -251,7 +251,7 @@ Partial Public Class glbDraw
             'Move to point below to draw the manhole count (on 7th line)
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((6.5 / NoLines) * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             ' Rows 7 to 9 all show the same manhole count, counted between this sheet's two
             ' stations, each with its own label.
@@ -272,7 +272,7 @@ Partial Public Class glbDraw
             'Move to point below to draw an eighth line
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((7.5 / NoLines) * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             TextPos = Format(MHCount, "#####0")
 
@@ -293,7 +293,7 @@ Partial Public Class glbDraw
             'Move to point below to draw a ninth line
             InsPt = BSD_Acad_Utilities.PolarPoint(Addway, BSD_Cmath.D2R((90)), (ActiveBorder.BdrMatH + ActiveBorder.BdrMatYD - ((8.5 / NoLines) * ActiveBorder.BdrMatH)) * SF)
 
-            Matdesc = readMatdesc(AlignMatKey)
+            Matdesc = glbu1.readMatdesc(AlignMatKey)
 
             TextPos = Format(MHCount, "#####0")
 

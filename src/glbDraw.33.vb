@@ -545,9 +545,9 @@ Partial Public Class glbDraw
 
                     ' DimPt has not been assigned yet and is 0, so FirstPt and LastPt are FDPt and
                     ' LDPt themselves. The opening matchline runs between those two points.
-                    FirstPt = PolarPoint(FDPt, FDAngle, DimPt)
+                    FirstPt = BSD_Acad_Utilities.PolarPoint(FDPt, FDAngle, DimPt)
 
-                    LastPt = PolarPoint(LDPt, FDAngle, DimPt)
+                    LastPt = BSD_Acad_Utilities.PolarPoint(LDPt, FDAngle, DimPt)
 
                     CLPt = DirectCast(ThisDrawing.Utility, AcadUtility).PolarPoint(LastPt, FDAngle, 0)
 
@@ -573,9 +573,9 @@ Partial Public Class glbDraw
                             ' Both branches put the label 0.3 × fontheight × SF to the left of the
                             ' line: one steps forward at 180°, the other backward at 0°. With
                             ' fontheight 0.08 and SF 1 that is 0.024.
-                            TPt = PolarPoint(CLPt1, D2R(180), fontheight * SF * 0.3)
+                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt1, D2R(180), fontheight * SF * 0.3)
                         Else
-                            TPt = PolarPoint(CLPt1, D2R(0), -fontheight * SF * 0.3)
+                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt1, D2R(0), -fontheight * SF * 0.3)
                         End If
                         ' When the first row begins at the sheet's Beg_Sta, its own station field
                         ' is printed; otherwise the label shows Beg_Sta.
@@ -639,16 +639,16 @@ Partial Public Class glbDraw
                     ' 5 units along. PlanDist is the row's length in the same units as the points.
                     If bViewportScale = True Then
                         PlanDist = Math.Abs(DimPt1 - DimPt)
-                        BasePt = PolarPoint(pt, FDAngle, DimPt)
-                        InsPt = PolarPoint(IPt, FDAngle, DimPt)
-                        FirstPt = PolarPoint(FDPt, FDAngle, DimPt)
-                        LastPt = PolarPoint(LDPt, FDAngle, DimPt)
+                        BasePt = BSD_Acad_Utilities.PolarPoint(pt, FDAngle, DimPt)
+                        InsPt = BSD_Acad_Utilities.PolarPoint(IPt, FDAngle, DimPt)
+                        FirstPt = BSD_Acad_Utilities.PolarPoint(FDPt, FDAngle, DimPt)
+                        LastPt = BSD_Acad_Utilities.PolarPoint(LDPt, FDAngle, DimPt)
                     Else
                         PlanDist = Math.Abs(DimPt1 - DimPt) / CDbl(sht("Scale"))
-                        BasePt = PolarPoint(pt, FDAngle, DimPt / CDbl(sht("Scale")))
-                        InsPt = PolarPoint(IPt, FDAngle, DimPt / CDbl(sht("Scale")))
-                        FirstPt = PolarPoint(FDPt, FDAngle, DimPt / CDbl(sht("Scale")))
-                        LastPt = PolarPoint(LDPt, FDAngle, DimPt / CDbl(sht("Scale")))
+                        BasePt = BSD_Acad_Utilities.PolarPoint(pt, FDAngle, DimPt / CDbl(sht("Scale")))
+                        InsPt = BSD_Acad_Utilities.PolarPoint(IPt, FDAngle, DimPt / CDbl(sht("Scale")))
+                        FirstPt = BSD_Acad_Utilities.PolarPoint(FDPt, FDAngle, DimPt / CDbl(sht("Scale")))
+                        LastPt = BSD_Acad_Utilities.PolarPoint(LDPt, FDAngle, DimPt / CDbl(sht("Scale")))
 
                     End If
 
@@ -656,18 +656,18 @@ Partial Public Class glbDraw
                     ' DimPts is the row's midpoint: half of PlanDist along 0°, negated for a
                     ' reversed band. A row 4 units long puts it 2 units from InsPt.
                     If AlignDir = True Then
-                        DimPts = PolarPoint(InsPt, 0, 0 + PlanDist * 0.5)
+                        DimPts = BSD_Acad_Utilities.PolarPoint(InsPt, 0, 0 + PlanDist * 0.5)
                     Else
-                        DimPts = PolarPoint(InsPt, 0, 0 - PlanDist * 0.5)
+                        DimPts = BSD_Acad_Utilities.PolarPoint(InsPt, 0, 0 - PlanDist * 0.5)
                     End If
 
 
                     ' The length text sits a quarter of ActiveBorder.BdrMatH × SF above the centre
                     ' when wipeoutAbove is set, and below it otherwise.
                     If Not wipeoutAbove = True Then
-                        DimPts = PolarPoint(DimPts, D2R(270), ActiveBorder.BdrMatH * 0.25 * SF)
+                        DimPts = BSD_Acad_Utilities.PolarPoint(DimPts, D2R(270), ActiveBorder.BdrMatH * 0.25 * SF)
                     Else
-                        DimPts = PolarPoint(DimPts, D2R(90), ActiveBorder.BdrMatH * 0.25 * SF)
+                        DimPts = BSD_Acad_Utilities.PolarPoint(DimPts, D2R(90), ActiveBorder.BdrMatH * 0.25 * SF)
                     End If
 
                     ' NewPt and tVal are set only for these four DimStyle names. The bubble,
@@ -677,9 +677,9 @@ Partial Public Class glbDraw
                         ' UPDown picks the nearer bubble position, at 0.1 of ActiveBorder.BdrMatH,
                         ' or the farther one at 0.35.
                         If UPDown = True Then
-                            NewPt = PolarPoint(InsPt, D2R(90), ActiveBorder.BdrMatH * 0.1 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(90), ActiveBorder.BdrMatH * 0.1 * SF)
                         Else
-                            NewPt = PolarPoint(InsPt, D2R(90), ActiveBorder.BdrMatH * 0.35 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(90), ActiveBorder.BdrMatH * 0.35 * SF)
                         End If
 
                         If AlignDir = True Then
@@ -687,7 +687,7 @@ Partial Public Class glbDraw
                         Else
                             NewPt(0) = NewPt(0) - (PlanDist * 0.5)
                         End If
-                        tVal = PolarPoint(DimPts, 0, 0)
+                        tVal = BSD_Acad_Utilities.PolarPoint(DimPts, 0, 0)
                         If DimTextGap <> 0 Then
                             tVal(1) = tVal(1) + (DimTextGap * SF)
                             DimPts(1) = DimPts(1) + (DimTextGap * SF)
@@ -696,9 +696,9 @@ Partial Public Class glbDraw
                     ElseIf DimStyle = "Bubble Below" Then
 
                         If UPDown = True Then
-                            NewPt = PolarPoint(InsPt, D2R(270), ActiveBorder.BdrMatH * 0.1 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(270), ActiveBorder.BdrMatH * 0.1 * SF)
                         Else
-                            NewPt = PolarPoint(InsPt, D2R(270), ActiveBorder.BdrMatH * 0.35 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(270), ActiveBorder.BdrMatH * 0.35 * SF)
                         End If
 
                         If AlignDir = True Then
@@ -706,7 +706,7 @@ Partial Public Class glbDraw
                         Else
                             NewPt(0) = NewPt(0) - (PlanDist * 0.5)
                         End If
-                        tVal = PolarPoint(DimPts, 0, 0)
+                        tVal = BSD_Acad_Utilities.PolarPoint(DimPts, 0, 0)
                         If DimTextGap <> 0 Then
                             tVal(1) = tVal(1) + (DimTextGap * SF)
                             DimPts(1) = DimPts(1) + (DimTextGap * SF)
@@ -717,16 +717,16 @@ Partial Public Class glbDraw
                         ' This style and the next measure from Height rather than from the border.
                         ' With Height 0.1 and SF 1, the bubble sits 0.45 or 0.7 above InsPt.
                         If UPDown = True Then
-                            NewPt = PolarPoint(InsPt, D2R(90), Height * 4.5 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(90), Height * 4.5 * SF)
                         Else
-                            NewPt = PolarPoint(InsPt, D2R(90), Height * 7 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(90), Height * 7 * SF)
                         End If
                         If AlignDir = True Then
                             NewPt(0) = NewPt(0) + (PlanDist * 0.5)
                         Else
                             NewPt(0) = NewPt(0) - (PlanDist * 0.5)
                         End If
-                        tVal = PolarPoint(DimPts, D2R(270), Height * 2 * SF)
+                        tVal = BSD_Acad_Utilities.PolarPoint(DimPts, D2R(270), Height * 2 * SF)
                         If DimTextGap <> 0 Then
                             ' tVal rises by the gap plus one length-text height, while DimPts
                             ' rises by the gap only.
@@ -736,16 +736,16 @@ Partial Public Class glbDraw
 
                     ElseIf DimStyle = "Length Above Bubble" Then
                         If UPDown = True Then
-                            NewPt = PolarPoint(InsPt, D2R(270), Height * 1 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(270), Height * 1 * SF)
                         Else
-                            NewPt = PolarPoint(InsPt, D2R(270), Height * 3.5 * SF)
+                            NewPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(270), Height * 3.5 * SF)
                         End If
                         If AlignDir = True Then
                             NewPt(0) = NewPt(0) + (PlanDist * 0.5)
                         Else
                             NewPt(0) = NewPt(0) - (PlanDist * 0.5)
                         End If
-                        tVal = PolarPoint(DimPts, 0, 0)
+                        tVal = BSD_Acad_Utilities.PolarPoint(DimPts, 0, 0)
                         If DimTextGap <> 0 Then
                             tVal(1) = tVal(1) + (DimTextGap * SF) + (fontheight2 * SF)
                             DimPts(1) = DimPts(1) + (DimTextGap * SF)
@@ -876,7 +876,7 @@ Partial Public Class glbDraw
                         If CDbl(retData(5, cnt1)) > 0 Then
                             If ShowSta = True Then
 
-                                TPt = PolarPoint(InsPt, D2R(0), 0)
+                                TPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(0), 0)
                                 Txt = Format(retData(3, cnt1), sta1)
 
                                 If UseMP = "True" Then
@@ -891,7 +891,7 @@ Partial Public Class glbDraw
                                     ' The label is pulled down by its character count times the
                                     ' text height: "12+34" at fontheight 0.08 and SF 1 moves 5 ×
                                     ' 0.08 = 0.4.
-                                    TPt = PolarPoint(TPt, D2R(90), -(Txt.Length * fontheight * SF))
+                                    TPt = BSD_Acad_Utilities.PolarPoint(TPt, D2R(90), -(Txt.Length * fontheight * SF))
                                     If TextOffset <> 0 Then
                                         If AlignDir = True Then
                                             TPt(0) = TPt(0) - (TextOffset * SF)
@@ -918,7 +918,7 @@ Partial Public Class glbDraw
                         Else
                             Txt = retData(9, cnt1)
                             If UCase(Txt) <> "NONE" Then
-                                TPt = PolarPoint(TPt, D2R(90), -(Txt.Length * fontheight * SF))
+                                TPt = BSD_Acad_Utilities.PolarPoint(TPt, D2R(90), -(Txt.Length * fontheight * SF))
                                 If TextOffset <> 0 Then
                                     If AlignDir = True Then
                                         TPt(0) = TPt(0) - (TextOffset * SF)
@@ -989,8 +989,8 @@ Partial Public Class glbDraw
                                 aPts(3) = CLPt1(1)
                                 ' Casing copies sit 0.75 × width above and below the centreline: a
                                 ' width of 0.1 at SF 1 puts them 0.075 to each side.
-                                PtUp = PolarPoint(CLPt, D2R(90), PolyWidth * SF * 0.75)
-                                PtDown = PolarPoint(CLPt, D2R(270), PolyWidth * SF * 0.75)
+                                PtUp = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(90), PolyWidth * SF * 0.75)
+                                PtDown = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(270), PolyWidth * SF * 0.75)
 
                                 obj = ThisDrawing.PaperSpace.AddLightWeightPolyline(aPts)
                                 obj.color = PolyColor
@@ -1073,8 +1073,8 @@ Partial Public Class glbDraw
                             ' BfNt is half of ActiveBorder.BdrMatH × SF above CLPt, and BlNt a
                             ' full height below BfNt. With BdrMatH 0.5 and SF 1 they sit 0.25
                             ' above and 0.25 below.
-                            BfNt = PolarPoint(CLPt, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
-                            BlNt = PolarPoint(BfNt, D2R(270), ActiveBorder.BdrMatH * SF)
+                            BfNt = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
+                            BlNt = BSD_Acad_Utilities.PolarPoint(BfNt, D2R(270), ActiveBorder.BdrMatH * SF)
                             ' Start separators need the row to begin at or after the sheet's
                             ' Beg_staeq. The first row always gets one. A later row gets one only
                             ' when its start lies past the previous row's end, since rows that
@@ -1089,10 +1089,10 @@ Partial Public Class glbDraw
                                             objects = ThisDrawing.PaperSpace.AddLine(BfNt, BlNt)
                                         Else
                                             If wipeoutAbove = True Then
-                                                SepPt = PolarPoint(BfNt, D2R(270), ActiveBorder.BdrMatH * 0.5 * SF)
+                                                SepPt = BSD_Acad_Utilities.PolarPoint(BfNt, D2R(270), ActiveBorder.BdrMatH * 0.5 * SF)
                                                 objects = ThisDrawing.PaperSpace.AddLine(BfNt, SepPt)
                                             Else
-                                                SepPt = PolarPoint(BlNt, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
+                                                SepPt = BSD_Acad_Utilities.PolarPoint(BlNt, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
                                                 objects = ThisDrawing.PaperSpace.AddLine(BlNt, SepPt)
                                             End If
                                         End If
@@ -1105,10 +1105,10 @@ Partial Public Class glbDraw
                                             objects = ThisDrawing.PaperSpace.AddLine(BfNt, BlNt)
                                         Else
                                             If wipeoutAbove = True Then
-                                                SepPt = PolarPoint(BfNt, D2R(270), ActiveBorder.BdrMatH * 0.5 * SF)
+                                                SepPt = BSD_Acad_Utilities.PolarPoint(BfNt, D2R(270), ActiveBorder.BdrMatH * 0.5 * SF)
                                                 objects = ThisDrawing.PaperSpace.AddLine(BfNt, SepPt)
                                             Else
-                                                SepPt = PolarPoint(BlNt, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
+                                                SepPt = BSD_Acad_Utilities.PolarPoint(BlNt, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
                                                 objects = ThisDrawing.PaperSpace.AddLine(BlNt, SepPt)
                                             End If
                                         End If
@@ -1120,14 +1120,14 @@ Partial Public Class glbDraw
                                 End If
 
                                 If ShowSta = True Then
-                                    TPt = PolarPoint(InsPt, D2R(0), 0)
+                                    TPt = BSD_Acad_Utilities.PolarPoint(InsPt, D2R(0), 0)
                                     ' Labels hang below BlNt, 1.25 text heights down when UPDown
                                     ' is set and 0.75 otherwise. -90° and 270° are the same
                                     ' direction.
                                     If UPDown = True Then
-                                        TPt2 = PolarPoint(BlNt, D2R(270), fontheight * 1.25 * SF)
+                                        TPt2 = BSD_Acad_Utilities.PolarPoint(BlNt, D2R(270), fontheight * 1.25 * SF)
                                     Else
-                                        TPt2 = PolarPoint(BlNt, D2R(-90), fontheight * 0.75 * SF)
+                                        TPt2 = BSD_Acad_Utilities.PolarPoint(BlNt, D2R(-90), fontheight * 0.75 * SF)
                                     End If
                                     If VertGapOther <> 0 Then TPt2(1) = TPt2(1) + (SF * VertGapOther)
                                     If TextOffset <> 0 Then
@@ -1174,8 +1174,8 @@ Partial Public Class glbDraw
                                 End If
                             End If
 
-                            BfNt2 = PolarPoint(CLPt1, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
-                            BlNt2 = PolarPoint(BfNt2, D2R(270), ActiveBorder.BdrMatH * SF)
+                            BfNt2 = BSD_Acad_Utilities.PolarPoint(CLPt1, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
+                            BlNt2 = BSD_Acad_Utilities.PolarPoint(BfNt2, D2R(270), ActiveBorder.BdrMatH * SF)
                             ' Each row ending at or before End_staeq gets an end separator.
                             If retData(4, cnt1) <= CDbl(sht("End_staeq")) Then
                                 If IncludeDimSep = True Then
@@ -1183,10 +1183,10 @@ Partial Public Class glbDraw
                                         objects = ThisDrawing.PaperSpace.AddLine(BfNt2, BlNt2)
                                     Else
                                         If wipeoutAbove = True Then
-                                            SepPt = PolarPoint(BfNt2, D2R(270), ActiveBorder.BdrMatH * 0.5 * SF)
+                                            SepPt = BSD_Acad_Utilities.PolarPoint(BfNt2, D2R(270), ActiveBorder.BdrMatH * 0.5 * SF)
                                             objects = ThisDrawing.PaperSpace.AddLine(BfNt2, SepPt)
                                         Else
-                                            SepPt = PolarPoint(BlNt2, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
+                                            SepPt = BSD_Acad_Utilities.PolarPoint(BlNt2, D2R(90), ActiveBorder.BdrMatH * 0.5 * SF)
                                             objects = ThisDrawing.PaperSpace.AddLine(BlNt2, SepPt)
                                         End If
                                     End If
@@ -1199,9 +1199,9 @@ Partial Public Class glbDraw
 
                             If ShowSta = True Then
                                 If UPDown = True Then
-                                    TPt2 = PolarPoint(BlNt2, D2R(270), fontheight * 1.25 * SF)
+                                    TPt2 = BSD_Acad_Utilities.PolarPoint(BlNt2, D2R(270), fontheight * 1.25 * SF)
                                 Else
-                                    TPt2 = PolarPoint(BlNt2, D2R(-90), fontheight * 0.75 * SF)
+                                    TPt2 = BSD_Acad_Utilities.PolarPoint(BlNt2, D2R(-90), fontheight * 0.75 * SF)
                                 End If
                                 If VertGapOther <> 0 Then TPt2(1) = TPt2(1) + (SF * VertGapOther)
                                 If TextOffset <> 0 Then
@@ -1253,8 +1253,8 @@ Partial Public Class glbDraw
                                 End If
                             End If
 
-                            CLPt = PolarPoint(LastPt, FDAngle, PlanDist * 0.5)
-                            CLPt1 = PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF)
+                            CLPt = BSD_Acad_Utilities.PolarPoint(LastPt, FDAngle, PlanDist * 0.5)
+                            CLPt1 = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF)
 
                         Else
                             If retData(8, cnt1) <> "0" Or retData(8, cnt1) <> 0 Then
@@ -1276,14 +1276,14 @@ Partial Public Class glbDraw
                                 BuildLayer(Trim(linestyle), ColorVal, PolyColor)
                             End If
 
-                            CLPt = PolarPoint(InsPt, FDAngle, 0)
-                            CLPt1 = PolarPoint(CLPt, FDAngle, PlanDist)
+                            CLPt = BSD_Acad_Utilities.PolarPoint(InsPt, FDAngle, 0)
+                            CLPt1 = BSD_Acad_Utilities.PolarPoint(CLPt, FDAngle, PlanDist)
                             aPts(0) = CLPt(0)
                             aPts(1) = CLPt(1)
                             aPts(2) = CLPt1(0)
                             aPts(3) = CLPt1(1)
-                            PtUp = PolarPoint(CLPt, D2R(90), PolyWidth * SF * 0.75)
-                            PtDown = PolarPoint(CLPt, D2R(270), PolyWidth * SF * 0.75)
+                            PtUp = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(90), PolyWidth * SF * 0.75)
+                            PtDown = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(270), PolyWidth * SF * 0.75)
 
                             obj = ThisDrawing.PaperSpace.AddLightWeightPolyline(aPts)
                             obj.SetXData(BlockDefinition, BlockDefinitionValues)
@@ -1340,12 +1340,12 @@ Partial Public Class glbDraw
                             ' end. Otherwise it runs from BasePt to InsPt, and only while the row
                             ' ends before End_Staeq.
                             If MatchSeperatorHeight = True Then
-                                CLPt = PolarPoint(FirstPt, FDAngle, PlanDist)
-                                CLPt1 = PolarPoint(LastPt, FDAngle, PlanDist)
+                                CLPt = BSD_Acad_Utilities.PolarPoint(FirstPt, FDAngle, PlanDist)
+                                CLPt1 = BSD_Acad_Utilities.PolarPoint(LastPt, FDAngle, PlanDist)
                             Else
                                 If retData(4, cnt1) < CDbl(sht("End_Staeq")) Then
-                                    CLPt = PolarPoint(BasePt, FDAngle, PlanDist)
-                                    CLPt1 = PolarPoint(InsPt, FDAngle, PlanDist)
+                                    CLPt = BSD_Acad_Utilities.PolarPoint(BasePt, FDAngle, PlanDist)
+                                    CLPt1 = BSD_Acad_Utilities.PolarPoint(InsPt, FDAngle, PlanDist)
                                 End If
                             End If
                             ' A row ending at End_Staeq gets no separator or label here. For
@@ -1364,9 +1364,9 @@ Partial Public Class glbDraw
                                     ' measured from CLPt1 for the last row.
                                     If AlignDir = False Then
                                         If wipeoutAbove = True Then
-                                            TPt = PolarPoint(CLPt, D2R(0), fontheight * SF * 0.2)
+                                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(0), fontheight * SF * 0.2)
                                         Else
-                                            TPt = PolarPoint(CLPt, D2R(180), fontheight * SF * 0.2)
+                                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(180), fontheight * SF * 0.2)
                                         End If
                                         If VertGap <> 0 Then TPt(1) = TPt(1) + (SF * VertGap)
                                         If TextOffset <> 0 Then
@@ -1385,9 +1385,9 @@ Partial Public Class glbDraw
                                         oText.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentLeft
                                     Else
                                         If cnt1 = rtnval Then
-                                            TPt = PolarPoint(CLPt1, D2R(180), fontheight * SF * 0.2)
+                                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt1, D2R(180), fontheight * SF * 0.2)
                                         Else
-                                            TPt = PolarPoint(CLPt, D2R(180), fontheight * SF * 0.2)
+                                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(180), fontheight * SF * 0.2)
                                         End If
                                         If VertGap <> 0 Then TPt(1) = TPt(1) + (SF * VertGap)
                                         If TextOffset <> 0 Then
@@ -1457,7 +1457,7 @@ Partial Public Class glbDraw
                         If InStr(1, UCase(retData(9, cnt1)), "!", CompareMethod.Text) < 1 Then
                             ' The description is centred two length-text heights below the bubble
                             ' point NewPt.
-                            TPt3 = PolarPoint(NewPt, D2R(90), -fontheight2 * 2 * SF)
+                            TPt3 = BSD_Acad_Utilities.PolarPoint(NewPt, D2R(90), -fontheight2 * 2 * SF)
                             objText1 = ThisDrawing.PaperSpace.AddText(retData(9, cnt1), TPt3, fontheight3 * SF)
                         End If
                         If IsNothing(objText1) = False Then
@@ -1482,12 +1482,12 @@ Partial Public Class glbDraw
                 ' centred on that point. HalfMatchline keeps only the lower half. With BdrMatH 0.5
                 ' and SF 1 it runs from 0.25 above to 0.25 below, or from 0 to 0.25 below.
                 If EventType = 0 Then
-                    CLPt = PolarPoint(IPt, FDAngle, distance)
-                    CLPt = PolarPoint(CLPt, D2R(90), ActiveBorder.BdrMatH * SF * 0.5)
-                    CLPt1 = PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF)
+                    CLPt = BSD_Acad_Utilities.PolarPoint(IPt, FDAngle, distance)
+                    CLPt = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(90), ActiveBorder.BdrMatH * SF * 0.5)
+                    CLPt1 = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF)
                     If HalfMatchline = True Then
-                        CLPt = PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF * 0.5)
-                        CLPt1 = PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF * 0.5)
+                        CLPt = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF * 0.5)
+                        CLPt1 = BSD_Acad_Utilities.PolarPoint(CLPt, D2R(270), ActiveBorder.BdrMatH * SF * 0.5)
                     End If
                     objects = ThisDrawing.PaperSpace.AddLine(CLPt, CLPt1)
                     objects.Layer = Trim(DimLayer)
@@ -1499,9 +1499,9 @@ Partial Public Class glbDraw
                     cnt1 = rtnval
                     If ShowSta = True Then
                         If AlignDir = False Then
-                            TPt = PolarPoint(CLPt1, D2R(180), fontheight * SF * 0.3)
+                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt1, D2R(180), fontheight * SF * 0.3)
                         Else
-                            TPt = PolarPoint(CLPt1, D2R(0), -fontheight * SF * 0.3)
+                            TPt = BSD_Acad_Utilities.PolarPoint(CLPt1, D2R(0), -fontheight * SF * 0.3)
                         End If
                         ' If the last row ends exactly at End_Staeq, its own end station is
                         ' printed; otherwise End_Staeq itself.

@@ -51,19 +51,19 @@ Partial Public Class glbDraw
 
         ' The marker sits below the given point (270°), offset by 0.1 or 0.02 times Factor.
         If ProjType = 1 Then
-            Ppoint = PolarPoint(pt, D2R(270), 0.1 * Factor)
+            Ppoint = BSD_Acad_Utilities.PolarPoint(pt, D2R(270), 0.1 * Factor)
         Else
-            Ppoint = PolarPoint(pt, D2R(270), 0.02 * Factor)
+            Ppoint = BSD_Acad_Utilities.PolarPoint(pt, D2R(270), 0.02 * Factor)
         End If
 
         ' For example, dist 10, textHeight 0.5 and Factor 2 put the inner points 4 and the ends 5
         ' from the centre. dist itself is not scaled.
-        Pptandpt = PolarPoint(Ppoint, D2R(180), (dist * 0.5) - textHeight * Factor)
-        NoPNcent = PolarPoint(Ppoint, D2R(180), (dist * 0.5) - textHeight * Factor)
-        pptandpt2 = PolarPoint(Ppoint, D2R(180), dist * 0.5)
-        pt5 = PolarPoint(Ppoint, 0.0, (dist * 0.5) - textHeight * Factor)
-        pt6 = PolarPoint(Ppoint, 0.0, (dist * 0.5) - textHeight * Factor)
-        pt7 = PolarPoint(Ppoint, 0.0, dist * 0.5)
+        Pptandpt = BSD_Acad_Utilities.PolarPoint(Ppoint, D2R(180), (dist * 0.5) - textHeight * Factor)
+        NoPNcent = BSD_Acad_Utilities.PolarPoint(Ppoint, D2R(180), (dist * 0.5) - textHeight * Factor)
+        pptandpt2 = BSD_Acad_Utilities.PolarPoint(Ppoint, D2R(180), dist * 0.5)
+        pt5 = BSD_Acad_Utilities.PolarPoint(Ppoint, 0.0, (dist * 0.5) - textHeight * Factor)
+        pt6 = BSD_Acad_Utilities.PolarPoint(Ppoint, 0.0, (dist * 0.5) - textHeight * Factor)
+        pt7 = BSD_Acad_Utilities.PolarPoint(Ppoint, 0.0, dist * 0.5)
 
         Dim objLayer As Object
         objLayer = ThisDrawing.Layers.Add(Trim(layr))

@@ -266,15 +266,15 @@ Partial Public Class glbDraw
             ' row.
             itemnum = glbu1.SetItemNums(shtrow("sid"), itmlist)
 
-            topLeft = PolarPoint(tp, 0.0, ActiveBorder.BdrBOMTableXDis * SF)
-            topLeft = PolarPoint(topLeft, D2R(90), ActiveBorder.BdrBOMTableYDis * SF)
-            topCol1 = PolarPoint(topLeft, 0.0, colWidth1 * SF)
-            topCol2 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2) * SF)
-            topRight = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
-            botLeft = PolarPoint(topLeft, D2R(270), RowHT * SF)
-            botCol1 = PolarPoint(botLeft, 0.0, colWidth1 * SF)
-            botCol2 = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
-            botRight = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
+            topLeft = BSD_Acad_Utilities.PolarPoint(tp, 0.0, ActiveBorder.BdrBOMTableXDis * SF)
+            topLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(90), ActiveBorder.BdrBOMTableYDis * SF)
+            topCol1 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, colWidth1 * SF)
+            topCol2 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2) * SF)
+            topRight = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
+            botLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(270), RowHT * SF)
+            botCol1 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, colWidth1 * SF)
+            botCol2 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
+            botRight = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
 
             ' Horizontal anchor by alignment: MiddleCenter sits at the column centre and
             ' MiddleLeft one text height in from the left edge. Any other alignment, including the
@@ -282,32 +282,32 @@ Partial Public Class glbDraw
             ' column width 0.5, text height 0.08 and SF 1: 0.25, 0.08 or 0.42. The anchor then
             ' drops half a row to the row's vertical middle.
             If acalign1 = AcAlignment.acAlignmentMiddleCenter Then
-                pno5 = PolarPoint(topLeft, 0.0, colWidth1 * 0.5 * SF)
+                pno5 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, colWidth1 * 0.5 * SF)
             ElseIf acalign1 = AcAlignment.acAlignmentMiddleLeft Then
-                pno5 = PolarPoint(topLeft, 0.0, BOMTextStyleHT * SF)
+                pno5 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, BOMTextStyleHT * SF)
             Else
-                pno5 = PolarPoint(topLeft, 0.0, (colWidth1 - BOMTextStyleHT) * SF)
+                pno5 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 - BOMTextStyleHT) * SF)
             End If
-            pno5 = PolarPoint(pno5, D2R(270), RowHT * 0.5 * SF)
+            pno5 = BSD_Acad_Utilities.PolarPoint(pno5, D2R(270), RowHT * 0.5 * SF)
 
             ' Same rule as column 1, measured from the left edge of column 2.
             If acalign2 = AcAlignment.acAlignmentMiddleCenter Then
-                pno6 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 * 0.5) * SF)
+                pno6 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 * 0.5) * SF)
             ElseIf acalign2 = AcAlignment.acAlignmentMiddleLeft Then
-                pno6 = PolarPoint(topLeft, 0.0, (colWidth1 + BOMTextStyleHT) * SF)
+                pno6 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + BOMTextStyleHT) * SF)
             Else
-                pno6 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 - BOMTextStyleHT) * SF)
+                pno6 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 - BOMTextStyleHT) * SF)
             End If
-            pno6 = PolarPoint(pno6, D2R(270), RowHT * 0.5 * SF)
+            pno6 = BSD_Acad_Utilities.PolarPoint(pno6, D2R(270), RowHT * 0.5 * SF)
 
             If acalign3 = AcAlignment.acAlignmentMiddleCenter Then
-                pno7 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 * 0.5) * SF)
+                pno7 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 * 0.5) * SF)
             ElseIf acalign3 = AcAlignment.acAlignmentMiddleLeft Then
-                pno7 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + BOMTextStyleHT) * SF)
+                pno7 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + BOMTextStyleHT) * SF)
             Else
-                pno7 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 - BOMTextStyleHT) * SF)
+                pno7 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 - BOMTextStyleHT) * SF)
             End If
-            pno7 = PolarPoint(pno7, D2R(270), RowHT * 0.5 * SF)
+            pno7 = BSD_Acad_Utilities.PolarPoint(pno7, D2R(270), RowHT * 0.5 * SF)
 
             'draw the title row
             If drawTitles Then
@@ -416,18 +416,18 @@ Partial Public Class glbDraw
                 End If
                 ' The title row counts toward the column height. The bottom corners are rebuilt
                 ' from the new top-left rather than shifted.
-                pno5 = PolarPoint(pno5, D2R(270), RowHT * SF)
-                pno6 = PolarPoint(pno6, D2R(270), RowHT * SF)
-                pno7 = PolarPoint(pno7, D2R(270), RowHT * SF)
+                pno5 = BSD_Acad_Utilities.PolarPoint(pno5, D2R(270), RowHT * SF)
+                pno6 = BSD_Acad_Utilities.PolarPoint(pno6, D2R(270), RowHT * SF)
+                pno7 = BSD_Acad_Utilities.PolarPoint(pno7, D2R(270), RowHT * SF)
                 rowsHT = rowsHT + RowHT * SF
-                topLeft = PolarPoint(topLeft, D2R(270), RowHT * SF)
-                topCol1 = PolarPoint(topCol1, D2R(270), RowHT * SF)
-                topCol2 = PolarPoint(topCol2, D2R(270), RowHT * SF)
-                topRight = PolarPoint(topRight, D2R(270), RowHT * SF)
-                botLeft = PolarPoint(topLeft, D2R(270), RowHT * SF)
-                botCol1 = PolarPoint(botLeft, 0.0, colWidth1 * SF)
-                botCol2 = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
-                botRight = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
+                topLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(270), RowHT * SF)
+                topCol1 = BSD_Acad_Utilities.PolarPoint(topCol1, D2R(270), RowHT * SF)
+                topCol2 = BSD_Acad_Utilities.PolarPoint(topCol2, D2R(270), RowHT * SF)
+                topRight = BSD_Acad_Utilities.PolarPoint(topRight, D2R(270), RowHT * SF)
+                botLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(270), RowHT * SF)
+                botCol1 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, colWidth1 * SF)
+                botCol2 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
+                botRight = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
             End If
 
             ' DoEvents on each item keeps the AutoCAD window responsive while long tables are
@@ -514,11 +514,11 @@ Partial Public Class glbDraw
                             ' 0.125 and 0.25 below the first anchor, so the quantity goes 0.125
                             ' down. The anchor then moves recCount rows down to the last line, so
                             ' the common step after the borders moves it into the next item row.
-                            midPt = PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
+                            midPt = BSD_Acad_Utilities.PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
                             AcadText1 = ThisDrawing.PaperSpace.AddText(QtyUOM, midPt, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign1
                             AcadText1.TextAlignmentPoint = midPt
-                            pno5 = PolarPoint(pno5, D2R(270), RowHT * recCount * SF)
+                            pno5 = BSD_Acad_Utilities.PolarPoint(pno5, D2R(270), RowHT * recCount * SF)
                         Else
                             AcadText1 = ThisDrawing.PaperSpace.AddText(QtyUOM, pno5, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign1
@@ -554,7 +554,7 @@ Partial Public Class glbDraw
                                 AcadText1 = Nothing
                                 ' The anchor is not moved after the last line, so it ends level
                                 ' with the quantity and item anchors, which move by recCount rows.
-                                If i1 < recCount Then pno5 = PolarPoint(pno5, D2R(270), RowHT * SF)
+                                If i1 < recCount Then pno5 = BSD_Acad_Utilities.PolarPoint(pno5, D2R(270), RowHT * SF)
                             Next
                         Else
                             'Insert the text on line 1 of multiline matdesc
@@ -576,11 +576,11 @@ Partial Public Class glbDraw
                             Dim midPt As Object = pno5
                             ' Same centring as the quantity column: the item sits midway down the
                             ' wrapped lines, and the anchor ends on the last line.
-                            midPt = PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
+                            midPt = BSD_Acad_Utilities.PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
                             AcadText1 = ThisDrawing.PaperSpace.AddText(ItemStr, midPt, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign1
                             AcadText1.TextAlignmentPoint = midPt
-                            pno5 = PolarPoint(pno5, D2R(270), RowHT * recCount * SF)
+                            pno5 = BSD_Acad_Utilities.PolarPoint(pno5, D2R(270), RowHT * recCount * SF)
                         Else
                             AcadText1 = ThisDrawing.PaperSpace.AddText(ItemStr, pno5, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign1
@@ -603,11 +603,11 @@ Partial Public Class glbDraw
                         If recCount >= 1 Then
                             'offset text start point by one half the height of the wrapped description
                             Dim midPt As Object = pno6
-                            midPt = PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
+                            midPt = BSD_Acad_Utilities.PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
                             AcadText1 = ThisDrawing.PaperSpace.AddText(QtyUOM, midPt, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign2
                             AcadText1.TextAlignmentPoint = midPt
-                            pno6 = PolarPoint(pno6, D2R(270), RowHT * recCount * SF)
+                            pno6 = BSD_Acad_Utilities.PolarPoint(pno6, D2R(270), RowHT * recCount * SF)
                         Else
                             AcadText1 = ThisDrawing.PaperSpace.AddText(QtyUOM, pno6, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign2
@@ -638,7 +638,7 @@ Partial Public Class glbDraw
                                 AcadText1.SetXData(aryEdgeTypes, aryAdts)
                                 AcadText1.Update()
                                 AcadText1 = Nothing
-                                If i1 < recCount Then pno6 = PolarPoint(pno6, D2R(270), RowHT * SF)
+                                If i1 < recCount Then pno6 = BSD_Acad_Utilities.PolarPoint(pno6, D2R(270), RowHT * SF)
                             Next
                         Else
                             'Insert the text on line 1 of multiline matdesc
@@ -658,11 +658,11 @@ Partial Public Class glbDraw
                         'write number or code
                         If recCount >= 1 Then
                             Dim midPt As Object = pno6
-                            midPt = PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
+                            midPt = BSD_Acad_Utilities.PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
                             AcadText1 = ThisDrawing.PaperSpace.AddText(ItemStr, midPt, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign2
                             AcadText1.TextAlignmentPoint = midPt
-                            pno6 = PolarPoint(pno6, D2R(270), RowHT * recCount * SF)
+                            pno6 = BSD_Acad_Utilities.PolarPoint(pno6, D2R(270), RowHT * recCount * SF)
                         Else
                             AcadText1 = ThisDrawing.PaperSpace.AddText(ItemStr, pno6, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign2
@@ -685,11 +685,11 @@ Partial Public Class glbDraw
                         If recCount >= 1 Then
                             'offset text start point by one half the height of the wrapped description
                             Dim midPt As Object = pno7
-                            midPt = PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
+                            midPt = BSD_Acad_Utilities.PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
                             AcadText1 = ThisDrawing.PaperSpace.AddText(QtyUOM, midPt, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign3
                             AcadText1.TextAlignmentPoint = midPt
-                            pno7 = PolarPoint(pno7, D2R(270), RowHT * recCount * SF)
+                            pno7 = BSD_Acad_Utilities.PolarPoint(pno7, D2R(270), RowHT * recCount * SF)
                         Else
                             AcadText1 = ThisDrawing.PaperSpace.AddText(QtyUOM, pno7, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign3
@@ -720,7 +720,7 @@ Partial Public Class glbDraw
                                 AcadText1.SetXData(aryEdgeTypes, aryAdts)
                                 AcadText1.Update()
                                 AcadText1 = Nothing
-                                If i1 < recCount Then pno7 = PolarPoint(pno7, D2R(270), RowHT * SF)
+                                If i1 < recCount Then pno7 = BSD_Acad_Utilities.PolarPoint(pno7, D2R(270), RowHT * SF)
                             Next
                         Else
                             'Insert the text on line 1 of multiline matdesc
@@ -740,11 +740,11 @@ Partial Public Class glbDraw
                         'write number or code
                         If recCount >= 1 Then
                             Dim midPt As Object = pno7
-                            midPt = PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
+                            midPt = BSD_Acad_Utilities.PolarPoint(midPt, D2R(270), RowHT * recCount / 2 * SF)
                             AcadText1 = ThisDrawing.PaperSpace.AddText(ItemStr, midPt, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign3
                             AcadText1.TextAlignmentPoint = midPt
-                            pno7 = PolarPoint(pno7, D2R(270), RowHT * recCount * SF)
+                            pno7 = BSD_Acad_Utilities.PolarPoint(pno7, D2R(270), RowHT * recCount * SF)
                         Else
                             AcadText1 = ThisDrawing.PaperSpace.AddText(ItemStr, pno7, BOMTextStyleHT * SF)
                             AcadText1.Alignment = acalign3
@@ -766,10 +766,10 @@ Partial Public Class glbDraw
                     ' Bottom corners go down recCount extra rows so the cell borders enclose every
                     ' wrapped line. With recCount 2 the cell is three rows tall.
                     If recCount >= 1 Then
-                        botLeft = PolarPoint(botLeft, D2R(270), RowHT * recCount * SF)
-                        botCol1 = PolarPoint(botCol1, D2R(270), RowHT * recCount * SF)
-                        botCol2 = PolarPoint(botCol2, D2R(270), RowHT * recCount * SF)
-                        botRight = PolarPoint(botRight, D2R(270), RowHT * recCount * SF)
+                        botLeft = BSD_Acad_Utilities.PolarPoint(botLeft, D2R(270), RowHT * recCount * SF)
+                        botCol1 = BSD_Acad_Utilities.PolarPoint(botCol1, D2R(270), RowHT * recCount * SF)
+                        botCol2 = BSD_Acad_Utilities.PolarPoint(botCol2, D2R(270), RowHT * recCount * SF)
+                        botRight = BSD_Acad_Utilities.PolarPoint(botRight, D2R(270), RowHT * recCount * SF)
                     End If
                     If NumCols > 0 Then
                         AcadLine1 = ThisDrawing.PaperSpace.AddLine(topLeft, topCol1)
@@ -832,10 +832,10 @@ Partial Public Class glbDraw
                 ' Top corners move down only after the borders are drawn. The common step below
                 ' adds one more row, so the next item starts under the last wrapped line.
                 If recCount >= 1 Then
-                    topLeft = PolarPoint(topLeft, D2R(270), RowHT * recCount * SF)
-                    topCol1 = PolarPoint(topCol1, D2R(270), RowHT * recCount * SF)
-                    topCol2 = PolarPoint(topCol2, D2R(270), RowHT * recCount * SF)
-                    topRight = PolarPoint(topRight, D2R(270), RowHT * recCount * SF)
+                    topLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(270), RowHT * recCount * SF)
+                    topCol1 = BSD_Acad_Utilities.PolarPoint(topCol1, D2R(270), RowHT * recCount * SF)
+                    topCol2 = BSD_Acad_Utilities.PolarPoint(topCol2, D2R(270), RowHT * recCount * SF)
+                    topRight = BSD_Acad_Utilities.PolarPoint(topRight, D2R(270), RowHT * recCount * SF)
                 End If
 
                 rowsHT = rowsHT + RowHT * SF
@@ -845,18 +845,18 @@ Partial Public Class glbDraw
                 ' new column. That column then holds three items (0.125, 0.25, 0.375). Both values
                 ' carry SF, so the count does not depend on scale.
                 If rowsHT < tableHT Then
-                    pno5 = PolarPoint(pno5, D2R(270), RowHT * SF)
-                    pno6 = PolarPoint(pno6, D2R(270), RowHT * SF)
-                    pno7 = PolarPoint(pno7, D2R(270), RowHT * SF)
+                    pno5 = BSD_Acad_Utilities.PolarPoint(pno5, D2R(270), RowHT * SF)
+                    pno6 = BSD_Acad_Utilities.PolarPoint(pno6, D2R(270), RowHT * SF)
+                    pno7 = BSD_Acad_Utilities.PolarPoint(pno7, D2R(270), RowHT * SF)
 
-                    topLeft = PolarPoint(topLeft, D2R(270), RowHT * SF)
-                    topCol1 = PolarPoint(topCol1, D2R(270), RowHT * SF)
-                    topCol2 = PolarPoint(topCol2, D2R(270), RowHT * SF)
-                    topRight = PolarPoint(topRight, D2R(270), RowHT * SF)
-                    botLeft = PolarPoint(topLeft, D2R(270), RowHT * SF)
-                    botCol1 = PolarPoint(botLeft, 0.0, colWidth1 * SF)
-                    botCol2 = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
-                    botRight = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
+                    topLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(270), RowHT * SF)
+                    topCol1 = BSD_Acad_Utilities.PolarPoint(topCol1, D2R(270), RowHT * SF)
+                    topCol2 = BSD_Acad_Utilities.PolarPoint(topCol2, D2R(270), RowHT * SF)
+                    topRight = BSD_Acad_Utilities.PolarPoint(topRight, D2R(270), RowHT * SF)
+                    botLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(270), RowHT * SF)
+                    botCol1 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, colWidth1 * SF)
+                    botCol2 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
+                    botRight = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
                 Else
                     'table height reached, continue in a new column of the table
                     rowsHT = 0
@@ -865,15 +865,15 @@ Partial Public Class glbDraw
                     ' and is scaled only here. Example with XDis 1.0 and widths 0.5, 2.0 and 0.5:
                     ' the first column is at 1.0, the second at (3.0 + 1.0) * SF and the third at
                     ' (3.0 + 4.0) * SF. The title row is not repeated in continuation columns.
-                    topLeft = PolarPoint(tp, 0.0, (colWidth1 + colWidth2 + colWidth3 + colOffset) * SF)
-                    topLeft = PolarPoint(topLeft, D2R(90), ActiveBorder.BdrBOMTableYDis * SF)
-                    topCol1 = PolarPoint(topLeft, 0.0, colWidth1 * SF)
-                    topCol2 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2) * SF)
-                    topRight = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
-                    botLeft = PolarPoint(topLeft, D2R(270), RowHT * SF)
-                    botCol1 = PolarPoint(botLeft, 0.0, colWidth1 * SF)
-                    botCol2 = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
-                    botRight = PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
+                    topLeft = BSD_Acad_Utilities.PolarPoint(tp, 0.0, (colWidth1 + colWidth2 + colWidth3 + colOffset) * SF)
+                    topLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(90), ActiveBorder.BdrBOMTableYDis * SF)
+                    topCol1 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, colWidth1 * SF)
+                    topCol2 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2) * SF)
+                    topRight = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
+                    botLeft = BSD_Acad_Utilities.PolarPoint(topLeft, D2R(270), RowHT * SF)
+                    botCol1 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, colWidth1 * SF)
+                    botCol2 = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2) * SF)
+                    botRight = BSD_Acad_Utilities.PolarPoint(botLeft, 0.0, (colWidth1 + colWidth2 + colWidth3) * SF)
 
                     ' Kept unscaled so the next break can add one table width and multiply by SF
                     ' once.
@@ -882,31 +882,31 @@ Partial Public Class glbDraw
                     ' Anchors are rebuilt from the new top-left with the same alignment rules as
                     ' the first column.
                     If acalign1 = AcAlignment.acAlignmentMiddleCenter Then
-                        pno5 = PolarPoint(topLeft, 0.0, colWidth1 * 0.5 * SF)
+                        pno5 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, colWidth1 * 0.5 * SF)
                     ElseIf acalign1 = AcAlignment.acAlignmentMiddleLeft Then
-                        pno5 = PolarPoint(topLeft, 0.0, BOMTextStyleHT * SF)
+                        pno5 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, BOMTextStyleHT * SF)
                     Else
-                        pno5 = PolarPoint(topLeft, 0.0, (colWidth1 - BOMTextStyleHT) * SF)
+                        pno5 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 - BOMTextStyleHT) * SF)
                     End If
-                    pno5 = PolarPoint(pno5, D2R(270), RowHT * 0.5 * SF)
+                    pno5 = BSD_Acad_Utilities.PolarPoint(pno5, D2R(270), RowHT * 0.5 * SF)
 
                     If acalign2 = AcAlignment.acAlignmentMiddleCenter Then
-                        pno6 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 * 0.5) * SF)
+                        pno6 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 * 0.5) * SF)
                     ElseIf acalign2 = AcAlignment.acAlignmentMiddleLeft Then
-                        pno6 = PolarPoint(topLeft, 0.0, (colWidth1 + BOMTextStyleHT) * SF)
+                        pno6 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + BOMTextStyleHT) * SF)
                     Else
-                        pno6 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 - BOMTextStyleHT) * SF)
+                        pno6 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 - BOMTextStyleHT) * SF)
                     End If
-                    pno6 = PolarPoint(pno6, D2R(270), RowHT * 0.5 * SF)
+                    pno6 = BSD_Acad_Utilities.PolarPoint(pno6, D2R(270), RowHT * 0.5 * SF)
 
                     If acalign3 = AcAlignment.acAlignmentMiddleCenter Then
-                        pno7 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 * 0.5) * SF)
+                        pno7 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 * 0.5) * SF)
                     ElseIf acalign3 = AcAlignment.acAlignmentMiddleLeft Then
-                        pno7 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + BOMTextStyleHT) * SF)
+                        pno7 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + BOMTextStyleHT) * SF)
                     Else
-                        pno7 = PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 - BOMTextStyleHT) * SF)
+                        pno7 = BSD_Acad_Utilities.PolarPoint(topLeft, 0.0, (colWidth1 + colWidth2 + colWidth3 - BOMTextStyleHT) * SF)
                     End If
-                    pno7 = PolarPoint(pno7, D2R(270), RowHT * 0.5 * SF)
+                    pno7 = BSD_Acad_Utilities.PolarPoint(pno7, D2R(270), RowHT * 0.5 * SF)
                 End If
 
             Next

@@ -16,7 +16,7 @@ Partial Public Class glbDraw
             US.ChangeDefaults(TORRAVIO_DataTypes.ProjectUnitType.Metric)
         End If
 
-        Dim id As ObjectId = CreateTextStyle(txtFormat, SF, True)
+        Dim id As ObjectId = BSD_Acad_Utilities.CreateTextStyle(txtFormat, SF, True)
         CreateLayer("ANNOTATIONS", txtFormat.Color, "Continuous")
         'Start a transaction with the TransactionManager
         Dim doc As Document = Acaapp.DocumentManager.MdiActiveDocument
@@ -35,11 +35,11 @@ Partial Public Class glbDraw
                     ' Projecting from the viewport needs model space active inside the viewport,
                     ' and the Finally block switches back to paper space.
                     doc.Editor.SwitchToModelSpace()
-                    ptvport = TranslatePointToPaperSpace(ptInsertion, Nothing)
+                    ptvport = BSD_Acad_Utilities.TranslatePointToPaperSpace(ptInsertion, Nothing)
                     ' The distance passed is the x gap between the projected insertion point and
                     ' the text point, so the text point is moved relative to the projected point
                     ' rather than the original one.
-                    ptText = PolarPoint(ptText, 0, ptvport(0) - ptText(0))
+                    ptText = BSD_Acad_Utilities.PolarPoint(ptText, 0, ptvport(0) - ptText(0))
                 End If
 
                 'Create a multi-leader object
@@ -160,7 +160,7 @@ Partial Public Class glbDraw
 
             'add the alignment layer and draw a 3D Polyline
 
-            plinepts = torravio_util.ConvertAll3D(alignPTs)
+            plinepts = bsd_util.ConvertAll3D(alignPTs)
             apline = ThisDrawing.ModelSpace.Add3DPoly(plinepts)
 
             apline.SetXData(alignxdata, alignxvalue)
@@ -228,7 +228,7 @@ Partial Public Class glbDraw
 
             'add the alignment layer and draw a lightweight Polyline
 
-            plinepts = torravio_util.ConvertAll(alignPTs)
+            plinepts = bsd_util.ConvertAll(alignPTs)
             apline = ThisDrawing.ModelSpace.AddLightWeightPolyline(plinepts)
 
             ' The vertex index is the second dimension of alignPTs, and alignBulg needs at least

@@ -245,7 +245,7 @@ Err_1:
         Return lwPline.EntityName
     End Function
     Public Function DrawAlign3DReverse(ByVal Zoomto As Boolean) As String
-        Dim l3dplinen As Acad3DPolyline, i As Integer, j As Integer, alignlayer As String, width As Double
+        Dim l3dplinen As Object, i As Integer, j As Integer, alignlayer As String, width As Double
         Dim BoundingBoxPt1 As Object, BoundingBoxPt2 As Object
         Dim xdataType(2) As Short, xdata(2)
         xdataType(0) = 1001

@@ -340,112 +340,112 @@ Partial Public Class glbDraw
             locs(2) = 0
 
             'Title Points
-            Pta = PolarPoint(locs, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF)
+            Pta = BSD_Acad_Utilities.PolarPoint(locs, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF)
             ' Ptb is the top-left corner of the table. It is offset right by BdrOWNTableXDis and
             ' up by BdrOWNTableYDis from (X, Y), both scaled by SF. PolarPoint angle 0 is +X, 90
             ' degrees is up and 270 degrees is down.
-            Ptb = PolarPoint(locs, 0, (ActiveBorder.BdrOWNTableXDis) * SF)
-            Ptb = PolarPoint(Ptb, D2R(90), ActiveBorder.BdrOWNTableYDis * SF)
+            Ptb = BSD_Acad_Utilities.PolarPoint(locs, 0, (ActiveBorder.BdrOWNTableXDis) * SF)
+            Ptb = BSD_Acad_Utilities.PolarPoint(Ptb, D2R(90), ActiveBorder.BdrOWNTableYDis * SF)
             ' Points along the top edge where the column dividers start. Their running sums of
             ' widths match the boundaries given above.
-            RowPt1 = PolarPoint(Ptb, 0, ht1 * SF)
-            RowPt2 = PolarPoint(Ptb, 0, (ht1 + ht2) * SF)
-            UPRowPT1 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3) * SF)
-            UPRowPt2 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4) * SF)
-            UpRowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
+            RowPt1 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, ht1 * SF)
+            RowPt2 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2) * SF)
+            UPRowPT1 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3) * SF)
+            UPRowPt2 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4) * SF)
+            UpRowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
 
             'bottom points of the row
-            RowphtPT1 = PolarPoint(Ptb, D2R(270), rt * SF)
-            DRowPt1 = PolarPoint(RowphtPT1, 0, ht1 * SF)
-            DRowpt2 = PolarPoint(RowphtPT1, 0, (ht1 + ht2) * SF)
-            DRowPt3 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3) * SF)
-            DRowPt4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4) * SF)
-            DRowPt5 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
+            RowphtPT1 = BSD_Acad_Utilities.PolarPoint(Ptb, D2R(270), rt * SF)
+            DRowPt1 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, ht1 * SF)
+            DRowpt2 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2) * SF)
+            DRowPt3 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3) * SF)
+            DRowPt4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4) * SF)
+            DRowPt5 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
 
             'adjust for alignment
             If Just1 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter Then
                 'middle just
-                R1Pt1 = PolarPoint(Ptb, 0, ht1 * 0.5 * SF)
+                R1Pt1 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, ht1 * 0.5 * SF)
             ElseIf Just1 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleLeft Then
                 'left just
-                R1Pt1 = PolarPoint(Ptb, 0, ht * SF)
+                R1Pt1 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, ht * SF)
             Else
                 'right just
-                R1Pt1 = PolarPoint(Ptb, 0, (ht1 - ht) * SF)
+                R1Pt1 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 - ht) * SF)
             End If
             ' Moves the text point down half a row so it sits on the row's vertical middle.
             ' Example: rt = 0.125 and SF = 1 puts it 0.0625 below the top line.
-            R1Pt1 = PolarPoint(R1Pt1, D2R(270), rt * 0.5 * SF)
+            R1Pt1 = BSD_Acad_Utilities.PolarPoint(R1Pt1, D2R(270), rt * 0.5 * SF)
 
             'COLUMN 2
             If Just2 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter Then
                 'middle just
-                R1Pt4 = PolarPoint(Ptb, 0, (ht1 + ht2 * 0.5) * SF)
+                R1Pt4 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 * 0.5) * SF)
             ElseIf Just2 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleLeft Then
                 'left just
-                R1Pt4 = PolarPoint(Ptb, 0, (ht1 + ht) * SF)
+                R1Pt4 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht) * SF)
             Else
                 'right just
-                R1Pt4 = PolarPoint(Ptb, 0, (ht1 + ht2 - ht) * SF)
+                R1Pt4 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 - ht) * SF)
             End If
-            R1Pt4 = PolarPoint(R1Pt4, D2R(270), rt * 0.5 * SF)
+            R1Pt4 = BSD_Acad_Utilities.PolarPoint(R1Pt4, D2R(270), rt * 0.5 * SF)
 
             'COLUMN 3
             If Just3 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter Then
                 'middle just
-                R1PT5 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 * 0.5) * SF)
+                R1PT5 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 * 0.5) * SF)
             ElseIf Just3 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleLeft Then
                 'left just
-                R1PT5 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht) * SF)
+                R1PT5 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht) * SF)
             Else
                 'right just
-                R1PT5 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 - ht) * SF)
+                R1PT5 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 - ht) * SF)
             End If
-            R1PT5 = PolarPoint(R1PT5, D2R(270), rt * 0.5 * SF)
+            R1PT5 = BSD_Acad_Utilities.PolarPoint(R1PT5, D2R(270), rt * 0.5 * SF)
 
             'COLUMN 4
             If Just4 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter Then
                 'middle just
-                R1PT6 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 * 0.5) * SF)
+                R1PT6 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 * 0.5) * SF)
             ElseIf Just4 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleLeft Then
                 'left just
-                R1PT6 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht) * SF)
+                R1PT6 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht) * SF)
             Else
                 'right just
-                R1PT6 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 - ht) * SF)
+                R1PT6 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 - ht) * SF)
             End If
-            R1PT6 = PolarPoint(R1PT6, D2R(270), rt * 0.5 * SF)
+            R1PT6 = BSD_Acad_Utilities.PolarPoint(R1PT6, D2R(270), rt * 0.5 * SF)
 
             'COLUMN 5
             If Just5 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter Then
                 'middle just
-                UpRowPt6 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 * 0.5) * SF)
+                UpRowPt6 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 * 0.5) * SF)
             ElseIf Just5 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleLeft Then
                 'left just
-                UpRowPt6 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht) * SF)
+                UpRowPt6 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht) * SF)
             Else
                 'right just
-                UpRowPt6 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 - ht) * SF)
+                UpRowPt6 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 - ht) * SF)
             End If
-            UpRowPt6 = PolarPoint(UpRowPt6, D2R(270), rt * 0.5 * SF)
+            UpRowPt6 = BSD_Acad_Utilities.PolarPoint(UpRowPt6, D2R(270), rt * 0.5 * SF)
 
             'COLUMN 6
             If Just6 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter Then
                 'middle just
-                UpRowPt7 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6 * 0.5) * SF)
+                UpRowPt7 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6 * 0.5) * SF)
             ElseIf Just6 = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleLeft Then
                 'left just
-                UpRowPt7 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht) * SF)
+                UpRowPt7 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht) * SF)
             Else
                 'right just
-                UpRowPt7 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6 - ht) * SF)
+                UpRowPt7 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6 - ht) * SF)
             End If
-            UpRowPt7 = PolarPoint(UpRowPt7, D2R(270), rt * 0.5 * SF)
+            UpRowPt7 = BSD_Acad_Utilities.PolarPoint(UpRowPt7, D2R(270), rt * 0.5 * SF)
             'end alignment
 
             'right end points of the row for two columns
-            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2) * SF)
-            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2) * SF)
+            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2) * SF)
+            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2) * SF)
 
             'draw titles only if traced
             If tressing = True Then
@@ -480,8 +480,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 3
                             'column 1,2 and 3
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -508,8 +508,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 4
                             'column 4
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -540,8 +540,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 5
                             'column 5
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -576,8 +576,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 6
                             'column 6
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -696,28 +696,28 @@ Partial Public Class glbDraw
                 End If
 
                 'ADD GAP BETWEEN ROWS
-                R1Pt1 = PolarPoint(R1Pt1, D2R(270), rt * SF)
-                R1Pt4 = PolarPoint(R1Pt4, D2R(270), rt * SF)
-                R1PT5 = PolarPoint(R1PT5, D2R(270), rt * SF)
-                R1PT6 = PolarPoint(R1PT6, D2R(270), rt * SF)
-                UpRowPt6 = PolarPoint(UpRowPt6, D2R(270), rt * SF)
-                UpRowPt7 = PolarPoint(UpRowPt7, D2R(270), rt * SF)
-                Ptb = PolarPoint(Ptb, D2R(270), rt * SF)
-                RowPt1 = PolarPoint(RowPt1, D2R(270), rt * SF)
-                RowPt2 = PolarPoint(RowPt2, D2R(270), rt * SF)
-                UPRowPT1 = PolarPoint(UPRowPT1, D2R(270), rt * SF)
-                UPRowPt2 = PolarPoint(UPRowPt2, D2R(270), rt * SF)
-                UpRowPt3 = PolarPoint(UpRowPt3, D2R(270), rt * SF)
-                RowPt3 = PolarPoint(RowPt3, D2R(270), rt * SF)
+                R1Pt1 = BSD_Acad_Utilities.PolarPoint(R1Pt1, D2R(270), rt * SF)
+                R1Pt4 = BSD_Acad_Utilities.PolarPoint(R1Pt4, D2R(270), rt * SF)
+                R1PT5 = BSD_Acad_Utilities.PolarPoint(R1PT5, D2R(270), rt * SF)
+                R1PT6 = BSD_Acad_Utilities.PolarPoint(R1PT6, D2R(270), rt * SF)
+                UpRowPt6 = BSD_Acad_Utilities.PolarPoint(UpRowPt6, D2R(270), rt * SF)
+                UpRowPt7 = BSD_Acad_Utilities.PolarPoint(UpRowPt7, D2R(270), rt * SF)
+                Ptb = BSD_Acad_Utilities.PolarPoint(Ptb, D2R(270), rt * SF)
+                RowPt1 = BSD_Acad_Utilities.PolarPoint(RowPt1, D2R(270), rt * SF)
+                RowPt2 = BSD_Acad_Utilities.PolarPoint(RowPt2, D2R(270), rt * SF)
+                UPRowPT1 = BSD_Acad_Utilities.PolarPoint(UPRowPT1, D2R(270), rt * SF)
+                UPRowPt2 = BSD_Acad_Utilities.PolarPoint(UPRowPt2, D2R(270), rt * SF)
+                UpRowPt3 = BSD_Acad_Utilities.PolarPoint(UpRowPt3, D2R(270), rt * SF)
+                RowPt3 = BSD_Acad_Utilities.PolarPoint(RowPt3, D2R(270), rt * SF)
                 ' Rebuilt from the moved Ptb rather than shifted on its own, so it stays exactly
                 ' one row below the top-left corner.
-                RowphtPT1 = PolarPoint(Ptb, D2R(270), rt * SF)
-                DRowPt1 = PolarPoint(DRowPt1, D2R(270), rt * SF)
-                DRowpt2 = PolarPoint(DRowpt2, D2R(270), rt * SF)
-                DRowPt3 = PolarPoint(DRowPt3, D2R(270), rt * SF)
-                DRowPt4 = PolarPoint(DRowPt4, D2R(270), rt * SF)
-                DRowPt5 = PolarPoint(DRowPt5, D2R(270), rt * SF)
-                RowphtPT4 = PolarPoint(RowphtPT4, D2R(270), rt * SF)
+                RowphtPT1 = BSD_Acad_Utilities.PolarPoint(Ptb, D2R(270), rt * SF)
+                DRowPt1 = BSD_Acad_Utilities.PolarPoint(DRowPt1, D2R(270), rt * SF)
+                DRowpt2 = BSD_Acad_Utilities.PolarPoint(DRowpt2, D2R(270), rt * SF)
+                DRowPt3 = BSD_Acad_Utilities.PolarPoint(DRowPt3, D2R(270), rt * SF)
+                DRowPt4 = BSD_Acad_Utilities.PolarPoint(DRowPt4, D2R(270), rt * SF)
+                DRowPt5 = BSD_Acad_Utilities.PolarPoint(DRowPt5, D2R(270), rt * SF)
+                RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT4, D2R(270), rt * SF)
 
             End If
             'end of drawing if tressing is true
@@ -990,8 +990,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 3
                             'column 1,2 and 3
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -1018,8 +1018,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 4
                             'column 4
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -1050,8 +1050,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 5
                             'column 5
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -1086,8 +1086,8 @@ Partial Public Class glbDraw
                             TbLine = Nothing
                         Case 6
                             'column 6
-                            RowPt3 = PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
-                            RowphtPT4 = PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
+                            RowPt3 = BSD_Acad_Utilities.PolarPoint(Ptb, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
+                            RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT1, 0, (ht1 + ht2 + ht3 + ht4 + ht5 + ht6) * SF)
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowPt3)    'Top Hz line
                             TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
@@ -1128,26 +1128,26 @@ Partial Public Class glbDraw
 
                 End If
                 'ADD GAP BETWEEN ROWS
-                R1Pt1 = PolarPoint(R1Pt1, D2R(270), rt * SF)
-                R1Pt4 = PolarPoint(R1Pt4, D2R(270), rt * SF)
-                R1PT5 = PolarPoint(R1PT5, D2R(270), rt * SF)
-                R1PT6 = PolarPoint(R1PT6, D2R(270), rt * SF)
-                UpRowPt6 = PolarPoint(UpRowPt6, D2R(270), rt * SF)
-                UpRowPt7 = PolarPoint(UpRowPt7, D2R(270), rt * SF)
-                Ptb = PolarPoint(Ptb, D2R(270), rt * SF)
-                RowPt1 = PolarPoint(RowPt1, D2R(270), rt * SF)
-                RowPt2 = PolarPoint(RowPt2, D2R(270), rt * SF)
-                UPRowPT1 = PolarPoint(UPRowPT1, D2R(270), rt * SF)
-                UPRowPt2 = PolarPoint(UPRowPt2, D2R(270), rt * SF)
-                UpRowPt3 = PolarPoint(UpRowPt3, D2R(270), rt * SF)
-                RowPt3 = PolarPoint(RowPt3, D2R(270), rt * SF)
-                RowphtPT1 = PolarPoint(Ptb, D2R(270), rt * SF)
-                DRowPt1 = PolarPoint(DRowPt1, D2R(270), rt * SF)
-                DRowpt2 = PolarPoint(DRowpt2, D2R(270), rt * SF)
-                DRowPt3 = PolarPoint(DRowPt3, D2R(270), rt * SF)
-                DRowPt4 = PolarPoint(DRowPt4, D2R(270), rt * SF)
-                DRowPt5 = PolarPoint(DRowPt5, D2R(270), rt * SF)
-                RowphtPT4 = PolarPoint(RowphtPT4, D2R(270), rt * SF)
+                R1Pt1 = BSD_Acad_Utilities.PolarPoint(R1Pt1, D2R(270), rt * SF)
+                R1Pt4 = BSD_Acad_Utilities.PolarPoint(R1Pt4, D2R(270), rt * SF)
+                R1PT5 = BSD_Acad_Utilities.PolarPoint(R1PT5, D2R(270), rt * SF)
+                R1PT6 = BSD_Acad_Utilities.PolarPoint(R1PT6, D2R(270), rt * SF)
+                UpRowPt6 = BSD_Acad_Utilities.PolarPoint(UpRowPt6, D2R(270), rt * SF)
+                UpRowPt7 = BSD_Acad_Utilities.PolarPoint(UpRowPt7, D2R(270), rt * SF)
+                Ptb = BSD_Acad_Utilities.PolarPoint(Ptb, D2R(270), rt * SF)
+                RowPt1 = BSD_Acad_Utilities.PolarPoint(RowPt1, D2R(270), rt * SF)
+                RowPt2 = BSD_Acad_Utilities.PolarPoint(RowPt2, D2R(270), rt * SF)
+                UPRowPT1 = BSD_Acad_Utilities.PolarPoint(UPRowPT1, D2R(270), rt * SF)
+                UPRowPt2 = BSD_Acad_Utilities.PolarPoint(UPRowPt2, D2R(270), rt * SF)
+                UpRowPt3 = BSD_Acad_Utilities.PolarPoint(UpRowPt3, D2R(270), rt * SF)
+                RowPt3 = BSD_Acad_Utilities.PolarPoint(RowPt3, D2R(270), rt * SF)
+                RowphtPT1 = BSD_Acad_Utilities.PolarPoint(Ptb, D2R(270), rt * SF)
+                DRowPt1 = BSD_Acad_Utilities.PolarPoint(DRowPt1, D2R(270), rt * SF)
+                DRowpt2 = BSD_Acad_Utilities.PolarPoint(DRowpt2, D2R(270), rt * SF)
+                DRowPt3 = BSD_Acad_Utilities.PolarPoint(DRowPt3, D2R(270), rt * SF)
+                DRowPt4 = BSD_Acad_Utilities.PolarPoint(DRowPt4, D2R(270), rt * SF)
+                DRowPt5 = BSD_Acad_Utilities.PolarPoint(DRowPt5, D2R(270), rt * SF)
+                RowphtPT4 = BSD_Acad_Utilities.PolarPoint(RowphtPT4, D2R(270), rt * SF)
 
             Next
         End If

@@ -179,13 +179,13 @@ ErrorExit:
             VpacPv = ThisDrawing.ActivePViewport
             pt2 = acUtility.TranslateCoordinates(pt,
                                                  Autodesk.AutoCAD.Interop.Common.AcCoordinateSystem.acWorld,
-                                                 Autodesk.AutoCAD.Interop.Common.AcCoordinateSystem.acDisplay,
+                                                 Autodesk.AutoCAD.Interop.Common.AcCoordinateSystem.acDisplayDCS,
                                                  0)
 
             ' Paper space DCS is reached through display coordinates, so the result depends on the
             ' active viewport.
             pt2 = acUtility.TranslateCoordinates(pt2,
-                                                 Autodesk.AutoCAD.Interop.Common.AcCoordinateSystem.acDisplay,
+                                                 Autodesk.AutoCAD.Interop.Common.AcCoordinateSystem.acDisplayDCS,
                                                  Autodesk.AutoCAD.Interop.Common.AcCoordinateSystem.acPaperSpaceDCS,
                                                  0)
 

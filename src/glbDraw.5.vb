@@ -147,19 +147,19 @@ Partial Public Class glbDraw
             ' The first and last sheets are shifted by half of GroupBeg or GroupEnd.
             If bFlowLR = False Then
                 ang = BSD_Cmath.D2R(180)
-                psrho = PolarPoint(psrho, 0, (dist * 0.5))
+                psrho = BSD_Acad_Utilities.PolarPoint(psrho, 0, (dist * 0.5))
                 If i = 0 Then
-                    psrho = PolarPoint(psrho, (ang), Skyline_Globals.GroupBeg * 0.5)
+                    psrho = BSD_Acad_Utilities.PolarPoint(psrho, (ang), Skyline_Globals.GroupBeg * 0.5)
                 ElseIf i = UBound(Skyline_Globals.shtStas, 2) Then
-                    psrho = PolarPoint(psrho, 0, Skyline_Globals.GroupEnd * 0.5)
+                    psrho = BSD_Acad_Utilities.PolarPoint(psrho, 0, Skyline_Globals.GroupEnd * 0.5)
                 End If
             Else
                 ang = 0
-                psrho = PolarPoint(psrho, BSD_Cmath.D2R(180), (dist * 0.5))
+                psrho = BSD_Acad_Utilities.PolarPoint(psrho, BSD_Cmath.D2R(180), (dist * 0.5))
                 If i = 0 Then
-                    psrho = PolarPoint(psrho, 0, Skyline_Globals.GroupBeg * 0.5)
+                    psrho = BSD_Acad_Utilities.PolarPoint(psrho, 0, Skyline_Globals.GroupBeg * 0.5)
                 ElseIf i = UBound(Skyline_Globals.shtStas, 2) Then
-                    psrho = PolarPoint(psrho, BSD_Cmath.D2R(180), Skyline_Globals.GroupEnd * 0.5)
+                    psrho = BSD_Acad_Utilities.PolarPoint(psrho, BSD_Cmath.D2R(180), Skyline_Globals.GroupEnd * 0.5)
                 End If
             End If
             ' This is the height of one row. Example: a band height of 1.2 with 3 rows gives 0.4.
@@ -168,10 +168,10 @@ Partial Public Class glbDraw
 
             ' The cursor starts at mid-height of the top row. Example: 1.2 + 0.3 − 0.4/2 = 1.3,
             ' times SF.
-            curpt = PolarPoint(psrho, BSD_Cmath.D2R(90), ((Skyline_Globals.ActiveBorder.BdrPropH + Skyline_Globals.ActiveBorder.BdrPropYD - tlength * 0.5)) * SF)
+            curpt = BSD_Acad_Utilities.PolarPoint(psrho, BSD_Cmath.D2R(90), ((Skyline_Globals.ActiveBorder.BdrPropH + Skyline_Globals.ActiveBorder.BdrPropYD - tlength * 0.5)) * SF)
             ' pl1 follows the same stations as curpt but at band base level, to place the station
             ' labels.
-            pl1 = PolarPoint(psrho, 0, 0)
+            pl1 = BSD_Acad_Utilities.PolarPoint(psrho, 0, 0)
             Dim cskip As String = ""
             ' Row settings keys are 1-based (Line1, Circle1, ...) while j is 0-based.
             For j As Integer = 0 To NoLines - 1
@@ -186,16 +186,16 @@ Partial Public Class glbDraw
                 ' moved past the gap before the first divider is drawn.
                 If Skyline_Globals.PropStasLst(0, 0) > CDbl(shtrow("Beg_sta")) Then
                     If Skyline_Globals.bViewportScale = False Then
-                        curpt = PolarPoint(curpt, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))) / Skyline_Globals.GroupScale)
-                        pl1 = PolarPoint(pl1, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))) / Skyline_Globals.GroupScale)
+                        curpt = BSD_Acad_Utilities.PolarPoint(curpt, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))) / Skyline_Globals.GroupScale)
+                        pl1 = BSD_Acad_Utilities.PolarPoint(pl1, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))) / Skyline_Globals.GroupScale)
                     Else
-                        curpt = PolarPoint(curpt, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))))
-                        pl1 = PolarPoint(pl1, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))))
+                        curpt = BSD_Acad_Utilities.PolarPoint(curpt, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))))
+                        pl1 = BSD_Acad_Utilities.PolarPoint(pl1, ang, (Skyline_Globals.PropStasLst(0, 0) - CDbl(shtrow("Beg_sta"))))
                     End If
                 End If
                 'offset for length of band - right side 
-                textptsta = PolarPoint(curpt, BSD_Cmath.D2R(90), (tlength * 0.5) * SF)
-                textptrho = PolarPoint(curpt, BSD_Cmath.D2R(270), (tlength * 0.5 * SF))
+                textptsta = BSD_Acad_Utilities.PolarPoint(curpt, BSD_Cmath.D2R(90), (tlength * 0.5) * SF)
+                textptrho = BSD_Acad_Utilities.PolarPoint(curpt, BSD_Cmath.D2R(270), (tlength * 0.5 * SF))
                 'Offset for length of band - right side
                 oLine = BSD_Acad_Utilities.DrawLine(textptrho, textptsta, ownTextStyleObj.Layer, rb, False)
                 oLine = Nothing
@@ -204,11 +204,11 @@ Partial Public Class glbDraw
                     'top band - draw stationing, offset in Y for length of band and text height
                     If bShowSta Then
                         'Offset for band length, then offset for desired gap between text and top of band, then offset for 
-                        stasegstart = PolarPoint(pl1, BSD_Cmath.D2R(90), Skyline_Globals.ActiveBorder.BdrPropYD * SF)
+                        stasegstart = BSD_Acad_Utilities.PolarPoint(pl1, BSD_Cmath.D2R(90), Skyline_Globals.ActiveBorder.BdrPropYD * SF)
                         ' The label is moved diagonally by a quarter text height, then raised by
                         ' the VerticalGap setting and shifted left by the style offset. Labels are
                         ' rotated 90 degrees.
-                        stasegstart = PolarPoint(stasegstart, BSD_Cmath.D2R(135), CDbl(ownTextStyleObj.Height) * 0.25 * SF)
+                        stasegstart = BSD_Acad_Utilities.PolarPoint(stasegstart, BSD_Cmath.D2R(135), CDbl(ownTextStyleObj.Height) * 0.25 * SF)
                         stasegstart = BSD_Acad_Utilities.ShiftYAtPoint(stasegstart, txtheight * SF)
                         stasegstart = BSD_Acad_Utilities.ShiftXAtPoint(stasegstart, -(CDbl(ownTextStyleObj.Offset) * SF))
                         x1 = shtrow("beg_sta")
@@ -268,8 +268,8 @@ Partial Public Class glbDraw
                     Else
                         halfseg = (Skyline_Globals.PropStasLst(2, k) * 0.5) / CDbl(shtrow("Scale"))
                     End If
-                    curpt = PolarPoint(curpt, ang, halfseg)
-                    pl1 = PolarPoint(pl1, ang, halfseg)
+                    curpt = BSD_Acad_Utilities.PolarPoint(curpt, ang, halfseg)
+                    pl1 = BSD_Acad_Utilities.PolarPoint(pl1, ang, halfseg)
 
                     ' Parcels with an empty description get no text, but the divider and station
                     ' label are still drawn.
@@ -466,11 +466,11 @@ Partial Public Class glbDraw
                     End If
                     ' The second half-move puts the cursors on the parcel's end boundary for its
                     ' divider and label.
-                    curpt = PolarPoint(curpt, ang, halfseg)
-                    pl1 = PolarPoint(pl1, ang, halfseg)
+                    curpt = BSD_Acad_Utilities.PolarPoint(curpt, ang, halfseg)
+                    pl1 = BSD_Acad_Utilities.PolarPoint(pl1, ang, halfseg)
                     'offset for length of band - right side
-                    textptsta = PolarPoint(curpt, BSD_Cmath.D2R(90), (tlength * 0.5) * SF)
-                    textptrho = PolarPoint(curpt, BSD_Cmath.D2R(270), (tlength * 0.5 * SF))
+                    textptsta = BSD_Acad_Utilities.PolarPoint(curpt, BSD_Cmath.D2R(90), (tlength * 0.5) * SF)
+                    textptrho = BSD_Acad_Utilities.PolarPoint(curpt, BSD_Cmath.D2R(270), (tlength * 0.5 * SF))
                     'Offset for length of band - right side
                     oLine = BSD_Acad_Utilities.DrawLine(textptrho, textptsta, ownTextStyleObj.Layer, rb, False)
                     oLine = Nothing
@@ -478,8 +478,8 @@ Partial Public Class glbDraw
                         'top band - draw stationing, offset in Y for length of band and text height
                         If bShowSta Then
                             'Offset for band length, then offset for desired gap between text and top of band, then offset for 
-                            stasegstart = PolarPoint(pl1, BSD_Cmath.D2R(90), Skyline_Globals.ActiveBorder.BdrPropYD * SF)
-                            stasegstart = PolarPoint(stasegstart, BSD_Cmath.D2R(135), CDbl(ownTextStyleObj.Height) * 0.25 * SF)
+                            stasegstart = BSD_Acad_Utilities.PolarPoint(pl1, BSD_Cmath.D2R(90), Skyline_Globals.ActiveBorder.BdrPropYD * SF)
+                            stasegstart = BSD_Acad_Utilities.PolarPoint(stasegstart, BSD_Cmath.D2R(135), CDbl(ownTextStyleObj.Height) * 0.25 * SF)
                             Dim ownsta As String
                             ' Row 1 holds the parcel end. The Stations setting chooses between raw
                             ' stations and equation stations.
@@ -515,8 +515,8 @@ Partial Public Class glbDraw
                 Next k
                 ' Both cursors reset to the next row's mid-height. Example for j = 0: 1.2 + 0.3 −
                 ' 1.5 × 0.4 = 0.9. The first-parcel gap is applied again on the next row.
-                curpt = PolarPoint(psrho, BSD_Cmath.D2R(90), ((Skyline_Globals.ActiveBorder.BdrPropH + Skyline_Globals.ActiveBorder.BdrPropYD - (1.5 + j) * tlength) * SF))
-                pl1 = PolarPoint(psrho, 0, 0)
+                curpt = BSD_Acad_Utilities.PolarPoint(psrho, BSD_Cmath.D2R(90), ((Skyline_Globals.ActiveBorder.BdrPropH + Skyline_Globals.ActiveBorder.BdrPropYD - (1.5 + j) * tlength) * SF))
+                pl1 = BSD_Acad_Utilities.PolarPoint(psrho, 0, 0)
 
             Next j
         Catch ex As System.Exception

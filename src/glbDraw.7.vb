@@ -325,105 +325,105 @@ Partial Public Class glbDraw
                         ' Without viewport scaling, padBeg, padEnd and GroupEnd are in model units
                         ' and are divided by the sheet's Scale column to convert them to sheet
                         ' units.
-                        P2 = PolarPoint(P2, D2R(180), (dist * 0.5) - padBeg)
+                        P2 = BSD_Acad_Utilities.PolarPoint(P2, D2R(180), (dist * 0.5) - padBeg)
                     Else
-                        P2 = PolarPoint(P2, D2R(180), (dist * 0.5) - padBeg / CDbl(shtrow("Scale")))
+                        P2 = BSD_Acad_Utilities.PolarPoint(P2, D2R(180), (dist * 0.5) - padBeg / CDbl(shtrow("Scale")))
                     End If
                     ' P3 and P6 are the bottom and top of the start line. P4 is the start label
                     ' point at half the drawing height, set left of the line by half the line
                     ' width plus the text offset.
-                    P3 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD) * SF)
-                    P4 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi * 0.5) * SF)
-                    P4 = PolarPoint(P4, D2R(180), ((linewidth / 2) + textOffset) * SF)
+                    P3 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD) * SF)
+                    P4 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi * 0.5) * SF)
+                    P4 = BSD_Acad_Utilities.PolarPoint(P4, D2R(180), ((linewidth / 2) + textOffset) * SF)
 
                     If CBMP = True Then
-                        P6 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi - MLOffset) * SF)  'get the insertion point for the
+                        P6 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi - MLOffset) * SF)  'get the insertion point for the
                     Else
-                        P6 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi) * SF)          'get the insertion point for the
+                        P6 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi) * SF)          'get the insertion point for the
                     End If
                     If bViewportScale = True Then
                         ' P5 and P8 mirror P3 and P6 across the span, dist to the right less the
                         ' padding, and form the end line.
-                        P5 = PolarPoint(P3, 0, dist - padBeg)
+                        P5 = BSD_Acad_Utilities.PolarPoint(P3, 0, dist - padBeg)
                     Else
-                        P5 = PolarPoint(P3, 0, dist - padBeg / CDbl(shtrow("Scale")))
+                        P5 = BSD_Acad_Utilities.PolarPoint(P3, 0, dist - padBeg / CDbl(shtrow("Scale")))
                     End If
                     If Direction = True Then
                         If bViewportScale = True Then
-                            P7 = PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg - padBeg) + (MLTextHight * SF * 2)) + textOffset * SF)  'plus mlTextHeight*sf*2 gets pass the milepost dash
+                            P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg - padBeg) + (MLTextHight * SF * 2)) + textOffset * SF)  'plus mlTextHeight*sf*2 gets pass the milepost dash
                         Else
-                            P7 = PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg / CDbl(shtrow("Scale")) - padBeg / CDbl(shtrow("Scale"))) + (MLTextHight * SF * 2)) + textOffset * SF)  'get the insertion point for the
+                            P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg / CDbl(shtrow("Scale")) - padBeg / CDbl(shtrow("Scale"))) + (MLTextHight * SF * 2)) + textOffset * SF)  'get the insertion point for the
                         End If
                     Else
                         If bViewportScale = True Then
-                            P7 = PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg - padBeg) + (MLTextHight * SF * 2)) + textOffset * SF)  'get the insertion point for the
+                            P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg - padBeg) + (MLTextHight * SF * 2)) + textOffset * SF)  'get the insertion point for the
                         Else
-                            P7 = PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg / CDbl(shtrow("Scale")) - padBeg / CDbl(shtrow("Scale"))) + (MLTextHight * SF * 2)) + textOffset * SF)  'get the insertion point for the
+                            P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (SF * (MLTextHight * textOffset)) + ((dist - GroupBeg / CDbl(shtrow("Scale")) - padBeg / CDbl(shtrow("Scale"))) + (MLTextHight * SF * 2)) + textOffset * SF)  'get the insertion point for the
                         End If
                     End If
                     If bViewportScale = True Then
-                        P8 = PolarPoint(P6, 0, dist - padBeg)
+                        P8 = BSD_Acad_Utilities.PolarPoint(P6, 0, dist - padBeg)
                     Else
-                        P8 = PolarPoint(P6, 0, dist - padBeg / CDbl(shtrow("Scale")))
+                        P8 = BSD_Acad_Utilities.PolarPoint(P6, 0, dist - padBeg / CDbl(shtrow("Scale")))
                     End If
                 Else
                     ' The last sheet is the one whose index equals the upper bound of the second
                     ' dimension of shtStas.
                     If i = UBound(shtStas, 2) Then
                         If bViewportScale = True Then
-                            P2 = PolarPoint(P1, 0, ((DrawToLow * 0.5 + ActiveBorder.BdrDrwXD) * SF) + GroupEnd)
+                            P2 = BSD_Acad_Utilities.PolarPoint(P1, 0, ((DrawToLow * 0.5 + ActiveBorder.BdrDrwXD) * SF) + GroupEnd)
                         Else
-                            P2 = PolarPoint(P1, 0, ((DrawToLow * 0.5 + ActiveBorder.BdrDrwXD) * SF) + GroupEnd / CDbl(shtrow("Scale")))
+                            P2 = BSD_Acad_Utilities.PolarPoint(P1, 0, ((DrawToLow * 0.5 + ActiveBorder.BdrDrwXD) * SF) + GroupEnd / CDbl(shtrow("Scale")))
                         End If
-                        P2 = PolarPoint(P2, D2R(180), (dist * 0.5))
-                        P3 = PolarPoint(P2, D2R(90), ActiveBorder.BdrDrwYD * SF)
-                        P4 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi * 0.5) * SF)
-                        P4 = PolarPoint(P4, D2R(180), ((linewidth / 2) + textOffset) * SF)
+                        P2 = BSD_Acad_Utilities.PolarPoint(P2, D2R(180), (dist * 0.5))
+                        P3 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), ActiveBorder.BdrDrwYD * SF)
+                        P4 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi * 0.5) * SF)
+                        P4 = BSD_Acad_Utilities.PolarPoint(P4, D2R(180), ((linewidth / 2) + textOffset) * SF)
                         If CBMP = True Then
-                            P6 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi - MLOffset) * SF)  'get the insertion point for the
+                            P6 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi - MLOffset) * SF)  'get the insertion point for the
                         Else
-                            P6 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi) * SF)          'get the insertion point for the
+                            P6 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi) * SF)          'get the insertion point for the
                         End If
                         If bViewportScale = True Then
-                            P5 = PolarPoint(P3, 0, dist - padEnd)
+                            P5 = BSD_Acad_Utilities.PolarPoint(P3, 0, dist - padEnd)
                         Else
-                            P5 = PolarPoint(P3, 0, dist - padEnd / CDbl(shtrow("Scale")))
+                            P5 = BSD_Acad_Utilities.PolarPoint(P3, 0, dist - padEnd / CDbl(shtrow("Scale")))
                         End If
                         If Direction = True Then
                             If bViewportScale = True Then
-                                P7 = PolarPoint(P4, 0, (dist) - GroupEnd - padEnd + (MLTextHight * SF * 2) + textOffset * SF)  'plus mlTextHeight*sf*2 gets pass the milepost dash
+                                P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (dist) - GroupEnd - padEnd + (MLTextHight * SF * 2) + textOffset * SF)  'plus mlTextHeight*sf*2 gets pass the milepost dash
                             Else
-                                P7 = PolarPoint(P4, 0, (dist) - GroupEnd / CDbl(shtrow("Scale")) - padEnd / CDbl(shtrow("Scale")) + (MLTextHight * SF * 2) + textOffset * SF)  'get the insertion point for the
+                                P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (dist) - GroupEnd / CDbl(shtrow("Scale")) - padEnd / CDbl(shtrow("Scale")) + (MLTextHight * SF * 2) + textOffset * SF)  'get the insertion point for the
                             End If
                         Else
                             If bViewportScale = True Then
-                                P7 = PolarPoint(P4, 0, (dist) - GroupEnd - padEnd + (MLTextHight * SF * 2) + textOffset * SF)  'get the insertion point for the
+                                P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (dist) - GroupEnd - padEnd + (MLTextHight * SF * 2) + textOffset * SF)  'get the insertion point for the
                             Else
-                                P7 = PolarPoint(P4, 0, (dist) - GroupEnd / CDbl(shtrow("Scale")) - padEnd / CDbl(shtrow("Scale")) + (MLTextHight * SF * 2) + textOffset * SF)  'get the insertion point for the
+                                P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (dist) - GroupEnd / CDbl(shtrow("Scale")) - padEnd / CDbl(shtrow("Scale")) + (MLTextHight * SF * 2) + textOffset * SF)  'get the insertion point for the
                             End If
                         End If
                         If bViewportScale = True Then
-                            P8 = PolarPoint(P6, 0, dist - padEnd)
+                            P8 = BSD_Acad_Utilities.PolarPoint(P6, 0, dist - padEnd)
                         Else
-                            P8 = PolarPoint(P6, 0, dist - padEnd / CDbl(shtrow("Scale")))
+                            P8 = BSD_Acad_Utilities.PolarPoint(P6, 0, dist - padEnd / CDbl(shtrow("Scale")))
                         End If
                     Else
-                        P2 = PolarPoint(P1, 0, ((DrawToLow * 0.5 + ActiveBorder.BdrDrwXD) * SF))
-                        P2 = PolarPoint(P2, D2R(180), (dist * 0.5))
-                        P3 = PolarPoint(P2, D2R(90), ActiveBorder.BdrDrwYD * SF)
-                        P4 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi * 0.5) * SF)
-                        P4 = PolarPoint(P4, D2R(180), ((linewidth / 2) + textOffset) * SF)
+                        P2 = BSD_Acad_Utilities.PolarPoint(P1, 0, ((DrawToLow * 0.5 + ActiveBorder.BdrDrwXD) * SF))
+                        P2 = BSD_Acad_Utilities.PolarPoint(P2, D2R(180), (dist * 0.5))
+                        P3 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), ActiveBorder.BdrDrwYD * SF)
+                        P4 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi * 0.5) * SF)
+                        P4 = BSD_Acad_Utilities.PolarPoint(P4, D2R(180), ((linewidth / 2) + textOffset) * SF)
                         If CBMP = True Then
-                            P6 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi - MLOffset) * SF)  'get the insertion point for the matchline
+                            P6 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi - MLOffset) * SF)  'get the insertion point for the matchline
                         Else
-                            P6 = PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi) * SF)          'get the insertion point for the matchline
+                            P6 = BSD_Acad_Utilities.PolarPoint(P2, D2R(90), (ActiveBorder.BdrDrwYD + DrawToHi) * SF)          'get the insertion point for the matchline
                         End If
-                        P5 = PolarPoint(P3, 0, dist)
-                        P7 = PolarPoint(P4, 0, (dist) + (MLTextHight * SF * 2) + textOffset * SF)    'get the insertion point for the matchline
+                        P5 = BSD_Acad_Utilities.PolarPoint(P3, 0, dist)
+                        P7 = BSD_Acad_Utilities.PolarPoint(P4, 0, (dist) + (MLTextHight * SF * 2) + textOffset * SF)    'get the insertion point for the matchline
                         ' Middle sheets add the text-height-times-offset term here. The first and
                         ' last sheets already include it inside their P7 expression.
-                        P7 = PolarPoint(P7, D2R(0), (MLTextHight * SF) * textOffset)
-                        P8 = PolarPoint(P6, 0, dist)   'get the insertion point for the matchline
+                        P7 = BSD_Acad_Utilities.PolarPoint(P7, D2R(0), (MLTextHight * SF) * textOffset)
+                        P8 = BSD_Acad_Utilities.PolarPoint(P6, 0, dist)   'get the insertion point for the matchline
                     End If
                 End If
 
@@ -692,7 +692,7 @@ Partial Public Class glbDraw
                         ' The reference line goes 1.45 text heights to the left of the start
                         ' label, away from the line. The end label's reference moves the same
                         ' distance to the right.
-                        P4 = PolarPoint(P4, D2R(180), MLTextHight * 1.45 * SF)
+                        P4 = BSD_Acad_Utilities.PolarPoint(P4, D2R(180), MLTextHight * 1.45 * SF)
                         ML2HTInsPt = P4
                         thisML2 = ThisDrawing.PaperSpace.AddText(docname, P4, MLTextHight * SF)
                         thisML2.Alignment = TxtAlign
@@ -895,7 +895,7 @@ Partial Public Class glbDraw
                 If CBMatchLine2 = True And CBMatchLine1 = True Then
 
                     If docname <> " " Then
-                        P7 = PolarPoint(P7, 0, MLTextHight * 1.45 * SF)
+                        P7 = BSD_Acad_Utilities.PolarPoint(P7, 0, MLTextHight * 1.45 * SF)
                         thisML3 = ThisDrawing.PaperSpace.AddText(docname, P7, MLTextHight * SF)
                         thisML3.Alignment = TxtAlign
                         thisML3.TextAlignmentPoint = P7

@@ -43,7 +43,7 @@ Partial Public Class glbDraw
         If bViewportScale = False Then hgt = 1
 
         ' hgt is ByRef, so forcing it to 1 above also changes the caller's value.
-        ThisBlockRef = ThisDrawing.PaperSpace.InsertBlock(PT1, Name, hgt, hgt, hgt)
+        ThisBlockRef = ThisDrawing.PaperSpace.InsertBlock(PT1, Name, hgt, hgt, hgt, 0)
         Call ThisBlockRef.GetBoundingBox(blkPT1, blkPT2)
         Dim blockstringheight As Double()
         ReDim blockstringheight(2)

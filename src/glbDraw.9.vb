@@ -54,10 +54,10 @@ Partial Public Class glbDraw
         pt2(0) = vtx1(0)
         pt2(1) = vtx1(1)
         pt2(2) = 0
-        ro = AngleFromXAxis(pt1, pt2)
+        ro = BSD_Acad_Utilities.AngleFromXAxis(pt1, pt2)
         ' The point half the polyline length from the first vertex toward the second; this is the
         ' midpoint for a two-vertex line.
-        ptt = PolarPoint(pt1, ro, lin.Length / 2)
+        ptt = BSD_Acad_Utilities.PolarPoint(pt1, ro, lin.Length / 2)
         pttPP = New Double(1) {}
         pttPP(0) = ptt(0)
         pttPP(1) = ptt(1)
@@ -100,7 +100,7 @@ Partial Public Class glbDraw
         w = plState.TranslateCoordinates(w, AcCoordinateSystem.acDisplayDCS, AcCoordinateSystem.acPaperSpaceDCS, False)
 
         'CALC ANGLE OF DCS
-        dX = AngleFromXAxis(v, w)
+        dX = BSD_Acad_Utilities.AngleFromXAxis(v, w)
 
 
         ' An angle of exactly 180 degrees (to 10 places) is treated as 0, so it falls into the
@@ -121,11 +121,11 @@ Partial Public Class glbDraw
             ' With this license type the ends lie along the sheet X axis; otherwise they lie along
             ' the sheet Y axis.
             If licenseType = 4 Then
-                ML1 = PolarPoint(v, 0, MLength / 2)
-                ML2 = PolarPoint(v, 3.141576, MLength / 2)
+                ML1 = BSD_Acad_Utilities.PolarPoint(v, 0, MLength / 2)
+                ML2 = BSD_Acad_Utilities.PolarPoint(v, 3.141576, MLength / 2)
             Else
-                ML1 = PolarPoint(v, 1.570796327, MLength / 2)
-                ML2 = PolarPoint(v, -1.570796327, MLength / 2)
+                ML1 = BSD_Acad_Utilities.PolarPoint(v, 1.570796327, MLength / 2)
+                ML2 = BSD_Acad_Utilities.PolarPoint(v, -1.570796327, MLength / 2)
             End If
 
             intlist4(0) = ML2(0)
@@ -203,19 +203,19 @@ Partial Public Class glbDraw
 
                 If aligndir Then
                     If bStart Then
-                        mla = PolarPoint(v, dX, -(txt2.Height))
-                        mlb = PolarPoint(v, dX, ((txt2.Height * 2.0#)))
+                        mla = BSD_Acad_Utilities.PolarPoint(v, dX, -(txt2.Height))
+                        mlb = BSD_Acad_Utilities.PolarPoint(v, dX, ((txt2.Height * 2.0#)))
                     Else
-                        mla = PolarPoint(v, dX, -(txt2.Height))
-                        mlb = PolarPoint(v, dX, ((-txt2.Height * 0.5)))
+                        mla = BSD_Acad_Utilities.PolarPoint(v, dX, -(txt2.Height))
+                        mlb = BSD_Acad_Utilities.PolarPoint(v, dX, ((-txt2.Height * 0.5)))
                     End If
                 Else
                     If bStart Then
-                        mla = PolarPoint(v, dX, txt2.Height)
-                        mlb = PolarPoint(v, dX, -(txt2.Height * 2.0#))
+                        mla = BSD_Acad_Utilities.PolarPoint(v, dX, txt2.Height)
+                        mlb = BSD_Acad_Utilities.PolarPoint(v, dX, -(txt2.Height * 2.0#))
                     Else
-                        mla = PolarPoint(v, dX, txt2.Height)
-                        mlb = PolarPoint(v, dX, ((txt2.Height * 0.5)))
+                        mla = BSD_Acad_Utilities.PolarPoint(v, dX, txt2.Height)
+                        mlb = BSD_Acad_Utilities.PolarPoint(v, dX, ((txt2.Height * 0.5)))
                     End If
                 End If
 

@@ -8,6 +8,8 @@ Imports Autodesk.AutoCAD.Interop.Common
 Partial Public Class glbDraw
     Dim glbu1 As New glbUtils
     Dim aligndir As Boolean = True
+    Dim XDataType() As Short
+    Dim XDataValue() As Object
 
     Sub DeleteTextLineInsertModelspace(ByRef appnm As String)
         ' Any exception ends the scan silently, and entities already erased stay erased.

@@ -182,8 +182,8 @@ Partial Public Class glbUtils
 
             ' The tick is centred on the alignment with total length ticHt. Unlike the text
             ' height, it is not multiplied by SF.
-            perpAngInsert = PolarPoint(mintic_pts, textang, ticHt * 0.5)
-            perpangMin = PolarPoint(mintic_pts, textang, -ticHt * 0.5)
+            perpAngInsert = BSD_Acad_Utilities.PolarPoint(mintic_pts, textang, ticHt * 0.5)
+            perpangMin = BSD_Acad_Utilities.PolarPoint(mintic_pts, textang, -ticHt * 0.5)
             Dim MinorTic = ThisDrawing.ModelSpace.AddLine(perpAngInsert, perpangMin)
             MinorTic.SetXData(typecode, Data)
             MinorTic.Layer = ticLayer
@@ -199,7 +199,7 @@ Partial Public Class glbUtils
                 End If
 
 
-                perpAngInsert = PolarPoint(mintic_pts, textang, txtGap * SF)
+                perpAngInsert = BSD_Acad_Utilities.PolarPoint(mintic_pts, textang, txtGap * SF)
 
                 Dim Minortext = ThisDrawing.ModelSpace.AddText(Sta, perpAngInsert, txtHt * SF)
                 Minortext.SetXData(typecode, Data)

@@ -58,8 +58,8 @@ Partial Public Class glbUtils
                             pt2(0) = alignPTs(0, i + 1)
                             pt2(1) = alignPTs(1, i + 1)
                             pt2(2) = 0
-                            dir = AngleFromXAxis(pt1, pt2)
-                            pnt = PolarPoint(pt1, dir, DIS1)
+                            dir = BSD_Acad_Utilities.AngleFromXAxis(pt1, pt2)
+                            pnt = BSD_Acad_Utilities.PolarPoint(pt1, dir, DIS1)
                             ReDim Preserve shtAlignPts(1, cnt), shtAlignBulge(cnt)
                             ' A cut point always ends a straight piece, so its bulge is 0.
                             shtAlignBulge(cnt) = 0
@@ -88,8 +88,8 @@ Partial Public Class glbUtils
                             pt2(0) = alignPTs(0, i)
                             pt2(1) = alignPTs(1, i)
                             pt2(2) = 0
-                            dir = AngleFromXAxis(pt1, pt2)
-                            pnt = PolarPoint(pt1, dir, DIS1)
+                            dir = BSD_Acad_Utilities.AngleFromXAxis(pt1, pt2)
+                            pnt = BSD_Acad_Utilities.PolarPoint(pt1, dir, DIS1)
                             ReDim Preserve shtAlignPts(1, cnt), shtAlignBulge(cnt)
                             shtAlignBulge(cnt) = 0
                             shtAlignPts(0, cnt) = pnt(0)

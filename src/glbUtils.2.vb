@@ -230,7 +230,7 @@ Partial Public Class glbUtils
                     CoordINfo = CallByName(pFeature, "Coordinates", CallType.Get)        '   05/02/2012
                     ' Only simple 2D polylines are asked for bulges. Fit and spline types always
                     ' store 0.
-                    If CallByName(pFeature, "Type", CallType.Get) <> AcPolylineType.acSimplePolyline Then                              '   05/02/2012
+                    If CallByName(pFeature, "Type", CallType.Get) <> AcPolylineType.acSimplePoly Then                              '   05/02/2012
                         Bulge = 0
                     Else
                         Bulge = CallByName(pFeature, "GetBulge", CallType.Get, 0)        '   05/02/2012
@@ -264,7 +264,7 @@ Partial Public Class glbUtils
                         .AddNew()
                         ' As with LWPolylines, the last vertex leaves Bulge unset.
                         If i <> COords_To_Add - 1 Then                                   '   05/02/2012
-                            If CallByName(pFeature, "Type", CallType.Get) <> AcPolylineType.acSimplePolyline Then
+                            If CallByName(pFeature, "Type", CallType.Get) <> AcPolylineType.acSimplePoly Then
                                 Bulge = 0
                             Else
                                 Bulge = CallByName(pFeature, "GetBulge", CallType.Get, i)        '   05/02/2012

@@ -228,7 +228,7 @@ Partial Public Class glbUtils
                 staprec = Len(stSta) - InStr(1, stSta, ".", vbTextCompare) + 1
                 ' A station at or before vertex i returns that vertex with heading 0. This
                 ' includes stations before the start.
-                If stSta <= alignSTAs(i) Or stSta <= Math.Round(alignSTAs(i), staprec) Then
+                If stSta <= alignSTAs(i) Or stSta <= Math.Round(alignSTAs(i), CInt(staprec)) Then
                     ptCalcX = alignPTs(0, i)
 
                     ptCalcY = alignPTs(1, i)
@@ -253,9 +253,9 @@ Partial Public Class glbUtils
                             tempBS(0) = alignPTs(0, i + 1)
                             tempBS(1) = alignPTs(1, i + 1)
                             tempBS(2) = 0
-                            lineAng = AngleFromXAxis(tempA, tempBS)
+                            lineAng = BSD_Acad_Utilities.AngleFromXAxis(tempA, tempBS)
                             ptCalcAng = lineAng
-                            tempval = PolarPoint(tempA, lineAng, calval)
+                            tempval = BSD_Acad_Utilities.PolarPoint(tempA, lineAng, calval)
                             ptCalcX = tempval(0)
                             ptCalcY = tempval(1)
                             tpx.x = ptCalcX
@@ -269,7 +269,7 @@ Partial Public Class glbUtils
                             pta(0) = alignPTs(0, i + 1)
                             pta(1) = alignPTs(1, i + 1)
                             pta(2) = 0
-                            lawya = AngleFromXAxis(tempA, pta)
+                            lawya = BSD_Acad_Utilities.AngleFromXAxis(tempA, pta)
 
                             ' A bulge is the tangent of a quarter of the included angle. Bulge 1
                             ' gives pi, a semicircle.
@@ -295,13 +295,13 @@ Partial Public Class glbUtils
                             If alignBulg(i) > 0 Then
                                 az = lawya + ang * 0.5 + D2R(180.0)
 
-                                tempval = PolarPoint(pta, az - (chdt * 0.5), cbsx)
+                                tempval = BSD_Acad_Utilities.PolarPoint(pta, az - (chdt * 0.5), cbsx)
 
                                 ptCalcAng = az - chdt
                             Else
                                 az = lawya - ang * 0.5 + D2R(180.0)
 
-                                tempval = PolarPoint(pta, az + (chdt * 0.5), cbsx)
+                                tempval = BSD_Acad_Utilities.PolarPoint(pta, az + (chdt * 0.5), cbsx)
                                 ptCalcAng = az + chdt
 
                             End If

@@ -19,7 +19,7 @@ Partial Public Class glbUtils
         Dim idx As Integer
 
         Try
-            If globalDbs.State = adStateClosed Then
+            If globalDbs.State = ObjectStateEnum.adStateClosed Then
                 globalDbs.Open(DwgDB)
             End If
 
@@ -117,7 +117,7 @@ Partial Public Class glbUtils
         Dim ScaleFactor As Double
 
         Try
-            If globalDbs.State = adStateClosed Then
+            If globalDbs.State = ObjectStateEnum.adStateClosed Then
                 globalDbs.Open(DwgDB)
             End If
 
@@ -208,7 +208,7 @@ Partial Public Class glbUtils
         On Error GoTo Err_
         sSQL = "select [MATCode] from [MatCategory] WHERE [MatCategory] = '" & Replace(Cat, "'", "''") & "'"
 
-        If globalDbs.State = adStateClosed Then
+        If globalDbs.State = ObjectStateEnum.adStateClosed Then
             globalDbs.Open(DwgDB)
         End If
 
@@ -226,7 +226,7 @@ Partial Public Class glbUtils
 ' The error path closes the shared connection. Every function here reopens globalDbs when it finds
 ' it closed.
 Err_:
-        If globalDbs.State = adStateOpen Then
+        If globalDbs.State = ObjectStateEnum.adStateOpen Then
             globalDbs.Close()
         End If
 
@@ -245,7 +245,7 @@ Err_:
         Dim rst As New ADODB.Recordset
 
         Try
-            If globalDbs.State = adStateClosed Then
+            If globalDbs.State = ObjectStateEnum.adStateClosed Then
                 globalDbs.Open(DwgDB)
             End If
             ' SF is ByRef, so forcing it to 1 here also changes the caller's variable.
@@ -309,7 +309,7 @@ Err_:
             sSQL = "select * from [MatBySheet] where ([SID] = " & SID & ") and ([MatCat] = '" & Replace(MatCat, "'", "''") & "') order by [BegEQSta]"
         End If
 
-        If globalDbs.State = adStateClosed Then
+        If globalDbs.State = ObjectStateEnum.adStateClosed Then
             globalDbs.Open(DwgDB)
         End If
 
@@ -364,7 +364,7 @@ Err_:
         Dim cnt As Object
 
         Try
-            If globalDbs.State = adStateClosed Then
+            If globalDbs.State = ObjectStateEnum.adStateClosed Then
                 globalDbs.Open(DwgDB)
             End If
 

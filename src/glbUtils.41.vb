@@ -31,7 +31,7 @@ Partial Public Class glbUtils
         Dim xObjId As Object
         Dim i As Integer
         Dim j As Integer
-        Dim Pline As AcadEntity
+        Dim Pline As AcadLWPolyline
         Dim ssEvents As AcadSelectionSet
         Dim vLinEvents(,) As Object
         Dim vXID() As Object
@@ -65,7 +65,7 @@ Partial Public Class glbUtils
 
             If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
 
-            plinepts = torravio_util.ConvertAll(alignPTs)
+            plinepts = bsd_util.ConvertAll(alignPTs)
 
             Pline = ThisDrawing.ModelSpace.AddLightWeightPolyline(plinepts)
             For i = 0 To UBound(alignPTs, 2)

@@ -38,8 +38,8 @@ Partial Public Class glbUtils
 		Dim alignxt As Long
 		Dim tpoly As AcadLWPolyline
 		Dim frmStatus As New frmStatus
-		Dim BseItm As AcadEntity
-		Dim i As AcadEntity
+		Dim BseItm As Object
+		Dim i As Object
 		Dim tpid As Long
 		Dim ptcrscnt As Integer
 		Dim prfnd As Integer
@@ -394,7 +394,7 @@ Partial Public Class glbUtils
 										ptdefangle1(1) = ptbegin.Y
 										ptdefangle2(0) = ptend.X
 										ptdefangle2(1) = ptend.Y
-										Dim angdegree = AngleFromXAxis(ptdefangle1, ptdefangle2)
+										Dim angdegree = BSD_Acad_Utilities.AngleFromXAxis(ptdefangle1, ptdefangle2)
 
 										If xingPline.NumberOfVertices = 2 Then
 											Dim pt1 = xingPline.GetPoint2dAt(0)
@@ -458,7 +458,7 @@ Partial Public Class glbUtils
 											tempAng1(1) = alinpolyEntityData(1)
 											tempAng2(0) = alinpolyEntityData(2)
 											tempAng2(1) = alinpolyEntityData(3)
-											tempDefAng = AngleFromXAxis(tempAng1, tempAng2)
+											tempDefAng = BSD_Acad_Utilities.AngleFromXAxis(tempAng1, tempAng2)
 
 											alinpolyEntityData = Nothing
 
@@ -471,7 +471,7 @@ Partial Public Class glbUtils
 											tempAng1(1) = alinpolyEntityData(1)
 											tempAng2(0) = alinpolyEntityData(2)
 											tempAng2(1) = alinpolyEntityData(3)
-											tempDefAng = AngleFromXAxis(tempAng1, tempAng2)
+											tempDefAng = BSD_Acad_Utilities.AngleFromXAxis(tempAng1, tempAng2)
 
 											alinpolyEntityData = Nothing
 										End If

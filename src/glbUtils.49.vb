@@ -345,7 +345,7 @@ Partial Public Class glbUtils
 
                 ElseIf StrComp(elem.EntityName, "AcDbArc", CompareMethod.Text) = 0 Then
                     Dim arcAcad As Autodesk.AutoCAD.DatabaseServices.Arc
-                    Dim acadLW As AcadLWPolyline
+                    Dim acadLW As Polyline
                     Dim maxPts As Integer
                     Dim ptPolyline As Point2d
                     arcAcad = CType(trxTransaction.GetObject(objIdelem, OpenMode.ForWrite),
@@ -365,7 +365,7 @@ Partial Public Class glbUtils
 
                 ElseIf StrComp(elem.EntityName, "AcDbspline", CompareMethod.Text) = 0 Then
                     Dim splineAcad As Autodesk.AutoCAD.DatabaseServices.Spline
-                    Dim acadLW As AcadLWPolyline
+                    Dim acadLW As Polyline
                     Dim maxPts As Integer
                     Dim ptPolyline As Point2d
                     splineAcad = CType(trxTransaction.GetObject(objIdelem, OpenMode.ForWrite),

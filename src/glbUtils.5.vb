@@ -44,7 +44,7 @@ Partial Public Class glbUtils
                 staprec = Len(stSta) - InStr(1, stSta, ".", vbTextCompare) + 1
                 ' A vertex also matches when stSta equals its station rounded to that precision.
                 ' The point then sits on the vertex with angle 0, and the function returns 1.
-                If (stSta <= alignSTAs(i) Or stSta <= Math.Round(alignSTAs(i), staprec)) Then
+                If (stSta <= alignSTAs(i) Or stSta <= Math.Round(alignSTAs(i), CInt(staprec))) Then
                     ptCalcX = alignPTs(0, i)
                     ptCalcY = alignPTs(1, i)
                     ptCalcAng = 0

@@ -24,7 +24,7 @@ Partial Public Class glbUtils
         Dim i As Integer
         Dim prjt As String
         Dim defPointSQL As String
-        Dim entAEC As Interop.Common.AcadEntity
+        Dim entAEC As Object
         Dim tpnt As String
         Dim descLayer As String
         Dim pntLayer As String

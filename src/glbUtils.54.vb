@@ -131,7 +131,7 @@ Partial Public Class glbUtils
                 If StrComp(.EntityName, "AcDbBlockReference", CompareMethod.Text) = 0 And nameInp.Count > 0 Then
 
                     frmSTS.Action.Text = "Retrieving EntID"
-                    L = GetEntity(globalDbs, AcadEnt, 0, , REFID, [cdate])
+                    L = GetEntity(globalDbs, AcadEnt, 0, False, REFID, [cdate])
                     frmSTS.Action.Text = .Name
                     For A As Integer = 0 To nameInp.Count - 1
                         ' The block name is upper-cased but the listed name is not, so a NAME

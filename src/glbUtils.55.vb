@@ -185,7 +185,7 @@ changeError:
                 Dim tsID = CType(US.GetSettings("AlignmentDB", "RouteAnnot", "TextStyleID", -1, "<DEFAULT>", "<NA>"), Integer)
 
                 Dim txtS = GetTextStyle(tsID)
-                If CreateTextStyle(txtS, sF, True) = Nothing Then
+                If BSD_Acad_Utilities.CreateTextStyle(txtS, sF, True) = Nothing Then
                     Write_Error_Log("Error creating text style for Annotation. TextStyleName: " & txtS.Name, 0, 0)
                     Return False
                 End If
@@ -227,7 +227,7 @@ changeError:
                     bsln = New Point3d(alignPTs(0, n), alignPTs(1, n), 0)
                     eP1 = New Point3d(alignPTs(0, n + 1), alignPTs(1, n + 1), 0)
                     dis = Dis2D(bsln.X, bsln.Y, eP1.X, eP1.Y)
-                    angle = AngleFromXAxis(bsln, eP1, True)
+                    angle = BSD_Acad_Utilities.AngleFromXAxis(bsln, eP1, True)
                     angle2 = angle
                     ' Segments heading into (90, 270] degrees get their text turned 180 degrees so
                     ' it never reads upside down; a 135 degree segment gets text at 315 degrees.
@@ -238,15 +238,15 @@ changeError:
                     End If
                     angle = D2R(angle)
                     angle2 = D2R(angle2)
-                    ctr = PolarPoint(bsln, angle, 0.5 * dis)
+                    ctr = BSD_Acad_Utilities.PolarPoint(bsln, angle, 0.5 * dis)
                     ' Switching the setting swaps which side of the line gets the first line of
                     ' text.
                     If leftToRightText Then
-                        p1 = PolarPoint(ctr, angle2 + D2R(90), offS)
-                        p2 = PolarPoint(ctr, angle2 - D2R(90), offS)
+                        p1 = BSD_Acad_Utilities.PolarPoint(ctr, angle2 + D2R(90), offS)
+                        p2 = BSD_Acad_Utilities.PolarPoint(ctr, angle2 - D2R(90), offS)
                     Else 'right to left
-                        p1 = PolarPoint(ctr, angle2 - D2R(90), offS)
-                        p2 = PolarPoint(ctr, angle2 + D2R(90), offS)
+                        p1 = BSD_Acad_Utilities.PolarPoint(ctr, angle2 - D2R(90), offS)
+                        p2 = BSD_Acad_Utilities.PolarPoint(ctr, angle2 + D2R(90), offS)
                     End If
                     ' The bearing uses the unflipped angle, so it always follows the direction
                     ' from point n to point n+1, whatever way the text is turned.
@@ -254,22 +254,22 @@ changeError:
                     dStr = Format(dis, distFrmt)
                     Select Case annoType
                         Case AnnotationType.BearingOverDistance
-                            DrawText(p1, bStr, True, txtS, sF, xrecData, angle2, just)
-                            DrawText(p2, dStr, True, txtS, sF, xrecData, angle2, just)
+                            BSD_Acad_Utilities.DrawText(p1, bStr, True, txtS, sF, xrecData, angle2, just)
+                            BSD_Acad_Utilities.DrawText(p2, dStr, True, txtS, sF, xrecData, angle2, just)
                         Case AnnotationType.DistanceOverBearing
-                            DrawText(p1, dStr, True, txtS, sF, xrecData, angle2, just)
-                            DrawText(p2, bStr, True, txtS, sF, xrecData, angle2, just)
+                            BSD_Acad_Utilities.DrawText(p1, dStr, True, txtS, sF, xrecData, angle2, just)
+                            BSD_Acad_Utilities.DrawText(p2, bStr, True, txtS, sF, xrecData, angle2, just)
                         Case AnnotationType.BearingThenDistance
-                            DrawText(p1, bStr & " " & dStr, True, txtS, sF, xrecData, angle2, just)
+                            BSD_Acad_Utilities.DrawText(p1, bStr & " " & dStr, True, txtS, sF, xrecData, angle2, just)
                         Case AnnotationType.DistanceThenBearing
-                            DrawText(p1, dStr & " " & bStr, True, txtS, sF, xrecData, angle2, just)
+                            BSD_Acad_Utilities.DrawText(p1, dStr & " " & bStr, True, txtS, sF, xrecData, angle2, just)
                         Case AnnotationType.BearingOnly
-                            DrawText(p1, bStr, True, txtS, sF, xrecData, angle2, just)
+                            BSD_Acad_Utilities.DrawText(p1, bStr, True, txtS, sF, xrecData, angle2, just)
                         Case AnnotationType.Number
                             ' Point numbers go straight up from the point by the same offset and
                             ' are drawn unrotated, such as "PI3".
-                            bsln = PolarPoint(bsln, D2R(90), offS)
-                            DrawText(bsln, piPrefix & CType(n, String), True, txtS, sF, xrecData, 0, just)
+                            bsln = BSD_Acad_Utilities.PolarPoint(bsln, D2R(90), offS)
+                            BSD_Acad_Utilities.DrawText(bsln, piPrefix & CType(n, String), True, txtS, sF, xrecData, 0, just)
                         Case Else
                             'nothing
                     End Select

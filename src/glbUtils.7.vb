@@ -148,8 +148,8 @@ Partial Public Class glbUtils
         Dim w_mo As Double
 
 
-        azCalc1 = AngleFromXAxis(ws, Port_w)
-        nextAZ = AngleFromXAxis(ws, PtObj)
+        azCalc1 = BSD_Acad_Utilities.AngleFromXAxis(ws, Port_w)
+        nextAZ = BSD_Acad_Utilities.AngleFromXAxis(ws, PtObj)
         test = azCalc1 - nextAZ
 
         ' test is the segment azimuth minus the azimuth to the point. C*cos(test) is the distance
@@ -168,7 +168,7 @@ Partial Public Class glbUtils
             nextPT(1) = nextPtSta
             nextPT(2) = 0
 
-            nextSSAZ = AngleFromXAxis(Port_w, nextPT)
+            nextSSAZ = BSD_Acad_Utilities.AngleFromXAxis(Port_w, nextPT)
             direcOccur = (CalcDelta(azCalc1, nextSSAZ, False))
         End If
 
@@ -198,8 +198,8 @@ Partial Public Class glbUtils
                 nextPT(1) = tempAlignPTs(1, which + 1)
                 nextPT(2) = 0
 
-                az1 = AngleFromXAxis(prevPT, currPT)
-                az2 = AngleFromXAxis(currPT, nextPT)
+                az1 = BSD_Acad_Utilities.AngleFromXAxis(prevPT, currPT)
+                az2 = BSD_Acad_Utilities.AngleFromXAxis(currPT, nextPT)
 
                 ' test direction change at the current vertex
                 If which <> 0 Then
@@ -237,8 +237,8 @@ Partial Public Class glbUtils
                         LOS_port_slope = 0
                     End If
 
-                    azCalc1 = AngleFromXAxis(ws, Port_w)
-                    nextAZ = AngleFromXAxis(ws, PtObj)
+                    azCalc1 = BSD_Acad_Utilities.AngleFromXAxis(ws, Port_w)
+                    nextAZ = BSD_Acad_Utilities.AngleFromXAxis(ws, PtObj)
                     test = azCalc1 - nextAZ
 
                     C = Dis2D(Pt1(0), Pt1(1), X, Y)
@@ -296,8 +296,8 @@ Partial Public Class glbUtils
                     LOS_port_slope = 0
                 End If
 
-                azCalc1 = AngleFromXAxis(ws, Port_w)
-                nextAZ = AngleFromXAxis(ws, PtObj)
+                azCalc1 = BSD_Acad_Utilities.AngleFromXAxis(ws, Port_w)
+                nextAZ = BSD_Acad_Utilities.AngleFromXAxis(ws, PtObj)
                 test = azCalc1 - nextAZ
 
                 C = Dis2D(Pt1(0), Pt1(1), X, Y)

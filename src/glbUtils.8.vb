@@ -92,8 +92,8 @@ Partial Public Class glbUtils
         Else
             vertAng = 0.0
         End If
-        backAng = AngleFromXAxis(xy1, xy2)
-        fwdPtAng = AngleFromXAxis(xy1, xypt1)
+        backAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xy2)
+        fwdPtAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xypt1)
         ' Brings the point's bearing relative to the segment into 0 to 2π. Example: a segment
         ' at 350 degrees and a point at 10 degrees gives 370, so delta is 20 degrees.
         If backAng > fwdPtAng Then
@@ -111,7 +111,7 @@ Partial Public Class glbUtils
             xyi(1) = alignPTs(1, k + 2)
             xyi(2) = 0.0
             Dim fwdAngnext As Double
-            fwdAngnext = AngleFromXAxis(xy2, xyi)
+            fwdAngnext = BSD_Acad_Utilities.AngleFromXAxis(xy2, xyi)
             deltaAhead = CalcDelta(backAng, fwdAngnext, False)
         End If
         ' Snapshot of the first segment's distance, 3D length, deflection and slope angle,
@@ -146,9 +146,9 @@ Partial Public Class glbUtils
                 ' A positive bulge puts the centre left of the chord, turned from the chord's
                 ' normal by half the swept angle, and a negative bulge mirrors it. For a half
                 ' circle the centre falls on the chord midpoint.
-                virtP = PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
+                virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
             Else
-                virtP = PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
+                virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
             End If
             backAng = BSD_Acad_Utilities.AngleFromXAxis(virtP, xyCur)
             fwdPtAng = BSD_Acad_Utilities.AngleFromXAxis(virtP, xypt1)
@@ -183,8 +183,8 @@ Partial Public Class glbUtils
                 Else
                     vertAng = 0.0
                 End If
-                backAng = AngleFromXAxis(xy1, xy2)
-                fwdPtAng = AngleFromXAxis(xy1, xypt1)
+                backAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xy2)
+                fwdPtAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xypt1)
                 If backAng > fwdPtAng Then
                     fwdPtAng += D2R(360)
                 End If
@@ -239,8 +239,8 @@ Partial Public Class glbUtils
                         Else
                             vertAng = 0.0
                         End If
-                        backAng = AngleFromXAxis(xy1, xy2)
-                        fwdPtAng = AngleFromXAxis(xy1, xypt1)
+                        backAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xy2)
+                        fwdPtAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xypt1)
                         If backAng > fwdPtAng Then
                             fwdPtAng += D2R(360)
                         End If
@@ -292,8 +292,8 @@ Partial Public Class glbUtils
                     Else
                         vertAng = 0.0
                     End If
-                    backAng = AngleFromXAxis(xy1, xy2)
-                    fwdPtAng = AngleFromXAxis(xy1, xypt1)
+                    backAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xy2)
+                    fwdPtAng = BSD_Acad_Utilities.AngleFromXAxis(xy1, xypt1)
                     If backAng > fwdPtAng Then
                         fwdPtAng += D2R(360)
                     End If
@@ -415,18 +415,18 @@ Partial Public Class glbUtils
                 xyNext(0) = alignPTs(0, which + 1)
                 xyNext(1) = alignPTs(1, which + 1)
                 xyNext(2) = 0
-                backPtAng = AngleFromXAxis(xyar, xyCur)
-                chordAng = AngleFromXAxis(xyCur, xyNext)
+                backPtAng = BSD_Acad_Utilities.AngleFromXAxis(xyar, xyCur)
+                chordAng = BSD_Acad_Utilities.AngleFromXAxis(xyCur, xyNext)
                 arcAng = 4 * Math.Atan(Math.Abs(bcRadius))
                 rr = backLen / (2 * Math.Sin(Math.Abs(arcAng * 0.5)))
                 backslopedist = rr * BSD_Cmath.R2D(Math.Abs(arcAng)) * pi / 180.0
                 If bcRadius > 0.0 Then
-                    virtP = PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
+                    virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
                 Else
-                    virtP = PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
+                    virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
                 End If
-                backAng = AngleFromXAxis(virtP, xyCur)
-                fwdPtAng = AngleFromXAxis(virtP, xypt1)
+                backAng = BSD_Acad_Utilities.AngleFromXAxis(virtP, xyCur)
+                fwdPtAng = BSD_Acad_Utilities.AngleFromXAxis(virtP, xypt1)
 
                 ptDelta = CalcDelta(backAng, fwdPtAng, False)
                 arcDist = rr * Math.Abs(ptDelta)
@@ -471,18 +471,18 @@ Partial Public Class glbUtils
                 xyNext(0) = alignPTs(0, k + 1)
                 xyNext(1) = alignPTs(1, k + 1)
                 xyNext(2) = 0
-                backPtAng = AngleFromXAxis(xyar, xyCur)
-                chordAng = AngleFromXAxis(xyCur, xyNext)
+                backPtAng = BSD_Acad_Utilities.AngleFromXAxis(xyar, xyCur)
+                chordAng = BSD_Acad_Utilities.AngleFromXAxis(xyCur, xyNext)
                 arcAng = 4 * Math.Atan(Math.Abs(bcRadius))
                 rr = backLen / (2 * Math.Sin(Math.Abs(arcAng * 0.5)))
                 backslopedist = rr * BSD_Cmath.R2D(Math.Abs(arcAng)) * pi / 180.0
                 If bcRadius > 0.0 Then
-                    virtP = PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
+                    virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
                 Else
-                    virtP = PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
+                    virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
                 End If
-                backAng = AngleFromXAxis(virtP, xyCur)
-                fwdPtAng = AngleFromXAxis(virtP, xypt1)
+                backAng = BSD_Acad_Utilities.AngleFromXAxis(virtP, xyCur)
+                fwdPtAng = BSD_Acad_Utilities.AngleFromXAxis(virtP, xypt1)
 
                 ptDelta = CalcDelta(backAng, fwdPtAng, False)
                 arcDist = rr * Math.Abs(ptDelta)

@@ -336,9 +336,9 @@ Partial Public Class glbUtils
                     ' The center is placed from P2test at radius delta, turned 90 degrees off
                     ' nextBrng and back by half the included angle. The bulge sign decides which
                     ' side it lies on.
-                    radialP1 = PolarPoint(P2test, (nextBrng + D2R(90)) - beta * 0.5, delta)
+                    radialP1 = BSD_Acad_Utilities.PolarPoint(P2test, (nextBrng + D2R(90)) - beta * 0.5, delta)
                 Else
-                    radialP1 = PolarPoint(P2test, (nextBrng - D2R(90)) + beta * 0.5, delta)
+                    radialP1 = BSD_Acad_Utilities.PolarPoint(P2test, (nextBrng - D2R(90)) + beta * 0.5, delta)
                 End If
 
                 firstbrng = TORRAVIO_Acad_Utilities.AngleFromXAxis(radialP1, P2test)
@@ -397,9 +397,9 @@ Partial Public Class glbUtils
                 TangentLen = delta * R2D(Abs(beta)) * pi / 180
 
                 If bulge > 0 Then
-                    radialP1 = PolarPoint(P2test, (nextBrng + D2R(90)) - beta * 0.5, delta)
+                    radialP1 = BSD_Acad_Utilities.PolarPoint(P2test, (nextBrng + D2R(90)) - beta * 0.5, delta)
                 Else
-                    radialP1 = PolarPoint(P2test, (nextBrng - D2R(90)) + beta * 0.5, delta)
+                    radialP1 = BSD_Acad_Utilities.PolarPoint(P2test, (nextBrng - D2R(90)) + beta * 0.5, delta)
                 End If
 
                 firstbrng = TORRAVIO_Acad_Utilities.AngleFromXAxis(radialP1, P2test)

@@ -535,11 +535,3 @@ Namespace ADODB
         End Function
     End Class
 End Namespace
-
-' ADO's Open names its first parameter Source; a few callers name it CommandText. An extension is only chosen when no instance Open fits.
-Public Module RecordsetOpenByCommandText
-    <Runtime.CompilerServices.Extension>
-    Public Sub Open(rs As ADODB.Recordset, CommandText As String, ActiveConnection As Object, Optional CursorType As Object = ADODB.CursorTypeEnum.adOpenUnspecified, Optional LockType As Object = ADODB.LockTypeEnum.adLockUnspecified, Optional Options As Object = -1)
-        rs.Open(CObj(CommandText), ActiveConnection, CursorType, LockType, Options)
-    End Sub
-End Module

@@ -1,0 +1,696 @@
+' Code-behind of frmSymbols ("Create / Update Sheets"): its settings, lookups, buttons and the sheet run.
+Imports DevExpress.XtraEditors
+
+Partial Class frmSymbols
+    Private ReadOnly Us As New BSD_Settings
+    Private ReadOnly Drw As New glbDraw
+    Private ReadOnly Utl As New glbUtils
+    Private Loading As Boolean
+    Private Bound As New Dictionary(Of Control, String())
+    ''' <summary>The sheets of the current group; the Draw column marks the chosen ones.</summary>
+    Public Property Sheets As DataTable
+    ''' <summary>Bands that failed in the last run, as "sheet band: message".</summary>
+    Public ReadOnly Property RunErrors As New List(Of String)
+
+    ' control|section|key|default: the section and key are those the drawing routines read. A "#" default stores the
+    ' combo's index. The Draw and Update switches, read only here, sit in SheetDraw and SheetUpdate under their Tags.
+    Private Const Map As String = "
+tbrev|SheetExtract|Rev|
+DdBorder|SheetExtract|Border|
+CbLeftToRight|SheetExtract|Direction|True
+TbNorthArrow|SheetDraw|NorthArrow|
+tbHorScale|SheetExtract|Scale|400
+tbVerScale|ProfExtract|VerScale|200
+tbVSpace|ProfExtract|VSpace|10
+tbHSpace|ProfExtract|HSpace|50
+cbShowHorGrid|ProfExtract|ShowHorGrid|False
+tbMinorGridLn|ProfExtract|MinorGridLN|0
+txtVertRangeMin|ProfExtract|RangeMin|0
+txtVertRangeMax|ProfExtract|RangeMax|100
+Cbstationsoff|ProfExtract|StaOFF|False
+cbStaLocation|ProfExtract|StaLocation|False
+cbEq|ProfExtract|EQGrid|False
+tbGridStaTxtHt|ProfExtract|GridStaTxtHt|0.08
+tbGridStaTxtAng|ProfExtract|GridStaTxtAng|0
+tbstaoffset|ProfExtract|StaOffset|0
+TbMLProftext|ProfExtract|MLProfText|0.08
+cbMlProfile|SheetExtract|CBMLProfile|True
+tbGridStaFont|ProfExtract|GridStaFont|Romans
+cbEQTextStyle|ProfExtract|EquationTextStyle|-1
+cbEQLinearStyle|ProfExtract|EquationLinearStyle|-1
+CbElevationTextStyle|ProfExtract|ElevationTextStyle|-1
+cbfirstelevations|ProfExtract|ShowFirstElevValues|False
+TbElevPrec|ProfExtract|ElevationPrec|0
+OpLeft|ProfExtract|ElevationLeft|False
+OpRight|ProfExtract|ElevationRight|False
+OpBoth|ProfExtract|ElevationBoth|True
+tbMinElev|ProfExtract|MinElev|-1000
+tbMaxElev|ProfExtract|MaxElev|10000
+TbOffset|ProfExtract|Offset|10
+cbSmooth|ProfExtract|Smooth|False
+cbIncludecl|ProfExtract|IncludeCL|False
+cbProgenDB|ProfExtract|ProgenDB|False
+chkChainage|ProfExtract|ProfileStationing|False
+cbChainageSelection|ProfExtract|ChainageSelect|100
+cbChainageTextStyle|ProfExtract|ChainageStationingTextStyle|-1
+spinChainagePrec|ProfExtract|ChainStaPrec|0
+chkTicPlace|ProfExtract|TicAbove|False
+chkCrossing|ProfExtract|CrossingStation|False
+chkMaterial|ProfExtract|MaterialStation|False
+chkPI|ProfExtract|PIStation|False
+chkDesc|ProfExtract|Description|False
+chkTopOfPipe|ProfExtract|TopOfPipe|False
+cbTOPSurface|ProfExtract|TopOfPipeProgen|-1
+cbTOPTextStyle|ProfExtract|TOPTextStyle|-1
+spinTOPPrec|ProfExtract|TOPPrec|0
+chkNaturalGround|ProfExtract|NaturalGround|False
+cbNGSurface|ProfExtract|NaturalGroundProgen|-1
+cbNGTextStyle|ProfExtract|NGTextStyle|-1
+spinNGPrec|ProfExtract|NGPrec|0
+chkDepthOfCover|ProfExtract|DepthOfCover|False
+cbDOCTextStyle|ProfExtract|DOCTextStyle|-1
+spinDOCPrec|ProfExtract|DOCPrec|0
+cbDisplaySta|MatTable1|Stations|False
+cbShowDistance|MatTable1|ShowDistance|False
+cbIncludeDim|MatTable1|IncludeDim|False
+cbautonum|MatTable1|AutoNum|False
+Cbbom|MatTable1|includebom|False
+cbBestFit|MatTable1|BestFit|False
+CbAdjust|MatTable1|DrawBubble|False
+cbDescription|MatTable1|ShowDescription|False
+cbHalfMatchline|MatTable1|HalfMatchline|False
+CbTextStyleStation|SheetExtract|MatStationTextStyle|-1
+cbTGMatChangesOnly|MaterialStations|TGMatChangesOnly|False
+TbVertgap|MaterialStations|VertGap|0
+TbVertGapOther|MaterialStations|VertGapOther|0
+CbUseMp|MaterialStations|UseMP|False
+tbUseMPPrefix|MaterialStations|UseMPPrefix|
+tbUseMPSuffix|MaterialStations|UseMPsuffix|
+cbabove|MatTable1|Above|False
+cbincsep|MatTable1|IncludeDimSep|False
+cbMatchHeight|MatTable1|MatchSeperatorHeight|False
+CbTextStyleDimension|SheetExtract|MatDimensionTextStyle|-1
+SpArrowScale|MatTable1|ArrowScale|1
+SpDistPrec|MatTable1|DisPrec|0
+cbodimStyle|MatTable1|DimStyle|Length Above Bubble
+SpDimTextgap|MatTable1|DimTextGap|0
+CbTextStyleBOM|SheetExtract|MatBOMTextTextStyle|-1
+cbtitles|MatTable1|Titles|False
+cblines|MatTable1|Lines|False
+SpRowHeight|MatTable1|RowHT|0.125
+SpNumcols|MatTable1|NumCols|3
+cboTitle1|MatTable1|Title1|ITEM
+cboTitle2|MatTable1|Title2|DESCRIPTION
+cboTitle3|MatTable1|Title3|QTY
+tbColWidth1|MatTable1|ColWidth1|0.5
+tbColWidth2|MatTable1|ColWidth2|2.0
+tbColWidth3|MatTable1|ColWidth3|0.5
+cboJust1|MatTable1|Just1|MiddleCenter
+cboJust2|MatTable1|Just2|MiddleLeft
+cboJust3|MatTable1|Just3|MiddleCenter
+cbUOM|MatTable1|UOM|False
+cbUOMSpace|MatTable1|SpaceUOM|False
+SpBubbleradius|MatTable1|Radius|0.09
+SpMaxChar|MatTable1|BubbleMaxChar|3
+spBubbleGap|MatTable1|BubbleGap|0
+CbTextStyleBubble|SheetExtract|MatBubbleTextTextStyle|-1
+CbTextStyleDesc|SheetExtract|MatDescTextStyle|-1
+cbStaFormat|SheetExtract|StationFormat|#0
+CbAlignProf|SheetExtract|AlignProfile|False
+StaPrec|SheetExtract|StaPrec|0
+CbUpper|SheetExtract|Upper|False
+TbPrefix|SheetExtract|StationPrefix|
+CbComma|SheetExtract|Comma|True
+SpSpacesAfter|SheetExtract|DescPrefixSpaces|0
+CheckEdit4|SheetExtract|UseMP|False
+TbDescPrefix|SheetExtract|DescPrefix|
+CbHideBegEnd|SheetExtract|HideBegEnd|False
+CbCodes|SheetExtract|MatchCode|False
+CheckEdit3|SheetExtract|AppendDesc|True
+CbSymbols|SheetExtract|Symbols|False
+SpMoveStationBand|SheetExtract|VerGap|0.25
+CbPI|SheetExtract|IncludePI|False
+CheckEdit1|PITable1|InsertTable|False
+CheckEdit2|PITable1|TableOnly|False
+SpMaxLeft|SheetExtract|MaxOff|10
+SpMaxright|SheetExtract|MaxOffR|10
+LookUpEdit2|SheetExtract|StationTextStyle|-1
+CbUseBlock|SheetExtract|cbUseBlock|False
+TbStationBlock|SheetExtract|tbUseBlock|<NONE>
+cbOffset|SheetExtract|IncludeOffset|True
+tbOffPrec|SheetExtract|OffPrec|0
+tbLSuffix|SheetExtract|OffSuffix|LT.
+tbRSuffix|SheetExtract|RSuffix|RT.
+LookUpEdit1|SheetExtract|PiTextStyle|-1
+CheckEdit11|SheetExtract|PIUnderline|False
+CheckEdit10|SheetExtract|IncludeDef|False
+CheckEdit9|SheetExtract|PIFormat|False
+CheckEdit8|SheetExtract|PIFormatDropSS|False
+CheckEdit7|SheetExtract|IncludeSpaces|False
+CheckEdit5|SheetExtract|PIShowStations|True
+CheckEdit6|SheetExtract|CBLeader|False
+TextEdit3|SheetExtract|PISymbol|<
+TextEdit2|SheetExtract|PILSuffix|LT.
+TextEdit1|SheetExtract|PIRSuffix|RT.
+SpinEdit1|SheetExtract|PIStaPrec|0
+TbNoLines|PropertyBand|NoLines|0
+tbMaxChars|PropertyBand|MaxChars|30
+tbRodPrec|PropertyBand|RoddagePrec|2
+cbDogleg|PropertyBand|DogLeg|False
+chkWrapOwnerName|PropertyBand|WrapOwnerName|False
+cbOwnerDisplaySta|PropertyBand|DisplaySta|True
+CbTable|PropertyBand|OwnershipTable|False
+TbStaPrec|PropertyBand|StationPrec|0
+CheckEdit13|PropertyBand|Upper|False
+LookUpEdit3|PropertyStations|OwnershipStationTextStyle|-1
+TbOwnStationTextGap|PropertyStations|VerticalGap|0
+cbOwnerStations|PropertyStations|Stations|False
+TbOwnUsePost|PropertyStations|UseMP|False
+TbOwnPostPrefix|PropertyStations|UseMPPrefix|MP
+TbOwnPostSuffix|PropertyStations|UseMPSuffix|
+spOwnGapDist|PropTable1|Gap|0.0
+CheckEdit17|PropTable1|Titles|True
+CheckEdit18|PropTable1|Lines|True
+SpinEdit10|PropTable1|RowHT|0.125
+CbTableTextStyle|PropTable1|OwnershipTableTextStyle|-1
+SpinEdit6|PropTable1|NumCols|0
+ComboBoxEdit6|PropTable1|Title1|ParcelNo
+ComboBoxEdit4|PropTable1|Title2|OwnerName
+ComboBoxEdit2|PropTable1|Title3|County
+cboTitle4|PropTable1|Title4|City,State
+cboTitle5|PropTable1|Title5|Roddage
+cboTitle6|PropTable1|Title6|LinearFeet
+SpinEdit9|PropTable1|ColWidth1|0.5
+SpinEdit8|PropTable1|ColWidth2|2.0
+SpinEdit7|PropTable1|ColWidth3|0.5
+tbColWidth4|PropTable1|ColWidth4|0.75
+tbColWidth5|PropTable1|ColWidth5|0.75
+tbColWidth6|PropTable1|ColWidth6|1.0
+ComboBoxEdit5|PropTable1|Just1|MiddleCenter
+ComboBoxEdit3|PropTable1|Just2|MiddleCenter
+ComboBoxEdit1|PropTable1|Just3|MiddleCenter
+cboJust4|PropTable1|Just4|MiddleCenter
+cboJust5|PropTable1|Just5|MiddleCenter
+cboJust6|PropTable1|Just6|MiddleCenter
+cbColumn1|PITable1|Title1|
+cbColumn2|PITable1|Title2|
+cbColumn3|PITable1|Title3|
+cbColumn4|PITable1|Title4|
+cbColumn5|PITable1|Title5|
+cbColumn6|PITable1|Title6|
+seColWidth1|PITable1|ColWidth1|1
+seColWidth2|PITable1|ColWidth2|1
+seColWidth3|PITable1|ColWidth3|1
+seColWidth4|PITable1|ColWidth4|1
+seColWidth5|PITable1|ColWidth5|1
+seColWidth6|PITable1|ColWidth6|1
+seColumn|PITable1|NumCols|3
+ceTitles|PITable1|Titles|True
+ceLines|PITable1|Lines|True
+CheckEdit12|PITable1|Commas|False
+CheckEdit19|PITable1|DisplayedOnly|False
+cbLayer|PITable1|Layer|PITABLE
+tbPIDistance|PITable1|Gap|0
+tbPIScale|PITable1|Scale|1
+tbPIRowHeight|PITable1|RowHT|0.125
+cboTextStyles|PITable1|TextStyleID|-1
+seLLPrec|PITable1|PrecLL|6
+seNEPrec|PITable1|PrecNE|2
+seCRVPrec|PITable1|PrecCRV|2
+cbDefAngleFormat|PITable1|DefAngleFormat|#0
+CbTextStylePI|PIBand|PITextStyle|-1
+cbUnderlinepi|PIBand|PIUnderline|False
+cbIncludeDefpi|PIBand|IncludeDef|False
+chkShowPrefix|PIBand|PIShowPrefix|False
+cbFormatPI|PIBand|PIFormat|False
+tbPISymbolPI|PIBand|PISymbol|PI
+CbPIDropSSpi|PIBand|PIFormatDropSS|False
+tbOffSuffixPI|PIBand|PILSuffix|LT.
+cbSpacespi|PIBand|IncludeSpaces|False
+tbrsuffixPI|PIBand|PIRSuffix|RT.
+cbleaderpi|PIBand|CBLeader_pi|False
+cbShowStationspi|PIBand|PIShowStations|True
+tbStaPrecPI|PIBand|PIStaPrec|0
+cbInsertPITablepi|PIBand|InsertTable|False
+cbpitableonlypi|PIBand|TableOnly|False
+SpinEdit4|EnvBand|NoLines|0
+tbMinLength|EnvBand|MinLength|0
+CheckEdit15|EnvBand|DisplaySta|False
+SpinEdit5|EnvBand|MaxChars|30
+CheckEdit16|EnvBand|Upper|False
+SpinEdit3|EnvBand|StationPrec|0
+CheckEdit14|EnvBand|PlanView|False
+CbLinearStyle|SheetExtract|MatchlineStyle|-1
+CBFullML|SheetExtract|FullMatchline|True
+tblength|SheetExtract|MLlength|2.0
+Cbline1|SheetExtract|CBMLLine1|True
+cbPlusStations|SheetExtract|CBPlusStations|True
+CbTextStyle|SheetExtract|MatchlineTextStyle|-1
+tbMLPrefix|SheetExtract|MLPrefix|STA. 
+cbLine2|SheetExtract|CBMLLine2|True
+cbappend|SheetExtract|MLAppend|False
+tbML2Prefix|SheetExtract|ML2Prefix|SHT. 
+cbMilePost|SheetExtract|CBMilePost|False
+tbMPSymbol|SheetExtract|MPSymbol|-1
+tbMPPrec|SheetExtract|MPPrecision|0
+ObRR|SheetExtract|obRR|True
+CbSCTables|WeldBand|SCTable|SC_WELD
+CbtextStyleWeldStation|WeldBand|StationTextStyle|-1
+SpinEdit2|WeldBand|StaPrec|0
+chkUseSlopeStation|WeldBand|UseSlopeStation|False
+cbAppendDOC|WeldBand|AppendDOC|False
+chkAppendHeatToJoint|WeldBand|AppendHeat|False
+CbtextStyleWeldJointHeat|WeldBand|JointHeatTextStyle|-1
+radVPZoom|KeyPlan|ZoomExtents|False
+cboScales|KeyPlan|VPScale|
+SpTempWidth|KeyPlan|TempWidth|0
+chkTemplate|KeyPlan|AllTemplates|False
+cbKeyPlanCurrTempColor|KeyPlan|CurrTempColor|
+cbKeyPlanTempColor|KeyPlan|TempColor|"
+
+    Public Sub New()
+        InitializeComponent()
+        ' The hosted rows save under their Tag: row digit plus "Owner" for the ownership band, the row for the others.
+        Dim owners() As Control = {OwnerShipDataRow_Ctrl1, OwnershipDataRow_Ctrl2, OwnershipDataRow_Ctrl3, OwnershipDataRow_Ctrl4,
+                                   OwnershipDataRow_Ctrl5, OwnershipDataRow_Ctrl6, OwnershipDataRow_Ctrl7}
+        For r = 0 To owners.Length - 1 : owners(r).Tag = (r + 1) & "Owner" : Next
+        EnvirDataRow_Ctrl1.Tag = "1Env"
+        WeldDataRow_Ctrl1.Tag = "1" : WeldDataRow_Ctrl2.Tag = "2" : WeldDataRow_Ctrl3.Tag = "3"
+    End Sub
+
+#Region "Settings"
+    Private Iterator Function MapEntries() As IEnumerable(Of String())
+        For Each line In Map.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            Yield line.Split("|"c)
+        Next
+        For Each pg In {DrawTab, UpdateTab}
+            For Each c As Control In pg.Controls
+                If TypeOf c Is CheckEdit AndAlso TypeOf c.Tag Is String AndAlso CStr(c.Tag) <> "" Then
+                    Yield {c.Name, If(pg Is DrawTab, "SheetDraw", "SheetUpdate"), CStr(c.Tag), "False"}
+                End If
+            Next
+        Next
+    End Function
+
+    Private Shared Function Typed(def As String) As Object
+        If def = "True" OrElse def = "False" Then Return CBool(def)
+        Return def
+    End Function
+
+    Private Function Find(name As String) As Control
+        Dim hits = Controls.Find(name, True)
+        Return If(hits.Length > 0, hits(0), Nothing)
+    End Function
+
+    ''' <summary>Sets every mapped control from the project's settings and hooks its change to a save.</summary>
+    Public Sub LoadSettings()
+        Loading = True
+        Try
+            For Each m In MapEntries()
+                Dim c = Find(m(0))
+                If c Is Nothing Then Continue For
+                Dim byIndex = m(3).StartsWith("#")
+                Dim v = Us.GetSettings("AlignmentDB", m(1), m(2), Typed(If(byIndex, m(3).Substring(1), m(3))), "<DEFAULT>", "<NA>")
+                SetValue(c, v, byIndex)
+                If Not Bound.ContainsKey(c) Then
+                    Bound(c) = m
+                    If TypeOf c Is CheckEdit Then
+                        AddHandler CType(c, CheckEdit).CheckedChanged, AddressOf SettingChanged
+                    ElseIf TypeOf c Is BaseEdit Then
+                        AddHandler CType(c, BaseEdit).EditValueChanged, AddressOf SettingChanged
+                    ElseIf TypeOf c Is CheckBox Then
+                        AddHandler CType(c, CheckBox).CheckedChanged, AddressOf SettingChanged
+                    ElseIf TypeOf c Is RadioButton Then
+                        AddHandler CType(c, RadioButton).CheckedChanged, AddressOf SettingChanged
+                    End If
+                End If
+            Next
+        Finally
+            Loading = False
+        End Try
+        ObHwy.Checked = Not ObRR.Checked
+    End Sub
+
+    Private Shared Sub SetValue(c As Control, v As Object, byIndex As Boolean)
+        If TypeOf c Is CheckEdit Then
+            CType(c, CheckEdit).Checked = CBool(v)
+        ElseIf TypeOf c Is CheckBox Then
+            CType(c, CheckBox).Checked = CBool(v)
+        ElseIf TypeOf c Is RadioButton Then
+            CType(c, RadioButton).Checked = CBool(v)
+        ElseIf byIndex Then
+            CType(c, ComboBoxEdit).SelectedIndex = CInt(Val(v))
+        ElseIf TypeOf c Is SpinEdit Then
+            CType(c, SpinEdit).EditValue = CDec(Val(v))
+        ElseIf TypeOf c Is LookUpEdit Then
+            CType(c, LookUpEdit).EditValue = If(IsNumeric(v), CObj(CLng(v)), v)
+        Else
+            CType(c, BaseEdit).EditValue = CStr(v)
+        End If
+    End Sub
+
+    Private Shared Function GetValue(c As Control, byIndex As Boolean) As Object
+        If TypeOf c Is CheckEdit Then Return CType(c, CheckEdit).Checked
+        If TypeOf c Is CheckBox Then Return CType(c, CheckBox).Checked
+        If TypeOf c Is RadioButton Then Return CType(c, RadioButton).Checked
+        If byIndex Then Return CType(c, ComboBoxEdit).SelectedIndex
+        Dim v = CType(c, BaseEdit).EditValue
+        If v Is Nothing OrElse IsDBNull(v) Then Return If(TypeOf c Is LookUpEdit, "-1", "")
+        Return CStr(v)
+    End Function
+
+    Private Sub SettingChanged(sender As Object, e As EventArgs)
+        If Loading OrElse DwgDB = "" Then Return
+        SaveSetting(CType(sender, Control))
+    End Sub
+
+    Private Sub SaveSetting(c As Control)
+        Dim m = Bound(c)
+        Us.SaveSettings("AlignmentDB", m(1), m(2), GetValue(c, m(3).StartsWith("#")))
+    End Sub
+
+    ''' <summary>Writes every mapped control back; the hosted rows save on their own Leave.</summary>
+    Public Sub SaveAll()
+        If DwgDB = "" Then Return
+        ActiveControl = Nothing
+        For Each c In Bound.Keys : SaveSetting(c) : Next
+    End Sub
+
+    Private Sub frmSymbols_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        SaveAll()
+    End Sub
+#End Region
+
+#Region "Lookups"
+    Private Shared Function Query(sql As String) As DataTable
+        Try
+            Return clsMain.CreateDatatable(sql)
+        Catch ex As Exception
+            Return New DataTable
+        End Try
+    End Function
+
+    Private Shared Sub Bind(lu As LookUpEdit, dt As DataTable, key As String, display As String)
+        Dim v = lu.EditValue
+        lu.Properties.DataSource = dt
+        lu.Properties.ValueMember = key
+        lu.Properties.DisplayMember = display
+        lu.EditValue = v
+    End Sub
+
+    Private Function TextStyleLookups() As LookUpEdit()
+        Return {CbTextStyle, CbTextStylePI, LookUpEdit1, LookUpEdit2, LookUpEdit3, CbElevationTextStyle, cbEQTextStyle, cbTOPTextStyle,
+                cbNGTextStyle, cbDOCTextStyle, cbChainageTextStyle, CbTextStyleStation, CbTextStyleDimension, CbTextStyleBOM,
+                CbTextStyleDesc, CbTextStyleBubble, CbTableTextStyle, cboTextStyles, CbtextStyleWeldStation, CbtextStyleWeldJointHeat}
+    End Function
+
+    Public Sub LoadTextStyles()
+        Dim dt = Query("SELECT TSYMID, Name FROM [TSYMTable] WHERE ([ProjID] = " & ProjectID & " OR [ProjID] = 0 OR [ProjID] IS NULL) AND ([Class] = 0 OR [Class] IS NULL) ORDER BY Name")
+        For Each lu In TextStyleLookups() : Bind(lu, dt, "TSYMID", "Name") : Next
+    End Sub
+
+    Public Sub LoadLinearStyles()
+        Dim dt = Query("SELECT LSYMID, Name FROM [LSYMTable] ORDER BY Name")
+        For Each lu In {CbLinearStyle, cbEQLinearStyle} : Bind(lu, dt, "LSYMID", "Name") : Next
+    End Sub
+
+    Public Sub LoadSurfaces()
+        Dim dt = Query("SELECT SID, Name FROM [Surface] WHERE AID = " & alignID & " ORDER BY Name")
+        Bind(cbTOPSurface, dt, "SID", "Name")
+        Bind(cbNGSurface, dt.Copy, "SID", "Name")
+        GridControl1.DataSource = dt.Copy
+    End Sub
+
+    Private Sub LoadLookups()
+        LoadTextStyles()
+        LoadLinearStyles()
+        LoadSurfaces()
+        Bind(DdBorder, Query("SELECT BID, BorderName FROM [Border] WHERE ProjID = " & ProjectID & " OR ProjID = 0 OR ProjID IS NULL ORDER BY BorderName"), "BID", "BorderName")
+        Bind(Cbogroup, Query("SELECT GroupID, Gr_name FROM [Group] WHERE AID = " & alignID & " ORDER BY Gr_name"), "GroupID", "Gr_name")
+        Dim layers = Query("SELECT LayerName FROM [Layer] WHERE ProjID = " & ProjectID & " OR ProjID = 0 OR ProjID IS NULL ORDER BY LayerName")
+        cbLayer.Properties.Items.Clear()
+        For Each r As DataRow In layers.Rows : cbLayer.Properties.Items.Add(r(0)) : Next
+        CbSCTables.Properties.Items.Clear()
+        For Each t In Query("SELECT name FROM sqlite_master WHERE type = 'table' AND name LIKE 'SC[_]%' ESCAPE '\' ORDER BY name").Rows.Cast(Of DataRow)
+            CbSCTables.Properties.Items.Add(t(0))
+        Next
+        lstmatcat1.Items.Clear()
+        For Each r As DataRow In Query("SELECT DISTINCT MatCategory FROM [MatCategory] ORDER BY MatCategory").Rows : lstmatcat1.Items.Add(r(0)) : Next
+        GridUserbands.DataSource = Query("SELECT UDBID, BName, Used, Title, Height FROM [UserDefBand] WHERE BID = " & Val(DdBorder.EditValue & ""))
+    End Sub
+
+    ''' <summary>The sheets of GroupID with their group's scale and neighbours, all chosen.</summary>
+    Public Sub LoadSheets()
+        Dim dt = Query("SELECT s.*, g.[scale] AS GrScale FROM [sheet] s INNER JOIN [Group] g ON s.GroupID = g.GroupID WHERE s.GroupID = " & GroupID & " ORDER BY s.SheetNo")
+        dt.Columns.Add("Draw", GetType(Boolean)).SetOrdinal(0)
+        dt.Columns.Add("Scale", GetType(Double))
+        dt.Columns.Add("Prevsheet", GetType(String))
+        dt.Columns.Add("Nextsheet", GetType(String))
+        For i = 0 To dt.Rows.Count - 1
+            Dim r = dt.Rows(i)
+            r("Draw") = True
+            r("Scale") = If(Val(r("GrScale") & "") > 0, Val(r("GrScale") & ""), If(GroupScale > 0, GroupScale, 1))
+            r("Prevsheet") = If(i > 0, dt.Rows(i - 1)("DWGName") & "", "")
+            r("Nextsheet") = If(i < dt.Rows.Count - 1, dt.Rows(i + 1)("DWGName") & "", "")
+        Next
+        Sheets = dt
+        lstsheets.DataSource = dt
+    End Sub
+
+    Private Sub frmSymbols_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        If DwgDB = "" Then Return
+        LoadLookups()
+        LoadSettings()
+        Loading = True
+        Cbogroup.EditValue = CLng(GroupID)
+        Loading = False
+        LoadSheets()
+    End Sub
+
+    Private Sub Cbogroup_EditValueChanged(sender As Object, e As EventArgs) Handles Cbogroup.EditValueChanged
+        If Loading OrElse Cbogroup.EditValue Is Nothing OrElse IsDBNull(Cbogroup.EditValue) Then Return
+        GroupID = CLng(Cbogroup.EditValue)
+        LoadSheets()
+    End Sub
+
+    Private Sub SelectAll(sender As Object, e As EventArgs) Handles CmdSelectAll1.Click, CmeUnSelectall1.Click
+        If Sheets Is Nothing Then Return
+        For Each r As DataRow In Sheets.Rows : r("Draw") = (sender Is CmdSelectAll1) : Next
+    End Sub
+#End Region
+
+#Region "Buttons"
+    Private Sub RefreshTextStyles(sender As Object, e As EventArgs) Handles btnRefreshText.Click, btnRefreshPI.Click, SimpleButton2.Click,
+            btnRefresh.Click, btnRefreshTextOwnerSta.Click, btnRefreshElevation.Click, btnRefreshEQTextStyle.Click, btnRefreshTOPTextStyle.Click,
+            btnRefreshNGTextStyles.Click, btnRefreshDOCTextStyles.Click, btnRefreshChainageTextStyle.Click, btnRefreshTextStation.Click,
+            btnRefreshTextDimension.Click, btnRefreshTextBOM.Click, btnRefreshTextDesc.Click, btnRefreshTextBubble.Click,
+            btnRefreshTableText.Click, btnRefreshTextStyles.Click, SimpleButton5.Click
+        LoadTextStyles()
+    End Sub
+
+    Private Sub RefreshLinearStyles(sender As Object, e As EventArgs) Handles btnRefreshLinear.Click, btnRefreshEQLinearStyle.Click
+        LoadLinearStyles()
+    End Sub
+
+    Private Sub RefreshSurfaces(sender As Object, e As EventArgs) Handles btnRefreshTOPSurfaces.Click, btnRefreshNGSurfaces.Click
+        LoadSurfaces()
+    End Sub
+
+    ' The style editors live on the switchboard's Text Styles page (as PI_table_Form's button reaches it).
+    Private Sub ShowStylePage(sender As Object, e As EventArgs) Handles CmdTextStyle.Click, cmdtsymPI.Click, SimpleButton3.Click,
+            SimpleButton4.Click, CmdTextStyleStationOwner.Click, CmdTextStyle1.Click, btnEQTextStyle.Click, btnTextStyle.Click,
+            CmdTextStyleStation.Click, CmdTextStyleDimension.Click, CmdTextStyleBOM.Click, CmdTextStyleDesc.Click, CmdTextStyleBubble.Click,
+            CmdTableTextStyle.Click, btnTextStyles.Click, SimpleButton6.Click, CmdLinearStyle.Click, btnEQLinearStyle.Click, CmdBorderEdit.Click
+        Dim sm = TryCast(Owner, SkylineMain)
+        If sm Is Nothing Then Return
+        sm.Show()
+        sm.navMain.SelectedPageIndex = 1
+        If sender Is CmdBorderEdit Then
+            sm.cboBorder.EditValue = DdBorder.EditValue
+            sm.navProject.SelectedPageIndex = 0
+        Else
+            sm.navProject.SelectedPageIndex = 3
+        End If
+        sm.BringToFront()
+    End Sub
+
+    ' Symbol and block pickers: a list of the project's symbols, or a drawing file for a block.
+    Private Sub cmdMPSymbol_Click(sender As Object, e As EventArgs) Handles cmdMPSymbol.Click
+        Dim menu As New ContextMenuStrip
+        For Each r As DataRow In Query("SELECT SymID, SYM_Name FROM [Symbol] ORDER BY SYM_Name").Rows
+            Dim id = r("SymID")
+            menu.Items.Add(r("SYM_Name") & "", Nothing, Sub() tbMPSymbol.EditValue = CStr(id))
+        Next
+        menu.Show(cmdMPSymbol, New Point(0, cmdMPSymbol.Height))
+    End Sub
+
+    Private Sub PickBlock(sender As Object, e As EventArgs) Handles CmdSelectNorthArrow.Click, CmdUseblock.Click
+        Using dlg As New OpenFileDialog With {.Filter = "Drawing (*.dwg)|*.dwg|All files|*.*"}
+            If dlg.ShowDialog(Me) <> DialogResult.OK Then Return
+            If sender Is CmdUseblock Then TbStationBlock.EditValue = dlg.FileName : CbUseBlock.Checked = True Else TbNorthArrow.EditValue = dlg.FileName
+        End Using
+    End Sub
+
+    Private Sub btnSetBOMOrder_Click(sender As Object, e As EventArgs) Handles btnSetBOMOrder.Click
+        Call New frmBOMOrder().Show(Me)
+    End Sub
+
+    Private Sub cmdGraphView_Click(sender As Object, e As EventArgs) Handles cmdGraphView.Click
+        Call New frmGraphView().Show(Me)
+    End Sub
+
+    Private Sub CmdStationFilters_Click(sender As Object, e As EventArgs) Handles CmdStationFilters.Click
+        Hide()
+        Call New FormFilters With {.Mainform = Me}.Show()
+    End Sub
+
+    Private Sub CmdInsertTablepi_Click(sender As Object, e As EventArgs) Handles CmdInsertTablepi.Click, SimpleButton1.Click
+        Dim f As New PI_table_Form With {.ProjectID = ProjectID, .AlignID = alignID, .ConnectionString = DwgDB}
+        f.Show(Me)
+    End Sub
+
+    Private Sub btnCalcDOC_Click(sender As Object, e As EventArgs) Handles btnCalcDOC.Click
+        Utl.calcDOC(CLng(Val(cbTOPSurface.EditValue & "")), CLng(Val(cbNGSurface.EditValue & "")))
+        meditDOC.EditValue = "Depth of cover calculated " & Now.ToString("g")
+    End Sub
+
+    ''' <summary>The grid's vertical range from the centerline's profile, or the chosen Progen surface.</summary>
+    Public Sub CalculateRange()
+        ProfMnEl = 0 : ProfMxEl = 0
+        If cbProgenDB.Checked AndAlso Val(cbTOPSurface.EditValue & "") > 0 Then
+            Utl.readProgenDBProfile(CInt(Val(cbTOPSurface.EditValue & "")))
+        Else
+            Utl.readProfile(CInt(alignID), CDbl(TbOffset.EditValue), CDbl(tbMinElev.EditValue), CDbl(tbMaxElev.EditValue), Not cbIncludecl.Checked)
+        End If
+        txtVertRangeMin.EditValue = CStr(Math.Floor(ProfMnEl))
+        txtVertRangeMax.EditValue = CStr(Math.Ceiling(ProfMxEl))
+        lblRange.Text = (Math.Ceiling(ProfMxEl) - Math.Floor(ProfMnEl)).ToString
+    End Sub
+
+    Private Sub cmdCalRange_Click(sender As Object, e As EventArgs) Handles cmdCalRange.Click, CmdProgen.Click
+        CalculateRange()
+    End Sub
+#End Region
+
+#Region "Create / Update Sheets"
+    Private Sub CmdExecute_Click(sender As Object, e As EventArgs) Handles CmdExecute.Click
+        SaveAll()
+        DrawSheets()
+    End Sub
+
+    Private Function Band(draw As CheckEdit, update As CheckEdit) As Boolean
+        Return If(XtraTabControl2.SelectedTabPage Is UpdateTab, update IsNot Nothing AndAlso update.Checked, draw.Checked)
+    End Function
+
+    Private Sub Run(sheet As Object, name As String, job As Action)
+        Try
+            job()
+        Catch ex As Exception
+            RunErrors.Add(sheet & " " & name & ": " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>Draws the chosen bands of each chosen sheet into paper space; returns the number of sheets done.</summary>
+    Public Function DrawSheets() As Integer
+        RunErrors.Clear()
+        If Sheets Is Nothing Then LoadSheets()
+        If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
+        ThisDrawing = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        Dim bid = If(Val(DdBorder.EditValue & "") > 0, CInt(Val(DdBorder.EditValue & "")), BorderID)
+        Utl.readBorder(bid)
+        Dim bdr = Query("SELECT BorderName, Path FROM [Border] WHERE BID = " & bid)
+        Dim bdrName = If(bdr.Rows.Count = 0, "", If(IO.File.Exists(bdr.Rows(0)("Path") & ""), bdr.Rows(0)("Path") & "", bdr.Rows(0)("BorderName") & ""))
+        Utl.readAlign(CInt(alignID))
+        Dim n As Integer
+        Utl.calc_shtStas(n, 0, 0)
+        Utl.readCodes(AllCodes)
+        staprecision = CInt(Val(StaPrec.EditValue & ""))
+        Dim maxL = CDbl(SpMaxLeft.EditValue), maxR = CDbl(SpMaxright.EditValue)
+        Dim profile = Band(CbProfileDraw, CbProfile)
+        If profile Then Utl.readProfile(CInt(alignID), CDbl(TbOffset.EditValue), CDbl(tbMinElev.EditValue), CDbl(tbMaxElev.EditValue), Not cbIncludecl.Checked)
+        Dim userBands = Band(CbUserBandsDraw, CbUserBands) AndAlso Query("SELECT UDBID FROM [UserDefBand] WHERE Used <> 0 AND BID = " & bid).Rows.Count > 0
+        If userBands Then Utl.readUserBandsLocByBdr(bid)
+
+        Dim status As New frmStatus
+        status.Show()
+        glbExit = 0
+        Dim done = 0
+        Dim chosen = Sheets.Rows.Cast(Of DataRow).Where(Function(r) r("Draw") IsNot DBNull.Value AndAlso CBool(r("Draw"))).ToList
+        For Each sht In chosen
+            If glbExit = 1 Then Exit For
+            Dim i = Sheets.Rows.IndexOf(sht)
+            Dim name = sht("DWGName") & ""
+            Dim beg = CDbl(sht("Beg_Sta")), [end] = CDbl(sht("End_Sta"))
+            Dim SF = CDbl(sht("Scale"))
+            Dim dist = If(bViewportScale, [end] - beg, ([end] - beg) / SF)
+            Dim pitch = (ActiveBorder.BdrDrwL + 2 * ActiveBorder.BdrDrwXD + 2) * If(bViewportScale, SF, 1)
+            Dim X = ActiveBorder.BdrX + i * pitch, Y = ActiveBorder.BdrY
+            Dim pt() As Double = {X, Y, 0}
+            status.txtStatus.Text = "Sheet " & name
+            If Band(CbBorderDraw, cbborder) AndAlso bdrName <> "" Then
+                Run(name, "border", Sub()
+                                        Dim hgt = SF, blk As Autodesk.AutoCAD.Interop.Common.AcadBlockReference = Nothing
+                                        Drw.InsertPSBorder(bdrName, pt, hgt, CStr(alignID), ActiveBorder.bdrlayer, CInt(sht("SheetNo")), CInt(sht("SID")), ActiveBorder, sht, blk)
+                                    End Sub)
+            End If
+            If Band(CbMatchLinesDraw, CbUpMatchlines) Then Run(name, "matchlines", Sub() Drw.DrawPSMLines(X, Y, dist, dist, i, SF, 0, sht))
+            If Band(CBStationingDraw, CbStation) Then
+                Run(name, "stations", Sub()
+                                          Utl.readAllStas(CInt(alignID), maxL, maxR, 1, staprecision, True, beg, [end])
+                                          Drw.DrawPSStations(pt, SF, i, dist, dist, ActiveBorder, sht, AllDesc, AllCodes, status)
+                                      End Sub)
+            End If
+            If Band(CbPIBandDraw, CbPIband) Then
+                Run(name, "PIs", Sub()
+                                     Utl.readAllStas(CInt(alignID), maxL, maxR, 3, staprecision, True, beg, [end])
+                                     Drw.DrawPSPIs(pt, 0.08, Us.GetSettings("AlignmentDB", "SheetExtract", "PILayer", "TEXT_PI", "<DEFAULT>", "<NA>"), SF, i, dist, sht)
+                                 End Sub)
+            End If
+            If Band(CbDefBandsDraw, CbDefAngle) Then Run(name, "deflection angles", Sub() Drw.DrawPSDefAngleBand(pt, dist, i, SF, sht))
+            If Band(CbOwnerShipDraw, CbOwnership) Then
+                Run(name, "ownership plan", Sub() Drw.DrawPSOwnerPlan(X, Y, dist, i, SF))
+                If CbTable.Checked Then Run(name, "ownership table", Sub() Drw.DrawPSOwnTable(X, Y, dist, i, SF, sht))
+            End If
+            If Band(CbEventFeaturesDraw, CbEfeatures) Then
+                Run(name, "material band", Sub() Drw.DrawPSMaterial(X, Y, dist, i, SF))
+                Run(name, "material table", Sub() Drw.DrawPSMatTable(X, Y, dist, i, SF, True, sht))
+                If Cbbom.Checked Then Run(name, "BOM", Sub() Drw.DrawBOMTable(X, Y, dist, i, SF, True, sht))
+            End If
+            If Band(CbEnvironmentalDraw, CbEnvironment) Then Run(name, "environmental", Sub() Drw.DrawPSEnvironmental(X, Y, dist, i, SF, sht))
+            If Band(CbWeldBandsDraw, CbWeldBands) Then
+                Run(name, "weld band", Sub() Drw.DrawPSWeldBand(X, Y, dist, i, SF, sht))
+                Run(name, "weld table", Sub() Drw.DrawWeldTable(X, Y, dist, i, SF, True, sht))
+            End If
+            If Band(chkSurfacesDraw, chkSurfaces) Then
+                If chkChainage.Checked Then Run(name, "chainage", Sub() Drw.DrawProfileStationing(dist, beg, [end], i, sht))
+                If chkTopOfPipe.Checked Then Run(name, "top of pipe", Sub() Drw.DrawProgenTopOfPipe(dist, beg, [end], i, sht))
+                If chkNaturalGround.Checked Then Run(name, "natural ground", Sub() Drw.DrawProgenNaturalGround(dist, beg, [end], i, sht))
+                If chkDepthOfCover.Checked Then Run(name, "depth of cover", Sub() Drw.DrawProgenDepthOfCover(dist, beg, [end], i, sht))
+            End If
+            If userBands Then
+                For k = 0 To AllUserBandsLoc.GetUpperBound(1)
+                    Dim kk = k
+                    Run(name, "user band " & AllUserBandsLoc(2, k), Sub()
+                                                                       Dim cnt = Utl.readUserBands(AllUserBandsLoc(2, kk))
+                                                                       For b = 0 To cnt - 1
+                                                                           Drw.DrawUserBandPT(X, Y, dist, i, SF, AllUserBands(2, b), kk, b, sht)
+                                                                       Next
+                                                                   End Sub)
+                Next
+            End If
+            If profile Then
+                Run(name, "grid", Sub() Drw.DrawPSGrid(X, Y, dist, i, SF, sht, 0))
+                Run(name, "profile", Sub()
+                                         Utl.calc_shtProf(beg, [end])
+                                         Drw.DrawShtProfile("PROFILE", beg, [end], i, shtProfPts, dist, sht)
+                                     End Sub)
+            End If
+            done += 1
+            status.IncreaseProgress(1, chosen.Count)
+        Next
+        status.Close()
+        Return done
+    End Function
+#End Region
+End Class

@@ -1,0 +1,161 @@
+Imports System.Reflection
+Imports Mono.Data.Sqlite
+Imports DevExpress.XtraEditors
+Imports AcadHost
+
+' frmSymbols ("Create / Update Sheets") behind the licence gate: a project, a centerline with points and a group of
+' two sheets; the form draws the chosen bands into the host stand-in's drawing and keeps its settings.
+<Collection("Skyline globals")>
+Public Class SheetsTests
+    Implements IDisposable
+
+    Private Shared ReadOnly SkylineAsm As Assembly = GetType(Skyline.frmSymbols).Assembly
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "skyline_sheets_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _file As String
+
+    Private Shared Property G(name As String) As Object
+        Get
+            Dim m = SkylineAsm.GetType("Skyline.Skyline_Globals", True)
+            Dim f = m.GetField(name)
+            Return If(f IsNot Nothing, f.GetValue(Nothing), m.GetProperty(name).GetValue(Nothing))
+        End Get
+        Set(value As Object)
+            Dim m = SkylineAsm.GetType("Skyline.Skyline_Globals", True)
+            Dim f = m.GetField(name)
+            If f IsNot Nothing Then f.SetValue(Nothing, value) Else m.GetProperty(name).SetValue(Nothing, value)
+        End Set
+    End Property
+
+    Public Sub New()
+        Directory.CreateDirectory(_dir)
+        _file = DataTests.MakeSeed(Path.Combine(_dir, "Skyline.mdb"))
+        Dim border = Path.Combine(_dir, "PLANBORDER.dwg")
+        System.IO.File.WriteAllText(border, "")
+        Exec("INSERT INTO [Project] (ProjID, Name, Description, Units, ProjType, Path) VALUES (1, 'Line 1', 'first line', 0, 1, '')",
+             "INSERT INTO [Alignment] (AID, ProjID, Name, Description, Handle, EType, Beg_Station, Active) VALUES (1, 1, 'CL-1', 'main', 'A1', 'AcDb2dPolyline', 0, -1)",
+             "INSERT INTO [Point] (AID, Type, Station, EQStation, slopestation, StaDisplay, desc, Code, x, Y, z, offset, Bulge) VALUES " &
+             "(1, 0, 0, 0, 0, 1, 'BEGIN STA.', 'PI', 0, 0, 0, 0, 0), (1, 1, 50, 50, 50, 1, 'FENCE', 'FN', 50, 0, 0, 0, 0), " &
+             "(1, 1, 150, 150, 150, 1, 'ROAD', 'RD', 150, 0, 0, 0, 0), (1, 0, 200, 200, 200, 1, 'END STA.', 'PI', 200, 0, 0, 0, 0)",
+             "INSERT INTO [Group] (GroupID, AID, Gr_name, Gr_Description, scale, BorderID, statype, Overlap, Perp2Line) VALUES (1, 1, 'G-1', 'first', '10', 1, 0, 0, 0)",
+             "INSERT INTO [Sheet] (SID, SheetNo, GroupID, AID, Beg_Sta, End_Sta, Beg_StaEQ, End_StaEQ, DWGName, dwgno, VOffset, Modified) VALUES " &
+             "(1, 1, 1, 1, 0, 100, 0, 100, 'SHT-1', '1', 0, 0), (2, 2, 1, 1, 100, 200, 100, 200, 'SHT-2', '2', 0, 0)",
+             "INSERT INTO [Border] (BID, BorderName, Path, Layer, ProjID, InsertX, InsertY, LenDrawArea, HgtDrawArea, XDistDrawArea, YDistDrawArea, " &
+             "HeightStaBnd, YDistStaBnd, XDistKeyPlan, YDistKeyPlan, LenKeyPlan, HgtKeyPlan) VALUES " &
+             "(1, 'PLANBORDER', '" & border & "', 'BORDER', 1, 0, 0, 10, 4, 1, 3, 2, 1, 0, 0, 0, 0)",
+             "INSERT INTO [TSYMTable] (TSYMID, Name, Class) VALUES (1, 'Standard', 0)")
+        CloseDb()
+        Dim cs = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/\Skyline.mdb;Persist Security Info=False;"
+        G("ConnectionType") = Skyline.BSD_DataTypes.ConnectionType.MSAccess
+        G("AlignDB") = cs : G("SeedDB") = cs : G("DwgDB") = cs
+        ' What the switchboard holds after a check-out, a project, a centerline and a group.
+        G("licenseType") = CShort(0) : G("_isLicensed") = True
+        G("ProjectID") = 1L : G("alignID") = 1L : G("GroupID") = 1L : G("BorderID") = 1 : G("GroupScale") = 10.0
+        HostSession.EchoToConsole = False
+        HostSession.NewSession()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            f.Dispose()
+        Next
+        CloseDb()
+        G("DwgDB") = "" : G("AlignDB") = "" : G("SeedDB") = ""
+        G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L : G("_isLicensed") = False
+        Try
+            Directory.Delete(_dir, True)
+        Catch
+        End Try
+    End Sub
+
+    Private Sub Exec(ParamArray sqls() As String)
+        Using cn As New SqliteConnection("Data Source=" & _file)
+            cn.Open()
+            For Each q In sqls
+                Using cmd = cn.CreateCommand()
+                    cmd.CommandText = q
+                    cmd.ExecuteNonQuery()
+                End Using
+            Next
+        End Using
+    End Sub
+
+    Private Shared Sub CloseDb()
+        Dim db = CType(G("globalDbs"), ADODB.Connection)
+        If db.State <> 0 Then db.Close()
+    End Sub
+
+    Private Shared Function Open() As Skyline.frmSymbols
+        Dim f As New Skyline.frmSymbols
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Shared Function C(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ' Only the named switches of the Draw page stay on.
+    Private Shared Sub DrawOnly(f As Form, ParamArray names() As String)
+        For Each ce In C(Of Control)(f, "DrawTab").Controls.OfType(Of CheckEdit)()
+            If TypeOf ce.Tag Is String Then ce.Checked = names.Contains(ce.Name)
+        Next
+    End Sub
+
+    Private Shared Function Drawn(layer As String) As List(Of String)
+        Return HostSession.History.Where(Function(l) l.IndexOf(layer, StringComparison.OrdinalIgnoreCase) >= 0 AndAlso Not l.StartsWith("Command")).ToList()
+    End Function
+
+    <Fact>
+    Public Sub CreateUpdateSheetsDrawsTheChosenBandsOfEachSheet()
+        Dim f = Open()
+        Assert.Equal(2, f.Sheets.Rows.Count)
+        DrawOnly(f, "CbBorderDraw", "CbMatchLinesDraw", "CBStationingDraw")
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Empty(f.RunErrors)
+        ' One border per sheet, the two matchlines of each sheet, and the station labels of the points on it.
+        Assert.Equal(2, Drawn("BORDER").Count)
+        Assert.True(Drawn("MatchLine").Count >= 4, String.Join(vbLf, HostSession.History))
+        Assert.Contains(HostSession.History, Function(l) l.Contains("FENCE"))
+        Assert.Contains(HostSession.History, Function(l) l.Contains("ROAD"))
+        ' Switched off: no PI band.
+        Assert.Empty(Drawn("TEXT_PI"))
+    End Sub
+
+    <Fact>
+    Public Sub OnlyChosenSheetsAndTheUpdatePagesSwitchesAreUsedOnUpdate()
+        Dim f = Open()
+        DrawOnly(f, "CBStationingDraw")
+        C(Of CheckEdit)(f, "cbborder").Checked = True
+        C(Of CheckEdit)(f, "CbStation").Checked = False
+        C(Of DevExpress.XtraTab.XtraTabControl)(f, "XtraTabControl2").SelectedTabPage = C(Of DevExpress.XtraTab.XtraTabPage)(f, "UpdateTab")
+        f.Sheets.Rows(1)("Draw") = False
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Single(Drawn("BORDER"))
+        Assert.DoesNotContain(HostSession.History, Function(l) l.Contains("FENCE"))
+        Assert.Contains(HostSession.History, Function(l) l.Contains("SHT-1") OrElse l.Contains("BORDER"))
+    End Sub
+
+    <Fact>
+    Public Sub AChangedSettingSurvivesClosingAndReopeningTheForm()
+        Dim f = Open()
+        C(Of TextEdit)(f, "tbMLPrefix").EditValue = "KP "
+        C(Of CheckEdit)(f, "CbPIBandDraw").Checked = True
+        C(Of SpinEdit)(f, "SpMaxLeft").EditValue = 25D
+        f.Close()
+
+        ' The drawing routines read the same keys.
+        Dim us As New Skyline.BSD_Settings
+        Assert.Equal("KP ", us.GetSettings("AlignmentDB", "SheetExtract", "MLPrefix", "STA. ", "<DEFAULT>", "<NA>"))
+        Assert.Equal(25.0, CDbl(us.GetSettings("AlignmentDB", "SheetExtract", "MaxOff", "10", "<DEFAULT>", "<NA>")))
+
+        Dim again = Open()
+        Assert.Equal("KP ", CStr(C(Of TextEdit)(again, "tbMLPrefix").EditValue))
+        Assert.True(C(Of CheckEdit)(again, "CbPIBandDraw").Checked)
+        Assert.Equal(25D, CDec(C(Of SpinEdit)(again, "SpMaxLeft").EditValue))
+    End Sub
+End Class
