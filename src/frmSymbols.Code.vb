@@ -276,7 +276,20 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         For r = 0 To owners.Length - 1 : owners(r).Tag = (r + 1) & "Owner" : Next
         EnvirDataRow_Ctrl1.Tag = "1Env"
         WeldDataRow_Ctrl1.Tag = "1" : WeldDataRow_Ctrl2.Tag = "2" : WeldDataRow_Ctrl3.Tag = "3"
+        ' A band's settings page is on the tab strip while its Draw switch is on.
+        For Each kv In BandPages()
+            Dim sw = kv.Key, pg = kv.Value
+            AddHandler sw.CheckedChanged, Sub() pg.PageVisible = sw.Checked
+        Next
     End Sub
+
+    Private Function BandPages() As Dictionary(Of CheckEdit, DevExpress.XtraTab.XtraTabPage)
+        Return New Dictionary(Of CheckEdit, DevExpress.XtraTab.XtraTabPage) From {
+            {CbProfileDraw, pageProfile}, {chkSurfacesDraw, pageSurfaceDef}, {CbEventFeaturesDraw, pageEventFeatures},
+            {CBStationingDraw, pageStationing}, {CbOwnerShipDraw, pageOwnership}, {CbPIBandDraw, pagePI},
+            {CbEnvironmentalDraw, pageEnvironmental}, {CbMatchLinesDraw, pageMatchlines}, {CbUserBandsDraw, pageUserDefined},
+            {CbWeldBandsDraw, pageWeld}, {CbKeyPlanDraw, pageKeyPlan}}
+    End Function
 
 #Region "Settings"
     Private Iterator Function MapEntries() As IEnumerable(Of String())
@@ -297,9 +310,10 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         Return def
     End Function
 
+    ' By field, not by the control tree: the band pages stay off the tab strip until their band is switched on.
     Private Function Find(name As String) As Control
-        Dim hits = Controls.Find(name, True)
-        Return If(hits.Length > 0, hits(0), Nothing)
+        Dim p = GetType(frmSymbols).GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public)
+        Return If(p Is Nothing, Nothing, TryCast(p.GetValue(Me), Control))
     End Function
 
     ''' <summary>Sets every mapped control from the project's settings and hooks its change to a save.</summary>
@@ -329,6 +343,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
             Loading = False
         End Try
         ObHwy.Checked = Not ObRR.Checked
+        For Each kv In BandPages() : kv.Value.PageVisible = kv.Key.Checked : Next
     End Sub
 
     Private Shared Sub SetValue(c As Control, v As Object, byIndex As Boolean)
@@ -578,8 +593,10 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         DrawSheets()
     End Sub
 
+    Private Updating As Boolean
+
     Private Function Band(draw As CheckEdit, update As CheckEdit) As Boolean
-        Return If(XtraTabControl2.SelectedTabPage Is UpdateTab, update IsNot Nothing AndAlso update.Checked, draw.Checked)
+        Return If(Updating, update.Checked, draw.Checked)
     End Function
 
     Private Sub Run(sheet As Object, name As String, job As Action)
@@ -593,6 +610,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
     ''' <summary>Draws the chosen bands of each chosen sheet into paper space; returns the number of sheets done.</summary>
     Public Function DrawSheets() As Integer
         RunErrors.Clear()
+        Updating = XtraTabControl2.SelectedTabPage Is UpdateTab
         If Sheets Is Nothing Then LoadSheets()
         If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
         ThisDrawing = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(

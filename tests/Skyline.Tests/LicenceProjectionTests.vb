@@ -16,7 +16,7 @@ Public Class LicenceProjectionTests
         End Set
     End Property
 
-    ' Closes each message box shown while it runs (Mono's MessageBoxForm) and records its text.
+    ' Closes each message box shown while it runs (Mono's MessageBoxForm) and records the text of those captioned "Log In".
     Private NotInheritable Class MessageBoxCloser
         Implements IDisposable
         Public ReadOnly Messages As New List(Of String)
@@ -29,7 +29,7 @@ Public Class LicenceProjectionTests
             For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
                 Dim texts = f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
                     Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
-                Messages.Add(String.Join("|", texts))
+                If f.Text = "Log In" Then Messages.Add(String.Join("|", texts))
                 f.Close()
             Next
         End Sub

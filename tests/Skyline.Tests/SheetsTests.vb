@@ -143,8 +143,8 @@ Public Class SheetsTests
     <Fact>
     Public Sub AChangedSettingSurvivesClosingAndReopeningTheForm()
         Dim f = Open()
+        C(Of CheckEdit)(f, "CbMatchLinesDraw").Checked = True
         C(Of TextEdit)(f, "tbMLPrefix").EditValue = "KP "
-        C(Of CheckEdit)(f, "CbPIBandDraw").Checked = True
         C(Of SpinEdit)(f, "SpMaxLeft").EditValue = 25D
         f.Close()
 
@@ -155,7 +155,7 @@ Public Class SheetsTests
 
         Dim again = Open()
         Assert.Equal("KP ", CStr(C(Of TextEdit)(again, "tbMLPrefix").EditValue))
-        Assert.True(C(Of CheckEdit)(again, "CbPIBandDraw").Checked)
+        Assert.True(C(Of CheckEdit)(again, "CbMatchLinesDraw").Checked)
         Assert.Equal(25D, CDec(C(Of SpinEdit)(again, "SpMaxLeft").EditValue))
     End Sub
 End Class
