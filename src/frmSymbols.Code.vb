@@ -607,6 +607,25 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         End Try
     End Sub
 
+    ''' <summary>The sheet's viewport over the drawing area: centred on the sheet's middle station, turned so the centerline runs across.</summary>
+    Private Sub PlanView(pt() As Double, beg As Double, [end] As Double, SF As Double)
+        Dim k = If(bViewportScale, SF, 1)
+        Utl.calc_ptFromHSta(beg)
+        Dim bx = ptCalcX, by = ptCalcY
+        Utl.calc_ptFromHSta([end])
+        Dim ang = Math.Atan2(ptCalcY - by, ptCalcX - bx)
+        If Not CbLeftToRight.Checked Then ang += Math.PI
+        Dim id = AcadUtil.CreateViewport(New Autodesk.AutoCAD.Geometry.Point3d(pt(0) + (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * k, pt(1) + (ActiveBorder.BdrDrwYD + ActiveBorder.BdrDrwH * 0.5) * k, 0),
+                                ActiveBorder.BdrDrwL * k, ActiveBorder.BdrDrwH * k, -ang, "VIEWPORT", SF, New Autodesk.AutoCAD.Geometry.Point3d((bx + ptCalcX) / 2, (by + ptCalcY) / 2, 0))
+        ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
+        ' The bands that look through the plan view use this sheet's viewport.
+        ThisDrawing.MSpace = False
+        If id.IsNull Then Return
+        Using tr = id.Database.TransactionManager.StartTransaction()
+            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CVPORT", CType(tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Viewport).Number)
+        End Using
+    End Sub
+
     ''' <summary>Draws the chosen bands of each chosen sheet into paper space; returns the number of sheets done.</summary>
     Public Function DrawSheets() As Integer
         RunErrors.Clear()
@@ -615,6 +634,8 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
         ThisDrawing = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(
             Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        ' The sheets are laid out in paper space.
+        ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
         Dim bid = If(Val(DdBorder.EditValue & "") > 0, CInt(Val(DdBorder.EditValue & "")), BorderID)
         Utl.readBorder(bid)
         Dim bdr = Query("SELECT BorderName, Path FROM [Border] WHERE BID = " & bid)
@@ -652,6 +673,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
                                         Drw.InsertPSBorder(bdrName, pt, hgt, CStr(alignID), ActiveBorder.bdrlayer, CInt(sht("SheetNo")), CInt(sht("SID")), ActiveBorder, sht, blk)
                                     End Sub)
             End If
+            If Band(CbPlanViewDraw, cbPLanView) Then Run(name, "plan view", Sub() PlanView(pt, beg, [end], SF))
             If Band(CbMatchLinesDraw, CbUpMatchlines) Then Run(name, "matchlines", Sub() Drw.DrawPSMLines(X, Y, dist, dist, i, SF, 0, sht))
             If Band(CBStationingDraw, CbStation) Then
                 Run(name, "stations", Sub()

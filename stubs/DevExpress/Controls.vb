@@ -979,11 +979,15 @@ Namespace DevExpress.XtraEditors
                 Return _list.SelectedIndices.Cast(Of Integer).ToList()
             End Get
         End Property
+        Private _selMode As SelectionMode = SelectionMode.One
+        ''' <summary>Kept as given; a checked list shows single selection, as WinForms' CheckedListBox allows no other.</summary>
         Public Property SelectionMode As SelectionMode
             Get
-                Return _list.SelectionMode
+                Return _selMode
             End Get
             Set(v As SelectionMode)
+                _selMode = v
+                If TypeOf _list Is CheckedListBox AndAlso (v = SelectionMode.MultiExtended OrElse v = SelectionMode.MultiSimple) Then v = SelectionMode.One
                 _list.SelectionMode = v
             End Set
         End Property
@@ -1097,9 +1101,6 @@ Namespace DevExpress.XtraEditors
         Public Function GetItemRectangle(index As Integer) As Rectangle
             Return _list.GetItemRectangle(index)
         End Function
-        Public Sub Refresh2()
-            _list.Refresh()
-        End Sub
         Protected Overrides Sub OnFontChanged(e As EventArgs)
             MyBase.OnFontChanged(e)
             If _list IsNot Nothing Then _list.Font = Font

@@ -472,7 +472,6 @@ Namespace DevExpress.XtraEditors
         End Property
         Public Property ErrorIconAlignment As ErrorIconAlignment = ErrorIconAlignment.MiddleRight
         Public Property ErrorIcon As Image
-        Public Property CausesValidation2 As Boolean
         Public Function DoValidate() As Boolean
             Dim e As New CancelEventArgs()
             OnValidating(e)
@@ -648,7 +647,7 @@ Namespace DevExpress.XtraEditors
             If Box IsNot Nothing Then Box.DeselectAll()
             If Combo IsNot Nothing Then Combo.SelectionLength = 0
         End Sub
-        Public Shadows Sub [Select](start As Integer, length As Integer)
+        Public Overloads Sub [Select](start As Integer, length As Integer)
             If Box IsNot Nothing Then Box.Select(start, length)
             If Combo IsNot Nothing Then Combo.Select(start, length)
         End Sub
@@ -1206,6 +1205,8 @@ Namespace DevExpress.XtraEditors
             If cb Is Nothing Then Return
             Dim i = ItemIndex
             Dim t = GetDisplayText()
+            Dim v = EditValue
+            If t = "" AndAlso (v Is Nothing OrElse IsDBNull(v)) AndAlso Not cb.Focused Then t = Properties.NullText
             Sync(Sub()
                      If i < cb.Items.Count AndAlso cb.SelectedIndex <> i Then cb.SelectedIndex = i
                      If cb.Text <> t Then cb.Text = t
@@ -1261,9 +1262,6 @@ Namespace DevExpress.XtraEditors
             Dim v = String.Join(Sep, Properties.Items.Where(Function(i) i.CheckState = CheckState.Checked).Select(Function(i) Convert.ToString(i.Value)))
             SetEditValue(If(v = "", Nothing, CObj(v)))
         End Sub
-        Public Sub SetEditValue(value As Object, Optional dummy As Boolean = False)
-            MyBase.SetEditValue(value)
-        End Sub
         Public Sub CheckAll()
             For Each it In Properties.Items
                 it.CheckState = CheckState.Checked
@@ -1274,9 +1272,6 @@ Namespace DevExpress.XtraEditors
             For Each it In Properties.Items
                 it.CheckState = CheckState.Unchecked
             Next
-            UpdateValueFromItems()
-        End Sub
-        Public Sub RefreshEditValue2()
             UpdateValueFromItems()
         End Sub
         Protected Overrides Sub OnClickButton(b As EditorButton)

@@ -657,7 +657,6 @@ Namespace DevExpress.XtraEditors.Repository
     Public Class RepositoryItemBaseSpinEdit
         Inherits RepositoryItemButtonEdit
         Public Property SpinStyle As SpinStyles
-        Public Property AllowNullInput As DefaultBoolean
         Protected Overrides ReadOnly Property DefaultButtonKind As ButtonPredefines
             Get
                 Return ButtonPredefines.SpinUp

@@ -49,9 +49,8 @@ Public Class LicenceProjectionTests
         settings.Item("MyId") = ""
         settings.Item("MyPwd") = ""
         Globals("_isLicensed") = False
-        ' The switchboard SkylineMain (another part) when present, else a plain form standing in for it.
-        Dim mainType = SkylineAsm.GetType("Skyline.SkylineMain")
-        Dim main As Form = If(mainType Is Nothing, New Form(), CType(Activator.CreateInstance(mainType), Form))
+        ' As SkylineMain's Load does: the sign-in form with the switchboard as its MainForm.
+        Dim main As New Skyline.SkylineMain()
         Dim login As New Skyline.LoginForm With {.MainForm = main}
         Using closer As New MessageBoxCloser()
             login.Show()
@@ -69,7 +68,7 @@ Public Class LicenceProjectionTests
         End Using
         Assert.False(CBool(Globals("_isLicensed")))
         Assert.Empty(Application.OpenForms.OfType(Of Skyline.ValidateLicense)())
-        If mainType IsNot Nothing Then Assert.False(CBool(CallByName(main, "CboProj", CallType.Get).Enabled))
+        Assert.False(main.CboProj.Enabled)
         login.Dispose()
         main.Dispose()
     End Sub

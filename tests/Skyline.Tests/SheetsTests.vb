@@ -42,14 +42,15 @@ Public Class SheetsTests
              "INSERT INTO [Border] (BID, BorderName, Path, Layer, ProjID, InsertX, InsertY, LenDrawArea, HgtDrawArea, XDistDrawArea, YDistDrawArea, " &
              "HeightStaBnd, YDistStaBnd, XDistKeyPlan, YDistKeyPlan, LenKeyPlan, HgtKeyPlan) VALUES " &
              "(1, 'PLANBORDER', '" & border & "', 'BORDER', 1, 0, 0, 10, 4, 1, 3, 2, 1, 0, 0, 0, 0)",
-             "INSERT INTO [TSYMTable] (TSYMID, Name, Class) VALUES (1, 'Standard', 0)")
+             "INSERT INTO [TSYMTable] (TSYMID, Name, ProjID, Class, Height, Heightacad, Angle, Font, Fontacad, Width, Widthacad, Color, Style, Oblique, Layer, Justification) " &
+             "VALUES (1, 'Stations', 1, 0, 0.08, 0.08, 90, 'romans.shx', 'romans.shx', 1, 1, '7', 'Stations', 0, 'STATIONTEXT', 'BottomLeft')")
         CloseDb()
         Dim cs = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/\Skyline.mdb;Persist Security Info=False;"
         G("ConnectionType") = Skyline.BSD_DataTypes.ConnectionType.MSAccess
         G("AlignDB") = cs : G("SeedDB") = cs : G("DwgDB") = cs
         ' What the switchboard holds after a check-out, a project, a centerline and a group.
         G("licenseType") = CShort(0) : G("_isLicensed") = True
-        G("ProjectID") = 1L : G("alignID") = 1L : G("GroupID") = 1L : G("BorderID") = 1 : G("GroupScale") = 10.0
+        G("ProjectID") = 1L : G("alignID") = 1L : G("GroupID") = 1L : G("BorderID") = 1 : G("GroupScale") = 10.0 : G("MastDWG") = "CL-1.dwg"
         HostSession.EchoToConsole = False
         HostSession.NewSession()
     End Sub
@@ -106,20 +107,31 @@ Public Class SheetsTests
         Return HostSession.History.Where(Function(l) l.IndexOf(layer, StringComparison.OrdinalIgnoreCase) >= 0 AndAlso Not l.StartsWith("Command")).ToList()
     End Function
 
+    ' The x of an echoed text's insertion point.
+    Private Shared Function X(line As String) As Double
+        Dim at = line.Substring(line.IndexOf(" at (") + 5)
+        Return Double.Parse(at.Substring(0, at.IndexOf(","c)), Globalization.CultureInfo.InvariantCulture)
+    End Function
+
     <Fact>
     Public Sub CreateUpdateSheetsDrawsTheChosenBandsOfEachSheet()
         Dim f = Open()
         Assert.Equal(2, f.Sheets.Rows.Count)
-        DrawOnly(f, "CbBorderDraw", "CbMatchLinesDraw", "CBStationingDraw")
+        DrawOnly(f, "CbBorderDraw", "CbPlanViewDraw", "CbMatchLinesDraw", "CBStationingDraw")
+        C(Of LookUpEdit)(f, "LookUpEdit2").EditValue = 1L
         HostSession.ClearHistory()
         C(Of SimpleButton)(f, "CmdExecute").PerformClick()
 
         Assert.Empty(f.RunErrors)
-        ' One border per sheet, the two matchlines of each sheet, and the station labels of the points on it.
-        Assert.Equal(2, Drawn("BORDER").Count)
-        Assert.True(Drawn("MatchLine").Count >= 4, String.Join(vbLf, HostSession.History))
-        Assert.Contains(HostSession.History, Function(l) l.Contains("FENCE"))
-        Assert.Contains(HostSession.History, Function(l) l.Contains("ROAD"))
+        ' Per sheet, side by side in paper space: its border, its plan view, its two matchlines with their stations, and
+        ' the station labels of its own points inside its drawing area.
+        Assert.Equal(2, Drawn("INSERT").Count)
+        Assert.Equal(2, HostSession.History.Where(Function(l) l.StartsWith("VIEWPORT") AndAlso l.Contains("10x4")).Count())
+        Assert.Equal(4, Drawn("LWPOLYLINE").Count)
+        Assert.Contains(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("1+00"))
+        Assert.Contains(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("2+00"))
+        Assert.Single(HostSession.History, Function(l) l.Contains("0+50FENCE") AndAlso X(l) > 1 AndAlso X(l) < 11)
+        Assert.Single(HostSession.History, Function(l) l.Contains("1+50ROAD"))
         ' Switched off: no PI band.
         Assert.Empty(Drawn("TEXT_PI"))
     End Sub
