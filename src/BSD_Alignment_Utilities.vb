@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.Interop
 Imports Autodesk.AutoCAD.Interop.Common
 Public Class BSD_Alignment_Utilities
 
-    Public Function RedrawAlignment(ByVal alignPTs() As Double, ByVal alignBulg() As Double, ByVal LayerName As String) As AcadLWPolyline
+    Public Function RedrawAlignment(ByVal alignPTs(,) As Double, ByVal alignBulg() As Double, ByVal LayerName As String) As AcadLWPolyline
         Dim m_AcadDoc As AcadDocument
         m_AcadDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.GetAcadDocument
         Dim rtnAlignPline As AcadLWPolyline

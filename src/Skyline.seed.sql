@@ -38,7 +38,7 @@ CREATE TABLE [Alignment] (
   [LENGTH] DOUBLE,
   [SlopeLength] DOUBLE,
   [MastDWG] TEXT(255) COLLATE NOCASE,
-  [Active] YESNO DEFAULT 0,
+  [Active] YESNO DEFAULT -1,
   [PID] LONG,
   [GroupID] LONG,
   [createdby] TEXT(255) COLLATE NOCASE,
@@ -466,7 +466,7 @@ CREATE TABLE [Group] (
   [Gr_Description] TEXT(255) COLLATE NOCASE,
   [GR_Type] LONG,
   [statype] LONG,
-  [Overlap] DOUBLE,
+  [Overlap] DOUBLE DEFAULT 0,
   [scale] TEXT(255) COLLATE NOCASE,
   [Directory] TEXT(255) COLLATE NOCASE,
   [BorderID] LONG,
@@ -502,7 +502,7 @@ CREATE TABLE [Symbol] (
   [ProjID] LONG,
   [Sym_Color] TEXT(255) COLLATE NOCASE);
 CREATE TABLE [XINGS] (
-  [XID] INTEGER PRIMARY KEY AUTOINCREMENT,
+  [XID] LONG,
   [AID] LONG,
   [Station] DOUBLE,
   [SStation] DOUBLE,

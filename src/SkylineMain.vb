@@ -45,14 +45,22 @@ Public Class SkylineMain
         AddButton(flowLayers, "Layers from DWG", 1, Sub() OpenForm(New frmLayersFromDWG With {.MainForm = Me}, False))
         AddButton(flowPlat, "Bearing Table Settings", 1, AddressOf OpenBearingTable)
         AddButton(flowPlat, "Movement Adjustment", 1, Sub() OpenForm(New frmPopUpMove, False))
-        AddButton(flowPlat, "Attribute Matching", 1, Sub() OpenForm(New frmAttributeMatching, False))
+        AddButton(flowPlat, "Attribute Matching", 1, AddressOf OpenAttributeMatching)
         AddButton(flowFeatures, "Add Feature Row", 2, AddressOf OpenAddFeature)
         AddButton(flowFeatures, "Wet Types", 1, Sub() OpenForm(New BSD_EnvironmentalTypeListForm With {.MainForm = Me}, False))
         AddButton(flowFeatures, "Legal Description", 1, Sub() OpenForm(New frmAddLegalDescription With {.MainForm = Me}, False))
 
-        AddJob("Scan Crossings 2D", Function() glbU.NEWScanX(AlignHandle))
-        AddJob("Scan Crossings 3D", Function() glbU.NewScanX3D())
+        ' The crossing scans read the crossing layers (AllXLay) that readXLayers fills.
+        AddJob("Scan Crossings 2D", Function()
+                                         glbU.readXLayers()
+                                         Return glbU.NEWScanX(AlignHandle)
+                                     End Function)
+        AddJob("Scan Crossings 3D", Function()
+                                         glbU.readXLayers()
+                                         Return glbU.NewScanX3D()
+                                     End Function)
         AddJob("Update Crossings", Function()
+                                       glbU.readXLayers()
                                        glbU.NewScanXUpdate()
                                        Return Nothing
                                    End Function)
@@ -360,10 +368,23 @@ Public Class SkylineMain
         frm.Show()
     End Sub
 
+    ' The title block's attributes are those of the chosen border's block in the drawing; the table sources are the
+    ' project tables that carry an entity Handle.
+    Private Sub OpenAttributeMatching()
+        AcadUtil.GetAttributesFromExistingBlock(cboBorder.Text)
+        Globals.AttributeTags = New ObjectModel.ObservableCollection(Of Globals.taginfo)(Globals.DwgAttributes.Select(Function(a) New Globals.taginfo With {.tagname = a.Name}))
+        Globals.ProjectConnectionString = DwgDB
+        Using cn As New OleDbConnection(DwgDB)
+            cn.Open()
+            Globals.tableListwithhandle = cn.GetSchema("Columns").Rows.Cast(Of DataRow)().Where(Function(r) String.Equals(CStr(r("COLUMN_NAME")), "Handle", StringComparison.OrdinalIgnoreCase)).Select(Function(r) CStr(r("TABLE_NAME"))).Distinct().OrderBy(Function(t) t).ToList()
+        End Using
+        OpenForm(New frmAttributeMatching, False)
+    End Sub
+
     Private Sub OpenBearingTable()
         Dim frm As New frmBearingTableOptions
         frm.Parent = Me
-        frm.bordername = cboBorder.Text
+        frm.bordername = CStr(cboBorder.EditValue) ' cmdsetbtloc reads the border by its BID
         OpenForm(frm, False)
     End Sub
 
@@ -463,7 +484,7 @@ Public Class SkylineMain
 
     Private Function RedrawCenterline() As Object
         plinepts = bsd_util.ConvertAll(alignPTs)
-        Return New BSD_Alignment_Utilities().RedrawAlignment(plinepts, alignBulg, lyrCenterline.Text).Handle
+        Return New BSD_Alignment_Utilities().RedrawAlignment(alignPTs, alignBulg, lyrCenterline.Text).Handle
     End Function
 
     Private Function ParseImportTable() As Object

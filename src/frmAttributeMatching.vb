@@ -37,7 +37,7 @@ Public Class frmAttributeMatching
     ''' rebinding or clearing the combo from code stays quiet.
     ''' </summary>
     Private Property interaction As Boolean = False
-    Private Sub cboTableSource_TextChanged(sender As Object, e As EventArgs)
+    Private Sub cboTableSource_TextChanged(sender As Object, e As EventArgs) Handles cboTableSource.TextChanged
         If interaction = True Then Return
         If radTabular.Checked Then
             ' A label tag row must be selected, because SelectedRows(0) throws when none is.
@@ -47,6 +47,7 @@ Public Class frmAttributeMatching
                 cbofield.Enabled = True
                 Dim fieldval As ObservableCollection(Of Globals.tablefield) = Globals.GetFieldsFromTable(cboTableSource.Text)
                 cbofield.DataSource = fieldval
+                cbofield.DisplayMember = "sFieldName"
 
             End If
         End If
@@ -59,7 +60,7 @@ Public Class frmAttributeMatching
 
             lbltable.Text = "Table:"
             lblfield.Visible = True
-            cbofield.Visible = False
+            cbofield.Visible = True
             Dim tablelist As New ObservableCollection(Of String)
             For i = 0 To Globals.tableListwithhandle.Count - 1
                 tablelist.Add(Globals.tableListwithhandle.Item(i))
@@ -200,6 +201,15 @@ Public Class frmAttributeMatching
         Gridlabeltags.Rows(un).Selected = True
 
     End Function
+    ' Choosing the field (a plat item in plat mode) saves the selected tag's source.
+    Private Sub SourceChosen(sender As Object, e As EventArgs) Handles cbofield.SelectionChangeCommitted, cboTableSource.SelectionChangeCommitted
+        If sender Is cbofield OrElse radPlat.Checked Then SaveAttribute()
+    End Sub
+
+    Private Sub btnrclose_Click(sender As Object, e As EventArgs) Handles btnrclose.Click
+        Me.Close()
+    End Sub
+
     Private Sub chkuseUpperCase_CheckedChanged(sender As Object, e As EventArgs) Handles chkuseUpperCase.CheckedChanged
         ' The global is updated as soon as the box changes. This includes when Load sets the box
         ' from the same global.

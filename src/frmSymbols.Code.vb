@@ -276,10 +276,13 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         For r = 0 To owners.Length - 1 : owners(r).Tag = (r + 1) & "Owner" : Next
         EnvirDataRow_Ctrl1.Tag = "1Env"
         WeldDataRow_Ctrl1.Tag = "1" : WeldDataRow_Ctrl2.Tag = "2" : WeldDataRow_Ctrl3.Tag = "3"
-        ' A band's settings page is on the tab strip while its Draw switch is on.
+        ' A band's settings page is on the tab strip, and enabled, while its Draw switch is on.
         For Each kv In BandPages()
             Dim sw = kv.Key, pg = kv.Value
-            AddHandler sw.CheckedChanged, Sub() pg.PageVisible = sw.Checked
+            AddHandler sw.CheckedChanged, Sub()
+                                              pg.PageVisible = sw.Checked
+                                              pg.PageEnabled = sw.Checked
+                                          End Sub
         Next
     End Sub
 
@@ -343,7 +346,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
             Loading = False
         End Try
         ObHwy.Checked = Not ObRR.Checked
-        For Each kv In BandPages() : kv.Value.PageVisible = kv.Key.Checked : Next
+        For Each kv In BandPages() : kv.Value.PageVisible = kv.Key.Checked : kv.Value.PageEnabled = kv.Key.Checked : Next
     End Sub
 
     Private Shared Sub SetValue(c As Control, v As Object, byIndex As Boolean)

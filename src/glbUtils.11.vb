@@ -291,7 +291,7 @@ Partial Public Class glbUtils
         Dim latitude As Double
         Dim Longitude As Double
 
-        If GroupID = "" Then Exit Sub
+        If CStr(GroupID) = "" Then Exit Sub
 
         Dim ssql As Object
         Dim rs As New ADODB.Recordset
@@ -307,7 +307,7 @@ Partial Public Class glbUtils
 
         ' "*" updates every sheet row regardless of alignment. A non-numeric GroupID makes CLng
         ' raise, which jumps to err_.
-        If GroupID = "*" Then
+        If CStr(GroupID) = "*" Then
             ssql = "SELECT Beg_Sta, End_Sta, MidLatitude, MidLongitude from sheet  "
         Else
             ssql = "SELECT Beg_Sta, End_Sta, MidLatitude, MidLongitude from sheet  WHERE aid = " & alignID & " AND  GroupID = " & CLng(GroupID)

@@ -33,10 +33,10 @@ Partial Public Class glbUtils
         acadSelSet.Select(AcSelect.acSelectionSetAll, Missing.Value, Missing.Value, sysGpCd, stDtVal)
 
         ' Only objects on the layer that carry extended data under appnm are erased; lay stays
-        ' Empty (VarType 0) when they carry none.
+        ' Nothing when they carry none.
         For Each acadObj In acadSelSet
             acadObj.GetXData(appnm, lay, ext)
-            If VarType(lay) <> 0 Then
+            If lay IsNot Nothing Then
                 acadObj.Erase()
             End If
         Next acadObj

@@ -429,9 +429,9 @@ Partial Public Class glbUtils
                     If plineAcad.Closed Then
                         bClosed = True
                     End If
-                    ' poly is replaced by the existing drawing polyline itself, not a copy.
-                    ' Changes made to it later affect the drawing.
-                    poly = plineAcad
+                    ' poly is replaced by a copy outside the database, as in the line branch, so the
+                    ' caller's ErasePolyline does not erase the drawing's own polyline.
+                    poly = CType(plineAcad.Clone(), Polyline)
 
                 End If
                 ' Without this commit the polyline appended in the 3D branch is rolled back when

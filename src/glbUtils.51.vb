@@ -107,11 +107,11 @@ Partial Public Class glbUtils
         Dim CodeStr As String
         Dim FilterType(2) As Short
         Dim FData(2) As Object
-        FilterType(0) = 100
+        FilterType(0) = 0
         FData(0) = "Insert"
         FilterType(1) = 100
         FData(1) = "AcDbBlockReference"
-        FilterType(2) = 100
+        FilterType(2) = 2
         If IsNothing(AllCodes) = False Then
             For pk = 0 To AllCodes.Count - 1
                 ' Each code adds ",SC_" and the code; codes 4 and 17 append ",SC_4,SC_17" to the

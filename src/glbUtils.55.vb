@@ -125,11 +125,11 @@ DbErrorHandler: 'error
             selSet.Select(AcSelect.acSelectionSetAll, , , SaveObj, SetObj)
 
             For Each ent In selSet
-                ' An entity with no xdata under appnm leaves tmppath Empty, whose VarType is 0, so
-                ' it is kept; only tagged entities are erased.
+                ' An entity with no xdata under appnm leaves tmppath Nothing, so it is kept; only
+                ' tagged entities are erased.
                 ent.GetXData(appnm, tmppath, tmpcode)
 
-                If VarType(tmppath) Then
+                If tmppath IsNot Nothing Then
                     ent.Erase()
                 End If
             Next

@@ -19,7 +19,10 @@ Namespace ADODB
         Private _rows As New List(Of Object())
         Private _rowids As New List(Of Long?)
         Private _rowidTable As String
+        ' Keyless tables of a joined SELECT whose rowids are read too, kept after the row's fields.
+        Private _joinTables As New List(Of String)
         Private _pos As Integer
+        Private _deleted As Boolean ' the current row was deleted: the next MoveNext lands on the row that followed it
         Private _edit As New Dictionary(Of Integer, Object)
         Private _adding As Boolean
         Private _posBeforeAdd As Integer
@@ -78,7 +81,7 @@ Namespace ADODB
             Catch ex As Exception
                 Throw SqliteBridge.ProviderError(ex)
             End Try
-            _rowidTable = Nothing
+            _rowidTable = Nothing : _joinTables.Clear()
             If lock <> LockTypeEnum.adLockReadOnly Then text = WithRowid(db, text)
             _cols.Clear() : _rows.Clear() : _rowids.Clear() : _edit.Clear() : _adding = False
             Try
@@ -91,7 +94,7 @@ Namespace ADODB
                             schema = r.GetSchemaTable()
                         Catch
                         End Try
-                        Dim first = If(_rowidTable IsNot Nothing, 1, 0)
+                        Dim first = If(_rowidTable IsNot Nothing, 1, _joinTables.Count)
                         For i = first To r.FieldCount - 1
                             Dim ci As New ColumnInfo With {.Name = r.GetName(i), .Decl = If(r.GetDataTypeName(i), "")}
                             ci.Kind = SqliteBridge.ColumnKind(ci.Decl)
@@ -107,12 +110,15 @@ Namespace ADODB
                             Next
                         Next
                         Do While r.Read()
-                            Dim row(_cols.Count - 1) As Object
+                            Dim row(_cols.Count - 1 + _joinTables.Count) As Object
                             For i = 0 To _cols.Count - 1
                                 row(i) = SqliteBridge.ReadValue(r, i + first)
                             Next
+                            For k = 0 To _joinTables.Count - 1
+                                row(_cols.Count + k) = If(r.IsDBNull(k), Nothing, CObj(r.GetInt64(k)))
+                            Next
                             _rows.Add(row)
-                            _rowids.Add(If(first = 1 AndAlso Not r.IsDBNull(0), CType(r.GetInt64(0), Long?), Nothing))
+                            _rowids.Add(If(_rowidTable IsNot Nothing AndAlso Not r.IsDBNull(0), CType(r.GetInt64(0), Long?), Nothing))
                         Loop
                     End Using
                 End Using
@@ -142,6 +148,24 @@ Namespace ADODB
 
         ' A single-table SELECT also reads the rowid, so rows without a key can be updated and deleted.
         Private Function WithRowid(db As SqliteConnection, text As String) As String
+            If Regex.IsMatch(text, "^\s*SELECT\s.*\bJOIN\b", RegexOptions.IgnoreCase Or RegexOptions.Singleline) AndAlso Not Regex.IsMatch(text, "\b(UNION|GROUP\s+BY|DISTINCT)\b|;.*\S", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
+                ' Each keyless table becomes a subquery under its own name that also gives its rowid (SQLite hides the rowid of a
+                ' table inside a parenthesized join).
+                For Each jm As Match In Regex.Matches(text, "\b(?:FROM|JOIN)[\s(]+(\[[^\]]+\]|\w+)(?=[\s)]+(?:INNER|LEFT|RIGHT|JOIN|ON|WHERE|ORDER)\b|[\s)]*$)", RegexOptions.IgnoreCase).Cast(Of Match).Reverse()
+                    Dim jt = jm.Groups(1).Value.Trim("["c, "]"c)
+                    Using c = db.CreateCommand()
+                        c.CommandText = "SELECT count(*) FROM pragma_table_info(@t) WHERE pk > 0"
+                        c.Parameters.AddWithValue("@t", jt)
+                        If CLng(c.ExecuteScalar()) > 0 OrElse _joinTables.Contains(jt) Then Continue For
+                        c.CommandText = "SELECT count(*) FROM sqlite_master WHERE type='table' AND name=@t COLLATE NOCASE"
+                        If CLng(c.ExecuteScalar()) = 0 Then Continue For
+                    End Using
+                    _joinTables.Insert(0, jt)
+                    text = text.Substring(0, jm.Groups(1).Index) & "(SELECT rowid AS [__rowid__" & jt & "], * FROM " & SqliteBridge.Bracket(jt) & ") AS " & SqliteBridge.Bracket(jt) & text.Substring(jm.Groups(1).Index + jm.Groups(1).Length)
+                Next
+                Dim sel = Regex.Match(text, "^\s*SELECT\s+", RegexOptions.IgnoreCase)
+                Return text.Substring(0, sel.Length) & String.Concat(_joinTables.Select(Function(jn) SqliteBridge.Bracket(jn) & ".[__rowid__" & jn & "], ")) & text.Substring(sel.Length)
+            End If
             If Regex.IsMatch(text, "\b(UNION|JOIN|GROUP\s+BY|DISTINCT)\b|;.*\S", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then Return text
             Dim m = Regex.Match(text, "^\s*SELECT\s+(?<cols>.*?)\s+FROM\s+(?<t>\[[^\]]+\]|[\w\-]+)(?:\s+(?:AS\s+)?(?<a>(?!WHERE\b|ORDER\b|LIMIT\b)\w+))?\s*(?<rest>(?:WHERE\b|ORDER\b|LIMIT\b|;).*)?$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success Then Return text
@@ -211,19 +235,26 @@ Namespace ADODB
 
         Private Sub Flush()
             If _adding OrElse _edit.Count > 0 Then Update()
+            _deleted = False
         End Sub
 
+        ' On an empty recordset (BOF and EOF both True) ADO's MoveFirst and MoveLast raise.
         Public Sub MoveFirst()
-            MustBeOpen() : Flush() : _pos = 0
+            MustBeOpen() : Flush()
+            If _rows.Count = 0 Then Throw NoCurrentRecord()
+            _pos = 0
         End Sub
 
         Public Sub MoveLast()
             MustBeOpen() : Flush()
+            If _rows.Count = 0 Then Throw NoCurrentRecord()
             _pos = Math.Max(0, _rows.Count - 1)
         End Sub
 
         Public Sub MoveNext()
+            Dim deleted = _deleted
             MustBeOpen() : Flush()
+            If deleted Then Return
             If _pos >= _rows.Count Then Throw NoCurrentRecord()
             _pos += 1
         End Sub
@@ -344,6 +375,7 @@ Namespace ADODB
             _rows.RemoveAt(_pos)
             _rowids.RemoveAt(_pos)
             _edit.Clear()
+            _deleted = True
         End Sub
 
         Private Function BaseTable() As String
@@ -357,6 +389,10 @@ Namespace ADODB
         Private Sub RowKey(db As SqliteConnection, table As String, ByRef keyCol As String, ByRef keyVal As Object)
             If String.Equals(table, _rowidTable, StringComparison.OrdinalIgnoreCase) AndAlso _rowids(_pos).HasValue Then
                 keyCol = "rowid" : keyVal = _rowids(_pos).Value : Return
+            End If
+            Dim j = _joinTables.FindIndex(Function(t) String.Equals(t, table, StringComparison.OrdinalIgnoreCase))
+            If j >= 0 AndAlso _rows(_pos).Length > _cols.Count + j AndAlso _rows(_pos)(_cols.Count + j) IsNot Nothing Then
+                keyCol = "rowid" : keyVal = _rows(_pos)(_cols.Count + j) : Return
             End If
             Dim pks As New List(Of String)
             Using c = db.CreateCommand()

@@ -497,7 +497,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Dim l As New List(Of String)
                 Dim t = Me.GetType()
                 While t IsNot Nothing AndAlso t IsNot GetType(GraphicsInterface.Drawable)
-                    If t.Namespace = GetType(DBObject).Namespace Then l.Insert(0, If(t Is GetType(DBObject), "AcDbObject", "AcDb" & t.Name))
+                    ' AutoCAD's markers for these classes differ from their managed names.
+                    Dim n = Array.IndexOf({"DBObject", "DBPoint", "Polyline2d", "Polyline3d", "DBText", "AttributeReference"}, t.Name)
+                    If t.Namespace = GetType(DBObject).Namespace Then l.Insert(0, If(n >= 0, {"AcDbObject", "AcDbPoint", "AcDb2dPolyline", "AcDb3dPolyline", "AcDbText", "AcDbAttribute"}(n), "AcDb" & t.Name))
                     t = t.BaseType
                 End While
                 Return l.ToArray()
@@ -930,9 +932,10 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 Return Name.Contains("|")
             End Get
         End Property
+        ' Only xref records (an attached xref block or a record dependent on one) are resolved.
         Public ReadOnly Property IsResolved As Boolean
             Get
-                Return True
+                Return IsDependent OrElse (TypeOf Me Is BlockTableRecord AndAlso CType(Me, BlockTableRecord).IsFromExternalReference)
             End Get
         End Property
     End Class

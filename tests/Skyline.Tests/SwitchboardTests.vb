@@ -34,6 +34,8 @@ Public Class SwitchboardTests
              "INSERT INTO [Alignment] (AID, ProjID, Name, Description, Handle, EType, Beg_Station, Active) VALUES (1, 1, 'CL-1', 'main', 'A1', 'AcDb2dPolyline', 0, -1)",
              "INSERT INTO [Point] (AID, Type, Station, x, Y, z, Bulge) VALUES (1, 0, 0, 0, 0, 0, 0), (1, 0, 100, 100, 0, 0, 0)",
              "INSERT INTO [Group] (GroupID, AID, Gr_name, Gr_Description, scale, BorderID, statype, Overlap, Perp2Line) VALUES (1, 1, 'G-1', 'first', '50', 0, 0, 0, 0)",
+             "INSERT INTO [Border] (BID, BorderName, Path, ProjID, LenDrawArea, HgtDrawArea) VALUES (1, 'B-1', 'b1.dwg', 1, 30, 10)",
+             "INSERT INTO [Projections] (ProjNum, ProjName, Datum, FileName, ProjID, Param) VALUES (32617, 'UTM 17N', 'WGS84', 'utm.prj', 1, '+proj=utm +zone=17 +datum=WGS84 +units=m +no_defs')",
              "INSERT INTO [TSYMTable] (TSYMID, Name, Class) VALUES (1, 'Standard', 0)",
              "INSERT INTO [Wet_Type] (Description, ProjID) VALUES ('Marsh', 1)")
         CloseDb()
@@ -51,6 +53,7 @@ Public Class SwitchboardTests
         CloseDb()
         G("DwgDB") = "" : G("AlignDB") = "" : G("SeedDB") = ""
         G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L
+        G("SeedPath") = "" : G("SeedFile") = "" : G("DbaseDir") = "" : G("DbaseFile") = ""
         Try
             Directory.Delete(_dir, True)
         Catch
@@ -93,8 +96,12 @@ Public Class SwitchboardTests
         Next
     End Function
 
+    ' As a user does: turns each navigation pane to the page that holds the button, then clicks it.
     Private Shared Sub Click(b As Control)
-        CallByName(b, "PerformClick", CallType.Method)
+        For Each page In All(b.FindForm()).OfType(Of DevExpress.XtraBars.Navigation.NavigationPageBase)().Where(Function(p) p.Contains(b)).ToList()
+            CType(page.Parent, DevExpress.XtraBars.Navigation.NavigationFrame).SelectedPage = page
+        Next
+        CType(b, IButtonControl).PerformClick()
     End Sub
 
     ' What ValidateLicense does after a successful check-out; the licence stand-in always refuses.
@@ -228,5 +235,148 @@ Public Class SwitchboardTests
         Assert.Equal(1, sm.navMain.SelectedPageIndex)
         Assert.Equal(2, sm.navProject.SelectedPageIndex)
         Assert.True(CBool(G("bCreateLayer")))
+    End Sub
+    ' NewProject OK with the saved default type and projection (its "Set as default" buttons are hidden):
+    ' a project row in the seed, the seed copied into the project's folder, and the switchboard selects
+    ' the new project, whose database is that copy.
+    <Fact>
+    Public Sub NewProject_CreatesProjectAndSwitchboardSelectsIt()
+        G("SeedPath") = _dir & "/\" : G("SeedFile") = "Skyline.mdb" : G("SeedExt") = ".mdb"
+        G("DbaseDir") = G("SeedPath") : G("DbaseFile") = "Skyline.mdb"
+        For Each kv In {"DefaultProjectType', '1", "DefaultProjNo', '32617"}
+            Exec("INSERT INTO [Defaults] (Category, Setting, Value, Name, [User]) VALUES ('AlignDBDefaults', '" & kv & "', 'ALIGNDB', 'ALIGNDB')")
+        Next
+        Dim sm = BehindTheGate()
+        Click(Button(sm, "New Project"))
+        Dim np = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.GetType().Name = "NewProject")
+        Assert.True(Ctl(Of CheckEdit)(np, "obMetric").Checked)
+        Assert.Equal("WGS84", CStr(Ctl(Of LookUpEdit)(np, "LuDatum").EditValue))
+        Dim name = Ctl(Of TextEdit)(np, "tbName")
+        name.Text = "Line 2"
+        name.GetType().GetMethod("OnLeave", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(name, {EventArgs.Empty})
+        Assert.Equal("Line 2", Ctl(Of TextEdit)(np, "tbDesc").Text)
+        Click(Ctl(Of Control)(np, "cmdOK"))
+
+        Assert.False(np.Visible)
+        Dim row = CType(G("Projects"), DataSet).Tables("Project").Select("Name = 'Line 2'").Single()
+        Assert.Equal(CLng(row("ProjID")), CLng(G("ProjectID")))
+        Assert.Equal(row("ProjID"), sm.CboProj.EditValue)
+        Assert.Equal(1L, CLng(row("Units")))
+        Assert.Equal(32617L, CLng(row("Projection_No")))
+        Assert.Equal("WGS84", CStr(row("Projection_Datum")))
+        Assert.True(File.Exists(Path.Combine(_dir, "Line 2", "Line 2.mdb")))
+        Assert.True(Directory.Exists(Path.Combine(_dir, "Line 2", "Survey")))
+        Assert.Contains("Line 2.mdb", CStr(G("DwgDB")))
+        Assert.True(Button(sm, "Manage Imported Data").Enabled)
+    End Sub
+
+    ' Closes each message box shown while it runs (Mono's MessageBoxForm) and keeps the texts it found.
+    Private NotInheritable Class MessageBoxCloser
+        Implements IDisposable
+        Public ReadOnly Messages As New List(Of String)
+        Private ReadOnly _timer As New Timer With {.Interval = 100}
+        Public Sub New()
+            AddHandler _timer.Tick, AddressOf Tick
+            _timer.Start()
+        End Sub
+        Private Sub Tick(sender As Object, e As EventArgs)
+            For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                Messages.Add(String.Join("|", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
+                    Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))))
+                f.Close()
+            Next
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _timer.Dispose()
+        End Sub
+    End Class
+
+    Private Function Scalar(sql As String) As Object
+        Using cn As New SqliteConnection("Data Source=" & _file), cmd = cn.CreateCommand()
+            cn.Open()
+            cmd.CommandText = sql
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    ' Project Defaults: save the user's settings under a name, restore them after a change, delete the name.
+    <Fact>
+    Public Sub ProjectDefaults_SaveRestoreAndDeleteANamedSet()
+        Dim user = Environment.UserName
+        Exec("INSERT INTO [Defaults] (Category, Setting, Value, Name, [User]) VALUES ('SheetExtract', 'Border', 'B-1', 'ALIGNDB', '" & user & "')",
+             "INSERT INTO [Defaults] (Category, Setting, Value, Name, [User]) VALUES ('AlignDBDefaults', 'DefaultProjNo', '32617', 'ALIGNDB', '" & user & "')")
+        Dim sm = BehindTheGate()
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Project Defaults"))
+            Dim pd = Opened(Of Skyline.BSD_Defaults)()
+            Dim name = Ctl(Of TextEdit)(pd, "tbName")
+            name.Text = "Set A"
+            Click(Ctl(Of Control)(pd, "cmdSave"))
+            Assert.Equal("B-1", CStr(Scalar("SELECT Value FROM Defaults WHERE Name = 'SET A' AND Category = 'SheetExtract' AND Setting = 'Border'")))
+            Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM Defaults WHERE Name = 'SET A'")))
+
+            Exec("UPDATE [Defaults] SET Value = 'B-2' WHERE Name = 'ALIGNDB' AND Setting = 'Border'")
+            name.Text = "Set A"
+            Click(Ctl(Of Control)(pd, "cmdRestore"))
+            Assert.Equal("B-1", CStr(Scalar("SELECT Value FROM Defaults WHERE Name = 'ALIGNDB' AND Setting = 'Border' AND [User] = '" & user & "'")))
+
+            name.Text = "Set A"
+            Click(Ctl(Of Control)(pd, "cmdDelete"))
+            Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM Defaults WHERE Name = 'SET A'")))
+            Assert.Equal(2L, CLng(Scalar("SELECT count(*) FROM Defaults")))
+            Dim names = CType(Ctl(Of DevExpress.XtraGrid.GridControl)(pd, "GridControlName").DataSource, DataTable)
+            Assert.Equal({"ALIGNDB"}, names.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
+            Assert.Equal({"Done!", "Settings Restored!", "1 records have been deleted!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        End Using
+    End Sub
+    Private Shared Function Member(Of T)(o As Object, name As String) As T
+        Return CType(o.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(o), T)
+    End Function
+
+    ' Selects only the grid row whose ImportID is id.
+    Private Shared Sub SelectImport(view As DevExpress.XtraGrid.Views.Grid.GridView, id As Integer)
+        view.ClearSelection()
+        view.SelectRow(Enumerable.Range(0, view.RowCount).Single(Function(h) CInt(view.GetRowCellValue(h, "ImportID")) = id))
+    End Sub
+
+    ' Manage Imported Data: the Import/SC_ tables with the project's row counts, one table shown, the
+    ' Active toggle and the deletes written through to the table and to IMPORT.
+    <Fact>
+    Public Sub ManageImportedData_ListsShowsTogglesAndDeletes()
+        Exec("CREATE TABLE [SC_TREE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
+             "INSERT INTO [Code] (Code, ProjID, EntityType) VALUES ('Tree', 1, 'Point')",
+             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active, FileName) VALUES (1, 1, 'P1', 'SC_TREE', -1, 'survey.txt'), (2, 1, 'P2', 'SC_TREE', -1, 'survey.txt'), (3, 1, 'P3', 'IMPORT-NOCODE', -1, 'survey.txt'), (4, 2, 'Q1', '', -1, 'other.txt')",
+             "INSERT INTO [SC_TREE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1)",
+             "INSERT INTO [IMPORT-NOCODE] (IMPORTID, ProjID, PT) VALUES (3, 1, 'P3')")
+        Dim sm = BehindTheGate()
+        PickProjectAndCenterline(sm)
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Manage Imported Data"))
+            Dim md = Opened(Of Skyline.BSD_ManageImportedData)()
+            Dim list = Member(Of ListBoxControl)(md, "lsttables")
+            Assert.Equal({"IMPORT     3", "IMPORT-NOCODE     1", "SC_TREE     2"}, list.Items.Cast(Of Object)().Select(Function(i) i.ToString()).OrderBy(Function(x) x).ToArray())
+            list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("SC_TREE"))
+            Dim view = Member(Of DevExpress.XtraGrid.Views.Grid.GridView)(md, "GridImportV")
+            Assert.Equal(2, view.RowCount)
+
+            SelectImport(view, 1)
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
+            Assert.Equal(0L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 1")))
+            Assert.Equal(0L, CLng(Scalar("SELECT Active FROM IMPORT WHERE IMPORTID = 1")))
+            Assert.Equal(-1L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 2")))
+
+            SelectImport(view, 2)
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnDeleteSelection").PerformClick()
+            Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM SC_TREE")))
+            Assert.Equal("", CStr(Scalar("SELECT REFTABLE FROM IMPORT WHERE IMPORTID = 2")))
+            Assert.Equal(1, view.RowCount)
+
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "BtnDeleteAll").PerformClick()
+            Assert.False(md.Visible)
+            Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM SC_TREE")))
+            Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [IMPORT-NOCODE]")))
+            Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM IMPORT")))
+            Console.WriteLine("DBG " & String.Join(" // ", closer.Messages))
+        End Using
     End Sub
 End Class

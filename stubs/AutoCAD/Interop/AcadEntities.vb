@@ -819,6 +819,12 @@ Namespace Autodesk.AutoCAD.Interop.Common
             End Set
         End Property
 
+        Public ReadOnly Property XScaleFactor As Double
+            Get
+                Return Read(Of BlockReference, Double)(Id, Function(b) b.ScaleFactors.X)
+            End Get
+        End Property
+
         ' The stand-in drawing has no dynamic blocks.
         Public ReadOnly Property IsDynamicBlock As Boolean
             Get

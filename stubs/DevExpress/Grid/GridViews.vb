@@ -105,6 +105,8 @@ Namespace DevExpress.XtraGrid.Views.Base
         Private _props As PropertyDescriptorCollection
         Private _bindingList As IBindingList
         Private _focused As Integer = InvalidHandle
+        ' The row AddNewRow added: focused under NewItemRowHandle until another row is focused.
+        Private _newRow As Object
         Private ReadOnly _selected As New SortedSet(Of Integer)
         Private ReadOnly _columns As GridColumnCollection
         Private _suppress As Integer
@@ -224,6 +226,7 @@ Namespace DevExpress.XtraGrid.Views.Base
         End Function
 
         Public Function GetRow(rowHandle As Integer) As Object
+            If rowHandle = DevExpress.XtraGrid.GridControl.NewItemRowHandle Then Return _newRow
             Return If(IsValidRowHandle(rowHandle), _list(rowHandle), Nothing)
         End Function
 
@@ -346,8 +349,11 @@ Namespace DevExpress.XtraGrid.Views.Base
                 RebuildDisplay()
             End If
             If item Is Nothing Then Return
-            Dim idx = _list.IndexOf(item)
-            FocusedRowHandle = If(idx >= 0, idx, _list.Count - 1)
+            Dim prev = _focused
+            _newRow = item : _focused = DevExpress.XtraGrid.GridControl.NewItemRowHandle
+            _selected.Clear()
+            SyncDisplay()
+            RaiseEvent FocusedRowChanged(Me, New FocusedRowChangedEventArgs(prev, _focused))
         End Sub
 
         Public Sub DeleteSelectedRows()
@@ -491,7 +497,7 @@ Namespace DevExpress.XtraGrid.Views.Base
                     value = If(RowCount > 0, RowCount - 1, InvalidHandle)
                 End If
                 Dim prev = _focused
-                _focused = value
+                _focused = value : _newRow = Nothing
                 _selected.Clear()
                 If value >= 0 Then _selected.Add(value)
                 SyncDisplay()
