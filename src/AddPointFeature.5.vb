@@ -183,7 +183,7 @@ Partial Public Class AddPointFeature
             Return True
         ElseIf tbAttribute5.BackColor = Color.LightSalmon And tbAttribute5.Text = "" Or cboAttribute6.BackColor = Color.LightSalmon And cboAttribute6.SelectedIndex = -1 Then
             Return True
-        ElseIf tbAttribute9.BackColor = Color.LightSalmon And tbAttribute9.Text = "" Or cboAttribute7.BackColor = Color.LightSalmon And cboAttribute7.SelectedIndex = -1 Then
+        ElseIf tbAttribute7.BackColor = Color.LightSalmon And tbAttribute7.Text = "" Or cboAttribute7.BackColor = Color.LightSalmon And cboAttribute7.SelectedIndex = -1 Then
             Return True
         ElseIf tbAttribute8.BackColor = Color.LightSalmon And tbAttribute8.Text = "" Or cboAttribute8.BackColor = Color.LightSalmon And cboAttribute8.SelectedIndex = -1 Then
             Return True
@@ -203,7 +203,7 @@ Partial Public Class AddPointFeature
             Return True
         ElseIf tbAttribute16.BackColor = Color.LightSalmon And tbAttribute16.Text = "" Or cboAttribute16.BackColor = Color.LightSalmon And cboAttribute16.SelectedIndex = -1 Then
             Return True
-        ElseIf tbAttribute19.BackColor = Color.LightSalmon And tbAttribute19.Text = "" Or cboAttribute17.BackColor = Color.LightSalmon And cboAttribute17.SelectedIndex = -1 Then
+        ElseIf tbAttribute17.BackColor = Color.LightSalmon And tbAttribute17.Text = "" Or cboAttribute17.BackColor = Color.LightSalmon And cboAttribute17.SelectedIndex = -1 Then
             Return True
         ElseIf tbAttribute18.BackColor = Color.LightSalmon And tbAttribute18.Text = "" Or cboAttribute18.BackColor = Color.LightSalmon And cboAttribute18.SelectedIndex = -1 Then
             Return True

@@ -13,6 +13,7 @@ Public Class GroupTests
     Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "skyline_grp_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _file As String
     Private ReadOnly _cs As String
+    Private ReadOnly _unexpected As New Boxes(Nothing)
 
     Private Shared Property G(name As String) As Object
         Get
@@ -52,16 +53,19 @@ Public Class GroupTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        _unexpected.Dispose()
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             f.Dispose()
         Next
         CloseDb()
         G("DwgDB") = "" : G("AlignDB") = "" : G("SeedDB") = ""
-        G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L
+        G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L : G("ProjectionParam") = ""
+        Skyline.Globals.UseUpperCaseForAttributes = False
         Try
             Directory.Delete(_dir, True)
         Catch
         End Try
+        Assert.Empty(_unexpected.Texts)
     End Sub
 
     Private Sub Exec(ParamArray sqls() As String)
@@ -126,18 +130,24 @@ Public Class GroupTests
     End Sub
 
     ' Answers each message box shown while it runs (Mono's MessageBoxForm) with the first of the given buttons it has,
-    ' and records its text.
+    ' and records its text. The fixture's own instance (no answers given) only acts while no other one runs, so an
+    ' unexpected box fails the test instead of hanging the run.
     Private NotInheritable Class Boxes
         Implements IDisposable
+        Private Shared _live As Integer
         Public ReadOnly Texts As New List(Of String)
         Private ReadOnly _answers() As String
+        Private ReadOnly _net As Boolean
         Private ReadOnly _timer As New Timer With {.Interval = 50}
         Public Sub New(ParamArray answers() As String)
-            _answers = If(answers.Length = 0, {"OK"}, answers)
+            _net = answers Is Nothing
+            _answers = If(answers Is Nothing OrElse answers.Length = 0, {"OK"}, answers)
+            If Not _net Then _live += 1
             AddHandler _timer.Tick, AddressOf Tick
             _timer.Start()
         End Sub
         Private Sub Tick(sender As Object, e As EventArgs)
+            If _net AndAlso _live > 0 Then Return
             For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
                 Texts.Add(String.Join("|", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
                     Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))))
@@ -146,6 +156,7 @@ Public Class GroupTests
             Next
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
+            If Not _net Then _live -= 1
             _timer.Dispose()
         End Sub
     End Class
@@ -168,7 +179,7 @@ Public Class GroupTests
     End Function
 
     ' What ValidateLicense does after a check-out, then the project and centerline picked in the two lookups.
-    Private Shared Function Switchboard(Optional aid As Long = 1) As Skyline.SkylineMain
+    Private Shared Function Switchboard() As Skyline.SkylineMain
         Dim sm As New Skyline.SkylineMain
         sm.Show()
         Opened(Of Skyline.LoginForm)().Close()
@@ -176,7 +187,7 @@ Public Class GroupTests
         sm.CboProj.Enabled = True
         sm.LoadingUP1(0)
         sm.CboProj.EditValue = 1L
-        Ctl(Of LookUpEdit)(sm, "cboAlign").EditValue = aid
+        Ctl(Of LookUpEdit)(sm, "cboAlign").EditValue = 1L
         Application.DoEvents()
         Return sm
     End Function
@@ -536,5 +547,19 @@ Public Class GroupTests
         Assert.Null(Opened(Of Skyline.NewVerticalGroup)())
         Assert.True(sm.Visible)
         Assert.Null(Ctl(Of LookUpEdit)(sm, "cboGroup").EditValue)
+    End Sub
+
+    <Fact>
+    Public Sub NewGroup_On3DCenterline_CutsSheetsBySlopeStation()
+        Exec("UPDATE [Alignment] SET EType = 'AcDb3dPolyline' WHERE AID = 1", "UPDATE [Point] SET z = 130, slopestation = 1306.48 WHERE AID = 1 AND Station = 1300")
+        Dim sm = Switchboard()
+        Click(sm, "New Group")
+        Dim ng = Opened(Of Skyline.NewGroup)()
+        Assert.True(Ctl(Of CheckEdit)(ng, "obSlope").Checked)
+        Ctl(Of TextEdit)(ng, "tbScale").Text = "20"
+        Ctl(Of SimpleButton)(ng, "cmdOK").PerformClick()
+        Assert.Equal(1L, CLng(Rows("SELECT statype FROM [Group]").Rows(0)(0)))
+        Dim sheets = Rows("SELECT Beg_Sta, End_Sta FROM [Sheet] ORDER BY Beg_Sta")
+        Assert.Equal({0.0, 600.0, 1200.0, 1306.48}, sheets.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("Beg_Sta"))).Concat({CDbl(sheets.Rows(2)("End_Sta"))}))
     End Sub
 End Class

@@ -28,6 +28,8 @@ Public Class ReportTests
 
     Public Sub New()
         Directory.CreateDirectory(_dir)
+        ' The save dialogs start on the user's Desktop, as on a user's machine.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop, Environment.SpecialFolderOption.DoNotVerify))
         _file = DataTests.MakeSeed(Path.Combine(_dir, "Skyline.mdb"))
         _cs = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/\Skyline.mdb;Persist Security Info=False;"
         Exec("INSERT INTO [Project] (ProjID, Name, Description, Units, ProjType, Path) VALUES (1, 'Line 1', 'first line', 0, 1, '')",
@@ -177,17 +179,15 @@ Public Class ReportTests
             Const nonPublic = BindingFlags.Instance Or BindingFlags.NonPublic
             Dim sfd = CType(_owner.GetType().GetField("_sfd", nonPublic).GetValue(_owner), FileDialog)
             Dim dlg = CType(GetType(FileDialog).GetField("form", nonPublic).GetValue(sfd), Form)
-            If dlg IsNot Nothing AndAlso dlg.Visible AndAlso FileName Is Nothing Then
-                _waited += 1
-                ' A dialog that stays open after Save is cancelled, so the test fails instead of hanging.
-                If _waited > 30 Then CType(GetType(FileDialog).GetField("cancelButton", nonPublic).GetValue(sfd), Button).PerformClick()
-            End If
             If dlg IsNot Nothing AndAlso dlg.Visible AndAlso FileName IsNot Nothing Then
                 CType(GetType(FileDialog).GetField("fileNameComboBox", nonPublic).GetValue(sfd), ComboBox).Text = FileName
                 FileName = Nothing
                 Dim save = CType(GetType(FileDialog).GetField("openSaveButton", nonPublic).GetValue(sfd), Button)
                 save.BeginInvoke(New MethodInvoker(AddressOf save.PerformClick))
-                Return
+            ElseIf dlg IsNot Nothing AndAlso dlg.Visible Then
+                ' A dialog that stays open after Save is cancelled, so the test fails instead of hanging.
+                _waited += 1
+                If _waited > 30 Then CType(GetType(FileDialog).GetField("cancelButton", nonPublic).GetValue(sfd), Button).PerformClick()
             End If
             For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
                 Messages.Add(String.Join("|", f.GetType().GetFields(nonPublic).Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))))
@@ -201,11 +201,14 @@ Public Class ReportTests
 
     ' Clicks an export button, saves as file, and returns the text written.
     Private Function Export(rep As Form, button As String, file As String) As String
+        Return Export(rep, Sub() Click(Ctl(Of Control)(rep, button)), file)
+    End Function
+
+    Private Function Export(rep As Form, clickIt As Action, file As String) As String
         Dim target = Path.Combine(_dir, file)
         Using d As New Dialogs(rep) With {.FileName = target}
-            Click(Ctl(Of Control)(rep, button))
-            Assert.Single(d.Messages)
-            Assert.Contains("Exported " & target, d.Messages(0))
+            clickIt()
+            Assert.Contains("Exported " & target, Assert.Single(d.Messages))
         End Using
         Return System.IO.File.ReadAllText(target)
     End Function
@@ -266,7 +269,7 @@ Public Class ReportTests
         Assert.Equal({"All Owner Names", "Adams", "Baker", "Clark"}, Col(CType(owners.Properties.DataSource, DataTable), "OwnerName"))
 
         Ctl(Of LookUpEdit)(rep, "cbSheet").EditValue = "1"
-        Assert.Equal({"Adams"}, Col(Rows(rep, "grdXingProperties"), "ParcelNo").Select(Function(p) If(p = "P-1", "Adams", p)).ToArray())
+        Assert.Equal({"Adams"}, Col(Rows(rep, "grdXingProperties"), "OwnerName"))
         owners.EditValue = "Baker"
         Assert.Equal({"P-2"}, Col(Rows(rep, "grdXingProperties"), "ParcelNo"))
         Assert.Equal("80.5", Ctl(Of Control)(rep, "lblXingTLF").Text)
@@ -304,7 +307,8 @@ Public Class ReportTests
         Assert.Equal({"Pipe on 2"}, Col(CType(views.Properties.DataSource, DataTable), "ViewName"))
         Ctl(Of LookUpEdit)(rep, "cbSheet").EditValue = "0"
         Assert.True(grid.Columns("MatCat").Visible)
-        Ctl(Of LookUpEdit)(rep, "cbSheet").EditValue = "2"
+        Ctl(Of LookUpEdit)(rep, "cbCategory").EditValue = "Pipe"
+        Assert.Equal({"100", "200"}, Col(Rows(rep, "grdMatbySheet"), "EndSta"))
         views.EditValue = CType(views.Properties.DataSource, DataTable).Rows(0)("ViewID")
         Assert.Equal({"200"}, Col(Rows(rep, "grdMatbySheet"), "EndSta"))
         Assert.False(grid.Columns("MatCat").Visible)
@@ -315,6 +319,13 @@ Public Class ReportTests
         Assert.Equal(0L, Scalar("SELECT COUNT(*) FROM Report_View"))
         Assert.Equal(3, Rows(rep, "grdMatbySheet").Rows.Count)
         Assert.Contains("Pipe 12in", Export(rep, "cmdExportPDF", "mat.pdf"))
+        ' The grid's right-click menu exports too.
+        Const nonPublic = BindingFlags.Instance Or BindingFlags.NonPublic
+        GetType(Control).GetMethod("OnMouseDown", nonPublic).Invoke(Ctl(Of Control)(rep, "grdMatbySheet"), {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+        Dim popup = rep.GetType().GetField("_PuReportPopupProp", nonPublic).GetValue(rep)
+        Dim menu = CType(GetType(DevExpress.XtraBars.PopupMenuBase).GetField("_menu", nonPublic).GetValue(popup), ContextMenuStrip)
+        Dim item = menu.Items.Cast(Of ToolStripItem)().Single(Function(i) i.Text = "Export to Excel")
+        Assert.Contains("FBE", Export(rep, Sub() item.PerformClick(), "mat.xls"))
 
         ' Material cost: a new unit price goes to MatDesc and into the totals.
         Page(rep, "navMaterial", "navMatCost")

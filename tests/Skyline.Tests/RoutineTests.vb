@@ -60,7 +60,7 @@ Public Class RoutineTests
         Next
         CloseDb()
         G("DwgDB") = "" : G("AlignDB") = "" : G("SeedDB") = ""
-        G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L
+        G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L : G("ProjectionParam") = ""
         Try
             Directory.Delete(_dir, True)
         Catch
@@ -167,11 +167,6 @@ Public Class RoutineTests
         End Using
     End Function
 
-
-    Private Sub Dump(status As String)
-        IO.File.AppendAllText("/tmp/g6_dbg.txt", "=====" & status & vbLf & String.Join(vbLf, _boxes) & vbLf & String.Join(vbLf, HostSession.History) & vbLf)
-    End Sub
-
     ' A block with the given attribute tags, inserted at (x, y) with the given values.
     Private Shared Function AddBlock(name As String, x As Double, y As Double, layer As String, tags() As String, values() As String) As ObjectId
         Dim doc = Core.Application.DocumentManager.MdiActiveDocument
@@ -208,8 +203,12 @@ Public Class RoutineTests
 
     ' A closed box (x1..x2 by -10..10) across the centerline, linked to row id of refTable as the import links it.
     Private Function LinkedBox(x1 As Double, x2 As Double, refTable As String, id As Integer) As ObjectId
+        Return LinkedArea(refTable, id, New Point2d(x1, -10), New Point2d(x2, -10), New Point2d(x2, 10), New Point2d(x1, 10))
+    End Function
+
+    Private Function LinkedArea(refTable As String, id As Integer, ParamArray pts() As Point2d) As ObjectId
         Dim pl As New Polyline
-        For Each v In {New Point2d(x1, -10), New Point2d(x2, -10), New Point2d(x2, 10), New Point2d(x1, 10)}
+        For Each v In pts
             pl.AddVertexAt(pl.NumberOfVertices, v, 0, 0, 0)
         Next
         pl.Closed = True
@@ -221,7 +220,7 @@ Public Class RoutineTests
     End Function
 
     ' Tags an entity with xdata of app (registered first), as the drawing jobs tag what they draw.
-    Private Shared Sub Tag(id As ObjectId, app As String)
+    Private Shared Sub Tag(id As ObjectId, app As String, ParamArray values() As String)
         Dim doc = Core.Application.DocumentManager.MdiActiveDocument
         Using tr = doc.TransactionManager.StartTransaction()
             Dim rat = CType(tr.GetObject(doc.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable)
@@ -230,7 +229,7 @@ Public Class RoutineTests
                 rat.Add(r)
                 tr.AddNewlyCreatedDBObject(r, True)
             End If
-            tr.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer(New TypedValue(1001, app), New TypedValue(1000, "1"))
+            tr.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer({New TypedValue(1001, app)}.Concat(If(values.Length = 0, {"1"}, values).Select(Function(v) New TypedValue(1000, v))).ToArray())
             tr.Commit()
         End Using
     End Sub
@@ -244,8 +243,7 @@ Public Class RoutineTests
         Add(New Line(New Point3d(50, -10, 0), New Point3d(50, 10, 0)), "ROADS")
         Add(New Line(New Point3d(80, -10, 0), New Point3d(80, 10, 0)), "OTHER")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan Crossings 2D")
-        Assert.DoesNotContain(":", status.Replace("Scan Crossings 2D:", ""))
+        Assert.Equal("Scan Crossings 2D: 0", Run(sm, "Scan Crossings 2D"))
         Dim pts = Rows("SELECT * FROM [Point] WHERE Type = 2")
         Assert.Equal(1, pts.Rows.Count)
         Assert.Equal(50.0, CDbl(pts.Rows(0)("Station")), 3)
@@ -260,8 +258,7 @@ Public Class RoutineTests
     Public Sub ScanCrossings3D_WritesTheCrossingOfALayerPolyline()
         Add(New Polyline3d(Poly3dType.SimplePoly, New Point3dCollection({New Point3d(120, -10, 4), New Point3d(120, 10, 4)}), False), "ROADS")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan Crossings 3D")
-        Dump(status)
+        Run(sm, "Scan Crossings 3D")
         Dim pts = Rows("SELECT * FROM [Point] WHERE Type = 2")
         Assert.Equal(1, pts.Rows.Count)
         Assert.Equal(120.0, CDbl(pts.Rows(0)("Station")), 3)
@@ -275,8 +272,7 @@ Public Class RoutineTests
         Dim sm = Switchboard()
         Run(sm, "Scan Crossings 2D")
         Exec("UPDATE [Layer] SET BaseWidth = '30'")
-        Dim status = Run(sm, "Update Crossings")
-        Dump(status)
+        Run(sm, "Update Crossings")
         Dim pts = Rows("SELECT * FROM [Point] WHERE Type = 2")
         Assert.Equal(1, pts.Rows.Count)
         Assert.Equal("30", CStr(pts.Rows(0)("BaseWidth")))
@@ -287,8 +283,7 @@ Public Class RoutineTests
     Public Sub ScanPoints_WritesEachDrawingPointWithItsStationAndOffset()
         Add(New DBPoint(New Point3d(70, 5, 2)), "MARKERS")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan Points")
-        Dump(status)
+        Run(sm, "Scan Points")
         Dim pts = Rows("SELECT * FROM [Point] WHERE Type = 3")
         Assert.Equal(1, pts.Rows.Count)
         Assert.Equal(70.0, CDbl(pts.Rows(0)("Station")), 3)
@@ -301,8 +296,7 @@ Public Class RoutineTests
     Public Sub ScanPointBlocks_WritesPointBlocksWithTheirAttributes()
         AddBlock("POINT", 90, -3, "SURVEY", {"POINT", "DESC", "ELEV"}, {"17", "FENCE", "12.5"})
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan Point Blocks")
-        Dump(status)
+        Run(sm, "Scan Point Blocks")
         Dim pts = Rows("SELECT * FROM [Point] WHERE AID = 1 AND Code = 'FENCE'")
         Assert.Equal(1, pts.Rows.Count)
         Assert.Equal(90.0, CDbl(pts.Rows(0)("Station")), 3)
@@ -312,8 +306,7 @@ Public Class RoutineTests
     Public Sub ScanAECPoints_TakesNoPlainDrawingPoints()
         Add(New DBPoint(New Point3d(70, 5, 2)), "MARKERS")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan AEC Points")
-        Dump(status)
+        Run(sm, "Scan AEC Points")
         Assert.Empty(Rows("SELECT * FROM [Point] WHERE Type = 1").Rows)
         Assert.Contains(_boxes, Function(b) b.Contains("0 points imported"))
     End Sub
@@ -324,8 +317,7 @@ Public Class RoutineTests
         AddBlock("VALVEPT", 40, 2, "SURVEY", {"P", "D", "E"}, {"5", "VALVE", "3.5"})
         AddBlock("OTHERPT", 60, 2, "SURVEY", {"P", "D", "E"}, {"6", "TREE", "1"})
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan User Points")
-        Dump(status)
+        Run(sm, "Scan User Points")
         Dim pts = Rows("SELECT * FROM [Point] WHERE AID = 1 AND Type <> 0")
         Assert.Equal(1, pts.Rows.Count)
         Assert.Equal("VALVE", CStr(pts.Rows(0)("Code")))
@@ -337,8 +329,7 @@ Public Class RoutineTests
         Exec("INSERT INTO [Property] (PARCEL_ID, ProjID, OwnerName) VALUES (7, 1, 'SMITH')")
         LinkedBox(60, 110, "Property", 7)
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan Ownership")
-        Dump(status)
+        Run(sm, "Scan Ownership")
         Dim loc = Rows("SELECT * FROM [PropLocation]")
         Assert.Equal(1, loc.Rows.Count)
         Assert.Equal(7L, CLng(loc.Rows(0)("PARCEL_ID")))
@@ -351,8 +342,7 @@ Public Class RoutineTests
         Exec("INSERT INTO [Wetlands] (WETLANDID, Name, ProjID, Wet_TypeID) VALUES (3, 'W-3', 1, 0)")
         LinkedBox(20, 45, "Wetlands", 3)
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Scan Environmental")
-        Dump(status)
+        Run(sm, "Scan Environmental")
         Dim loc = Rows("SELECT * FROM [WetLocation]")
         Assert.Equal(1, loc.Rows.Count)
         Assert.Equal(3L, CLng(loc.Rows(0)("WETLANDID")))
@@ -367,8 +357,7 @@ Public Class RoutineTests
         LinkedBox(130, 170, "MatAttribute", 9)
         Dim sm = Switchboard()
         Ctl(Of ComboBoxEdit)(sm, "cbMatCategory").Text = "COATING"
-        Dim status = Run(sm, "Scan Linear Events")
-        Dump(status)
+        Run(sm, "Scan Linear Events")
         Dim mat = Rows("SELECT * FROM [Material]")
         Assert.Equal(1, mat.Rows.Count)
         Assert.Equal(4L, CLng(mat.Rows(0)("MatKey")))
@@ -382,8 +371,7 @@ Public Class RoutineTests
              "('FENCE', 3, 'Point_No', 'Text50', 0), ('FENCE', 4, 'Code', 'Text50', 1), ('FENCE', 5, 'Northing', 'Number', 0), ('FENCE', 6, 'Easting', 'Number', 0), ('FENCE', 7, 'Elevation', 'Number', 0)",
              "INSERT INTO [IMPORT] (ProjID, PT, x, Y, z, desc) VALUES (1, '101', 10, 20, 3, 'FENCE'), (1, '102', 11, 21, 4, 'NOSUCH')")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Parse Import Table")
-        Dump(status)
+        Run(sm, "Parse Import Table")
         Dim sc = Rows("SELECT * FROM [SC_FENCE]")
         Assert.Equal(1, sc.Rows.Count)
         Assert.Equal("101", CStr(sc.Rows(0)("Point_No")))
@@ -397,8 +385,7 @@ Public Class RoutineTests
         _pick = Path.Combine(_dir, "codes.txt")
         System.IO.File.WriteAllLines(_pick, {"""FENCE"",LINE,""Fence line""", """MATERIAL"",TEXT,20", """TREE"",POINT,""Tree"""})
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Read Trimble File")
-        Dump(status)
+        Run(sm, "Read Trimble File")
         Dim codes = Rows("SELECT * FROM [Code] ORDER BY Code")
         Assert.Equal({"FENCE", "TREE"}, codes.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Code"))).ToArray())
         Assert.Equal("Fence line", CStr(codes.Rows(0)("Description")))
@@ -412,8 +399,7 @@ Public Class RoutineTests
     Public Sub WriteTrimbleFile_CreatesTheChosenFile()
         _pick = Path.Combine(_dir, "out.txt")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Write Trimble File")
-        Dump(status)
+        Run(sm, "Write Trimble File")
         Assert.True(System.IO.File.Exists(Path.Combine(_dir, "out.txt")))
     End Sub
 
@@ -425,8 +411,7 @@ Public Class RoutineTests
             "<LineFeatureDefinition Code=""EP"" Name=""Edge of pavement"" Category=""Road"" Layer=""ROADS"" Color=""1"" FieldLineStyle=""Solid""></LineFeatureDefinition>" &
             "</FeatureDefinitions></FeatureCodeLibrary>")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Read FXL File")
-        Dump(status)
+        Run(sm, "Read FXL File")
         Dim codes = Rows("SELECT * FROM [Code] ORDER BY Code")
         Assert.Equal({"EP", "TREE"}, codes.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Code"))).ToArray())
         Assert.Equal("LINE", CStr(codes.Rows(0)("EntityType")))
@@ -437,8 +422,7 @@ Public Class RoutineTests
         _pick = Path.Combine(_dir, "model.dwg")
         System.IO.File.WriteAllText(_pick, "")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Xref Model File")
-        Dump(status)
+        Run(sm, "Xref Model File")
         ' Attached, bound, then inserted once more and exploded: only the model's block is inserted.
         Assert.Equal(2, HostSession.History.Where(Function(l) l.StartsWith("INSERT")).Count())
         Assert.All(HostSession.History.Where(Function(l) l.StartsWith("INSERT")), Sub(l) Assert.Contains("'model'", l))
@@ -453,9 +437,7 @@ Public Class RoutineTests
         _pick = Path.Combine(_dir, "part.dwg")
         System.IO.File.WriteAllText(_pick, "")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Xref Model Files")
-        Dump(status)
-        Assert.Equal("Xref Model Files: 1", status)
+        Assert.Equal("Xref Model Files: 1", Run(sm, "Xref Model Files"))
         Assert.Single(Core.Application.DocumentManager.Cast(Of Object)())
     End Sub
 
@@ -466,8 +448,7 @@ Public Class RoutineTests
         Dim sm = Switchboard()
         Ctl(Of LookUpEdit)(sm, "cboTopSurface").EditValue = 1L
         Ctl(Of LookUpEdit)(sm, "cboNGSurface").EditValue = 2L
-        Dim status = Run(sm, "Depth of Cover")
-        Dump(status)
+        Run(sm, "Depth of Cover")
         Assert.Equal(New Double() {5, 10, 15}, Rows("SELECT DOC FROM [SurfDef] WHERE SID = 1 ORDER BY Station").Rows.Cast(Of DataRow)().Select(Function(r) Math.Round(CDbl(r(0)), 6)).ToArray())
     End Sub
 
@@ -476,8 +457,7 @@ Public Class RoutineTests
         Exec("UPDATE [Project] SET Projection_Param = '" & AlabamaEastUsFt & "'",
              "UPDATE [Point] SET x = 718699.7669, Y = 436505.2753 WHERE Station = 0")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Point Lat/Long")
-        Dump(status)
+        Run(sm, "Point Lat/Long")
         Dim pt = Rows("SELECT lat, long FROM [Point] WHERE Station = 0").Rows(0)
         Assert.Equal(31.2, CDbl(pt("lat")), 6)
         Assert.Equal(-87.3, CDbl(pt("long")), 6)
@@ -490,8 +470,7 @@ Public Class RoutineTests
              "INSERT INTO [EntDef] (Entity_ID, ProjID, Type, x, Y, z) VALUES (5, 1, 0, 718699.7669, 436505.2753, 0)",
              "INSERT INTO [Event_Crossing] (REFTABLE, RefTable_ID, Handle, AID, Entity_ID, ProjID) VALUES ('Property', 1, '99', 1, 5, 1)")
         Dim sm = Switchboard()
-        Dim status = Run(sm, "Property Lat/Long")
-        Dump(status)
+        Run(sm, "Property Lat/Long")
         Dim v = Rows("SELECT Latitude, Longitude FROM [EntDef]").Rows(0)
         Assert.Equal(31.2, CDbl(v("Latitude")), 6)
         Assert.Equal(-87.3, CDbl(v("Longitude")), 6)
@@ -516,8 +495,7 @@ Public Class RoutineTests
         Exec("INSERT INTO [Attribute] (Code, [Column], Attribute, Dictionary) VALUES ('VALVE', 8, 'SIZE', 'Text50'), ('VALVE', 9, 'MAKER/MODEL', 'Text50')")
         Dim sm = Switchboard()
         Ctl(Of TextEdit)(sm, "tbCode").Text = "VALVE"
-        Dim status = Run(sm, "Create Code Block")
-        Dump(status)
+        Run(sm, "Create Code Block")
         Dim doc = Core.Application.DocumentManager.MdiActiveDocument
         Using tr = doc.TransactionManager.StartTransaction()
             Dim bt = CType(tr.GetObject(doc.Database.BlockTableId, OpenMode.ForRead), BlockTable)
@@ -553,7 +531,7 @@ Public Class RoutineTests
         Tag(mine, "AD_SHT0324041")
         Tag(other, "AD_SHT0324042")
         Dim sm = Switchboard()
-        Dump(Run(sm, "Delete Symbols"))
+        Run(sm, "Delete Symbols")
         Assert.True(Erased(mine))
         Assert.False(Erased(other))
         Assert.False(Erased(plain))
@@ -567,7 +545,7 @@ Public Class RoutineTests
         Tag(tmpl, "AD_SHT032404")
         Tag(elsewhere, "AD_SHT032404")
         Dim sm = Switchboard()
-        Dump(Run(sm, "Delete Templates"))
+        Run(sm, "Delete Templates")
         Assert.True(Erased(tmpl))
         Assert.False(Erased(untagged))
         Assert.False(Erased(elsewhere))
@@ -577,26 +555,19 @@ Public Class RoutineTests
     <Fact>
     Public Sub ScanCrossings2D_TagOverridesTheLayerAndEachCrossingGetsItsStation()
         Dim tagged = Add(New Line(New Point3d(20, -10, 0), New Point3d(20, 10, 0)), "ROADS")
-        Dim doc = Core.Application.DocumentManager.MdiActiveDocument
-        Using tr = doc.TransactionManager.StartTransaction()
-            Dim rat = CType(tr.GetObject(doc.Database.RegAppTableId, OpenMode.ForWrite), RegAppTable)
-            Dim r As New RegAppTableRecord With {.Name = "MELVOVO_LD_052412"}
-            rat.Add(r)
-            tr.AddNewlyCreatedDBObject(r, True)
-            tr.GetObject(tagged, OpenMode.ForWrite).XData = New ResultBuffer(New TypedValue(1001, "MELVOVO_LD_052412"), New TypedValue(1000, "GAS"), New TypedValue(1000, "GAS MAIN"))
-            tr.Commit()
-        End Using
+        Tag(tagged, "MELVOVO_LD_052412", "GAS", "GAS MAIN")
         Dim zig As New Polyline
         For Each v In {New Point2d(60, -10), New Point2d(60, 10), New Point2d(75, 10), New Point2d(75, -10)}
             zig.AddVertexAt(zig.NumberOfVertices, v, 0, 0, 0)
         Next
-        Add(zig, "ROADS")
+        Dim zigId = Add(zig, "ROADS")
         Dim raised As New Polyline With {.Elevation = 5}
         raised.AddVertexAt(0, New Point2d(150, -10), 0, 0, 0)
         raised.AddVertexAt(1, New Point2d(150, 10), 0, 0, 0)
         Add(raised, "ROADS")
         Dim sm = Switchboard()
-        Dump(Run(sm, "Scan Crossings 2D"))
+        Run(sm, "Scan Crossings 2D")
+        Assert.False(Erased(zigId))
         Dim pts = Rows("SELECT Station, Code, desc, XingType, Type FROM [Point] WHERE Type IN (2, 21) ORDER BY Station")
         Assert.Equal(New Double() {20, 60, 75, 150}, pts.Rows.Cast(Of DataRow)().Select(Function(x) Math.Round(CDbl(x("Station")), 3)).ToArray())
         Assert.Equal({"GAS", "RD", "RD", "RD"}, pts.Rows.Cast(Of DataRow)().Select(Function(x) CStr(x("Code"))).ToArray())
@@ -638,5 +609,16 @@ Public Class RoutineTests
         Assert.Equal(12.0, CDbl(sc.Rows(0)("HEIGHT")))
         Assert.Equal("SC_TREE", CStr(Rows("SELECT REFTABLE FROM [IMPORT]").Rows(0)(0)))
         Assert.Contains(_boxes, Function(b) b.Contains("Parse Successful!"))
+    End Sub
+    ' A parcel the centerline leaves and enters again gets one location per stretch inside it.
+    <Fact>
+    Public Sub ScanOwnership_AParcelCrossedFourTimesGetsTwoStretches()
+        Exec("INSERT INTO [Property] (PARCEL_ID, ProjID, OwnerName) VALUES (8, 1, 'JONES')")
+        LinkedArea("Property", 8, New Point2d(20, -10), New Point2d(80, -10), New Point2d(80, 10), New Point2d(60, 10),
+                   New Point2d(60, -5), New Point2d(40, -5), New Point2d(40, 10), New Point2d(20, 10))
+        Dim sm = Switchboard()
+        Run(sm, "Scan Ownership")
+        Dim loc = Rows("SELECT Station1, Station2 FROM [PropLocation] ORDER BY Station1")
+        Assert.Equal(New Double() {20, 40, 60, 80}, loc.Rows.Cast(Of DataRow)().SelectMany(Function(r) {Math.Round(CDbl(r(0)), 3), Math.Round(CDbl(r(1)), 3)}).ToArray())
     End Sub
 End Class

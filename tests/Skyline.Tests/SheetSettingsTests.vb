@@ -143,13 +143,6 @@ Public Class SheetSettingsTests
     Private Shared Sub Click(owner As Control, name As String)
         ' Band pages stay off frmSymbols' tab strip until their band is on: their buttons are reached by field.
         Dim found = owner.Controls.Find(name, True)
-        If Environment.GetEnvironmentVariable("G4DEBUG") <> "" Then
-            Dim x As Control = If(found.Length = 1, found(0), M(Of Control)(owner, name))
-            Do While x IsNot Nothing
-                Console.WriteLine(x.Name & " " & x.GetType().Name & " vis=" & x.Visible & " en=" & x.Enabled)
-                x = x.Parent
-            Loop
-        End If
         CType(If(found.Length = 1, found(0), M(Of Control)(owner, name)), IButtonControl).PerformClick()
         Application.DoEvents()
     End Sub
@@ -551,5 +544,94 @@ Public Class SheetSettingsTests
         Assert.False(f.Visible)
         Dim grid = CType(C(Of DevExpress.XtraGrid.GridControl)(sm, "grdLayers").DataSource, DataTable)
         Assert.Contains("ROAD", grid.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("LayerName"))))
+    End Sub
+
+    <Fact>
+    Public Sub LayerLookup_ListsTheProjectsTypeThreeLayers_PickSetsTheText_NewLayerTurnsTheSwitchboard()
+        Exec("INSERT INTO [Layer] (LayerName, LayerType, ProjID, LayerDesc, LayerLType) VALUES ('CL_MAIN', 3, 1, 'centerline', 'Continuous'), ('CL_OTHER', 3, 2, 'other project', 'Continuous'), " &
+             "('CL_SHARED', 3, NULL, 'shared', 'Dashed'), ('ROAD', 0, 1, 'crossing', 'Xing')")
+        Dim sm = Switchboard()
+        Dim ctl = C(Of Skyline.Layer_Ctrl)(sm, "lyrCenterline")
+        Dim lookup = C(Of LookUpEdit)(ctl, "CbLayer")
+        Dim names = CType(CType(lookup.Properties.DataSource, BindingSource).DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("LayerName")))
+        Assert.Equal({"CL_MAIN", "CL_SHARED"}, names.OrderBy(Function(n) n))
+
+        Dim changed = 0
+        AddHandler ctl.LayerChanged, Sub() changed += 1
+        lookup.EditValue = "CL_SHARED"
+        Assert.Equal("CL_SHARED", ctl.Text)
+        Assert.True(changed > 0)
+
+        sm.navMain.SelectedPageIndex = 0
+        Click(ctl, "CmdNewlayer")
+        Assert.Equal(1, sm.navMain.SelectedPageIndex)
+        Assert.Equal(2, sm.navProject.SelectedPageIndex)
+    End Sub
+
+    <Fact>
+    Public Sub BandRows_SaveOwnershipEnvironmentalAndWeldSettingsOnLeave()
+        Dim sheets = OpenSheets()
+        Dim mark = Guid.NewGuid().ToString("N").Substring(0, 6)
+        ShowBand(sheets, "CbOwnerShipDraw", "pageOwnership")
+        Dim owner = M(Of Control)(sheets, "OwnershipDataRow_Ctrl2")
+        C(Of TextEdit)(owner, "TbPrefix").Text = "O" & mark
+        Leave(C(Of TextEdit)(owner, "TbPrefix"))
+        Assert.Equal("O" & mark, Setting("PropertyBand", "Prefix2"))
+
+        ShowBand(sheets, "CbEnvironmentalDraw", "pageEnvironmental")
+        Dim env = M(Of Control)(sheets, "EnvirDataRow_Ctrl1")
+        ' The environmental lines are the Wetlands columns, less its ids.
+        Assert.Contains("Name", C(Of ComboBoxEdit)(env, "CbDescription").Properties.Items.Cast(Of Object).Select(Function(o) CStr(o)))
+        C(Of TextEdit)(env, "TbSuffix").Text = "E" & mark
+        Leave(env)
+        Assert.Equal("E" & mark, Setting("EnvBand", "Suffix1"))
+        Assert.NotEqual("E" & mark, Setting("PropertyBand", "Suffix1"))
+
+        ShowBand(sheets, "CbWeldBandsDraw", "pageWeld")
+        Dim weld = M(Of Control)(sheets, "WeldDataRow_Ctrl2")
+        C(Of TextEdit)(weld, "TbPrefix").Text = "W" & mark
+        Leave(C(Of TextEdit)(weld, "TbPrefix"))
+        C(Of LookUpEdit)(weld, "CbtextStyle").EditValue = 1L
+        Leave(C(Of LookUpEdit)(weld, "CbtextStyle"))
+        Assert.Equal("W" & mark, Setting("WeldBand", "Prefix2"))
+        Assert.Equal("1", CStr(Setting("WeldBand", "WeldTextStyle2")))
+        Assert.NotEqual("W" & mark, Setting("WeldBand", "Prefix1"))
+    End Sub
+
+    <Fact>
+    Public Sub AddFeature_LineEventNeedsBothStationsAndEveryRequiredAttribute()
+        ' Eight optional text attributes but the last, a required wall thickness.
+        Dim atts = Enumerable.Range(0, 8).Select(Function(i) If(i = 7, "('FT_PIPE', 16, 'WT', 'NUMBER', 1, -1)", "('FT_PIPE', " & (9 + i) & ", 'A" & i & "', 'TEXT', 0, 0)"))
+        Exec("INSERT INTO [Code] (Code, EntityType, Category) VALUES ('FT_PIPE', 'FT_Line', 'Pipe')",
+             "INSERT INTO [Attribute] (Code, [Column], Attribute, Dictionary, Display, Required) VALUES " & String.Join(", ", atts),
+             "CREATE TABLE [FT_PIPE] (FTID INTEGER PRIMARY KEY AUTOINCREMENT, AID LONG, FileName TEXT, Code TEXT, [User] TEXT, LastModifiedDate TEXT, Source LONG, " &
+             "Beg_Sta DOUBLE, End_Sta DOUBLE, Beg_Mea DOUBLE, End_Mea DOUBLE, MID LONG, Active YESNO DEFAULT -1, A0 TEXT, A1 TEXT, A2 TEXT, A3 TEXT, A4 TEXT, A5 TEXT, A6 TEXT, WT TEXT)")
+        Dim sm = Switchboard()
+        C(Of LookUpEdit)(sm, "cboFeatureTable").EditValue = "FT_PIPE"
+        SwitchboardButton(sm, "Add Feature Row")
+        Dim f = Opened(Of Skyline.AddPointFeature)()
+        Assert.True(C(Of Control)(f, "tbEndSta").Visible)
+        Assert.Equal("WT*", C(Of Control)(f, "lblAttribute7").Text)
+
+        C(Of TextEdit)(f, "tbBegSta").Text = "10"
+        Using box As New Answering()
+            Click(f, "btnAdd")
+            Assert.Contains("'Begin Station' and 'End Station' must have values.", box.Messages.Single())
+        End Using
+        C(Of TextEdit)(f, "tbEndSta").Text = "20"
+        Using box As New Answering()
+            Click(f, "btnAdd")
+            Assert.Contains("One or more required fields is/are empty.", box.Messages.Single())
+        End Using
+        Assert.Equal(0L, CLng(Scalar("SELECT COUNT(*) FROM FT_PIPE")))
+
+        C(Of TextEdit)(f, "tbAttribute7").Text = "0.375"
+        Using box As New Answering()
+            Click(f, "btnAdd")
+            Assert.Contains("Added new record into FT_PIPE", box.Messages.Single())
+        End Using
+        Assert.Equal({10.0, 20.0, 0.375}, Rows("SELECT Beg_Sta, End_Sta, WT FROM FT_PIPE").Single().Select(Function(v) CDbl(v)))
+        Assert.Equal({10.0, 20.0}, Rows("SELECT BegSta, EndSta FROM Material").Single().Select(Function(v) CDbl(v)))
+        Assert.Equal({"0.375", "Pipe"}, Rows("SELECT MatDesc, MatCategory FROM MatDesc").Single().Select(Function(v) CStr(v)))
     End Sub
 End Class

@@ -37,7 +37,10 @@ Public Class SwitchboardTests
              "INSERT INTO [Border] (BID, BorderName, Path, ProjID, LenDrawArea, HgtDrawArea) VALUES (1, 'B-1', 'b1.dwg', 1, 30, 10)",
              "INSERT INTO [Projections] (ProjNum, ProjName, Datum, FileName, ProjID, Param) VALUES (32617, 'UTM 17N', 'WGS84', 'utm.prj', 1, '+proj=utm +zone=17 +datum=WGS84 +units=m +no_defs')",
              "INSERT INTO [TSYMTable] (TSYMID, Name, Class) VALUES (1, 'Standard', 0)",
-             "INSERT INTO [Wet_Type] (Description, ProjID) VALUES ('Marsh', 1)")
+             "INSERT INTO [Wet_Type] (Description, ProjID) VALUES ('Marsh', 1)",
+             "INSERT INTO [Code] (Code, Category, EntityType, ProjID) VALUES ('FT_VALVE', 'Valves', 'FT_Point', 1)",
+             "CREATE TABLE [FT_VALVE] ([ID] INTEGER PRIMARY KEY AUTOINCREMENT, [AID] LONG, [Station] DOUBLE, [Active] YESNO DEFAULT 0)",
+             "INSERT INTO [FT_VALVE] (AID, Station, Active) VALUES (1, 10, -1), (1, 20, 0)")
         CloseDb()
         G("ConnectionType") = Skyline.BSD_DataTypes.ConnectionType.MSAccess
         G("AlignDB") = _cs
@@ -197,6 +200,16 @@ Public Class SwitchboardTests
         Assert.True(sm.Visible)
         Assert.Equal("2", CStr(Ctl(Of LookUpEdit)(sm, "cboGroup").EditValue))
         Assert.Equal("G-2", CType(G("Group"), Skyline.BSD_Group).GroupName)
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Plat Group"))
+            Assert.False(sm.Visible)
+            Exec("INSERT INTO [Group] (GroupID, AID, Gr_name, Gr_Description, scale, BorderID, statype, Overlap, Perp2Line) VALUES (3, 1, 'P-1', 'plat', '100', 1, 0, 0, 0)")
+            G("GroupID") = 3L
+            Opened(Of Skyline.frmPlatSheetSets)().Close()
+            Assert.Empty(closer.Messages)
+        End Using
+        Assert.True(sm.Visible)
+        Assert.Equal("3", CStr(Ctl(Of LookUpEdit)(sm, "cboGroup").EditValue))
 
         ' The Civil P&P (TELECOM) licence opens the telecom centerline form instead.
         G("licenseType") = CShort(4)
@@ -228,6 +241,26 @@ Public Class SwitchboardTests
         Exec("INSERT INTO [Wet_Type] (Description, ProjID) VALUES ('Bog', 1)")
         Opened(Of Skyline.BSD_EnvironmentalTypeListForm)().Close()
         Assert.Equal(2, CType(Ctl(Of LookUpEdit)(sm, "cboWetType").Properties.DataSource, DataTable).Rows.Count)
+
+        ' Adding a feature row and adding drawing layers hand back to the feature and layer grids.
+        Using closer As New MessageBoxCloser()
+            Ctl(Of LookUpEdit)(sm, "cboFeatureTable").EditValue = "FT_VALVE"
+            Assert.Equal(1, CType(Ctl(Of DevExpress.XtraGrid.GridControl)(sm, "grdFeatures").DataSource, DataTable).Rows.Count)
+            Click(Button(sm, "Add Feature Row"))
+            Dim ap = Opened(Of Skyline.AddPointFeature)()
+            Assert.Equal("FT_VALVE", ap.strTableName)
+            Assert.Equal("FT POINT EVENT", ap.strFTType)
+            Exec("INSERT INTO [FT_VALVE] (AID, Station, Active) VALUES (1, 50, -1)")
+            ap.Close()
+            Assert.Equal(2, CType(Ctl(Of DevExpress.XtraGrid.GridControl)(sm, "grdFeatures").DataSource, DataTable).Rows.Count)
+
+            Click(Button(sm, "Layers from DWG"))
+            Exec("INSERT INTO [Layer] (LayerName, LayerType, ProjID) VALUES ('XING-GAS', 0, 1)")
+            Click(Ctl(Of Control)(Opened(Of Skyline.frmLayersFromDWG)(), "btnOK"))
+            Assert.Null(Opened(Of Skyline.frmLayersFromDWG)())
+            Assert.Contains("XING-GAS", CType(Ctl(Of DevExpress.XtraGrid.GridControl)(sm, "grdLayers").DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("LayerName"))))
+            Assert.Empty(closer.Messages)
+        End Using
 
         ' Layer_Ctrl's "new layer" turns the switchboard to its layers page.
         sm.navMain.SelectedPageIndex = 0
@@ -291,6 +324,26 @@ Public Class SwitchboardTests
         End Sub
     End Class
 
+    ' Answers the next file dialog (Mono's FileDialogForm) with a file name, as a user types it and presses Save.
+    Private NotInheritable Class FileDialogAnswer
+        Implements IDisposable
+        Private ReadOnly _timer As New Timer With {.Interval = 100}
+        Public Sub New(file As String)
+            AddHandler _timer.Tick, Sub()
+                                        For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) All(x).Any(Function(c) c.Text = "File name:")).ToList()
+                                            _timer.Stop()
+                                            Dim label = All(f).First(Function(c) c.Text = "File name:")
+                                            All(f).OfType(Of ComboBox)().OrderBy(Function(c) Math.Abs(c.Top - label.Top)).First().Text = file
+                                            All(f).OfType(Of System.Windows.Forms.Button)().First(Function(c) c.Text = "Save" OrElse c.Text = "Open").PerformClick()
+                                        Next
+                                    End Sub
+            _timer.Start()
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _timer.Dispose()
+        End Sub
+    End Class
+
     Private Function Scalar(sql As String) As Object
         Using cn As New SqliteConnection("Data Source=" & _file), cmd = cn.CreateCommand()
             cn.Open()
@@ -345,7 +398,7 @@ Public Class SwitchboardTests
     Public Sub ManageImportedData_ListsShowsTogglesAndDeletes()
         Exec("CREATE TABLE [SC_TREE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
              "INSERT INTO [Code] (Code, ProjID, EntityType) VALUES ('Tree', 1, 'Point')",
-             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active, FileName) VALUES (1, 1, 'P1', 'SC_TREE', -1, 'survey.txt'), (2, 1, 'P2', 'SC_TREE', -1, 'survey.txt'), (3, 1, 'P3', 'IMPORT-NOCODE', -1, 'survey.txt'), (4, 2, 'Q1', '', -1, 'other.txt')",
+             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active, FileName) VALUES (1, 1, 'P1', 'SC_TREE', -1, 'survey.txt'), (2, 1, 'P2', 'SC_TREE', -1, 'survey.txt'), (3, 1, 'P3', 'IMPORT-NOCODE', -1, 'survey.txt'), (4, 2, 'Q1', '', -1, 'survey.txt')",
              "INSERT INTO [SC_TREE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1)",
              "INSERT INTO [IMPORT-NOCODE] (IMPORTID, ProjID, PT) VALUES (3, 1, 'P3')")
         Dim sm = BehindTheGate()
@@ -359,6 +412,18 @@ Public Class SwitchboardTests
             Dim view = Member(Of DevExpress.XtraGrid.Views.Grid.GridView)(md, "GridImportV")
             Assert.Equal(2, view.RowCount)
 
+            Using New FileDialogAnswer(Path.Combine(_dir, "tree.xls"))
+                Member(Of DevExpress.XtraBars.BarButtonItem)(md, "BtnExportXls").PerformClick()
+            End Using
+            Dim xls = File.ReadAllText(Path.Combine(_dir, "tree.xls"))
+            Assert.Contains(">P2<", xls)
+            Using New FileDialogAnswer(Path.Combine(_dir, "import.json"))
+                Member(Of DevExpress.XtraBars.BarButtonItem)(md, "BarButtonItem2").PerformClick()
+            End Using
+            Dim json = File.ReadAllText(Path.Combine(_dir, "import.json"))
+            Assert.Contains("""FileName"":""survey.txt""", json)
+            Assert.Contains("""PT"":""P3""", json)
+            Assert.DoesNotContain("Q1", json)
             SelectImport(view, 1)
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
             Assert.Equal(0L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 1")))
@@ -376,7 +441,137 @@ Public Class SwitchboardTests
             Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM SC_TREE")))
             Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [IMPORT-NOCODE]")))
             Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM IMPORT")))
-            Console.WriteLine("DBG " & String.Join(" // ", closer.Messages))
         End Using
+    End Sub
+    ' The switchboard's connection buttons (BSD_ConStr): a SQL Server connection in the next numbered slot,
+    ' the default connection, an Access file picked in the dialog; no name saves nothing.
+    <Fact>
+    Public Sub ConnectionButtons_SaveToRegistryAndRelist()
+        SaveSetting("AlignmentDB", "Startup", "DbaseDir", _dir & "/")
+        SaveSetting("AlignmentDB", "Startup", "DbaseFile", "Skyline.mdb")
+        Using key = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(Skyline.BSD_ConStr.ConnectionKey, True)
+            For Each v In key.GetValueNames().Where(Function(n) n.StartsWith("Dbcon"))
+                key.DeleteValue(v)
+            Next
+        End Using
+        Dim sm = BehindTheGate()
+        Dim status = Ctl(Of Control)(sm, "lblStatus")
+        Ctl(Of TextEdit)(sm, "tbConName").Text = "Field"
+        Ctl(Of TextEdit)(sm, "tbServer").Text = "srv1"
+        Ctl(Of TextEdit)(sm, "tbDatabase").Text = "line"
+        Ctl(Of CheckEdit)(sm, "ceWinAuth").Checked = True
+        Click(Button(sm, "Save SQL Connection"))
+        Assert.Equal("Connection saved.", status.Text)
+        Assert.Equal("driver={SQL Server};Server=srv1;Database=line;Trusted_Connection=True;", GetSetting("AlignmentDB", "Startup", "Dbcon1"))
+        Assert.Equal("Field", GetSetting("AlignmentDB", "Startup", "Dbcon1_Name"))
+
+        Ctl(Of TextEdit)(sm, "tbConName").Text = "Office"
+        Click(Button(sm, "Save Default Connection"))
+        Assert.Equal("Office", GetSetting("AlignmentDB", "Startup", "Dbcon_Name"))
+
+        Ctl(Of TextEdit)(sm, "tbConName").Text = "Local"
+        Using New FileDialogAnswer(_file)
+            Click(Button(sm, "Save Access Connection"))
+        End Using
+        Assert.Equal("Driver={Microsoft Access Driver (*.mdb, *.accdb)};DBQ=" & _file, GetSetting("AlignmentDB", "Startup", "Dbcon2"))
+        Dim listed = CType(Ctl(Of LookUpEdit)(sm, "cboConnections").Properties.DataSource, BindingSource).List.Cast(Of DataRowView)()
+        Assert.Equal({"Office", "Skyline", "Field", "Local"}, listed.Select(Function(r) CStr(r("Name"))).ToArray())
+
+        Ctl(Of TextEdit)(sm, "tbConName").Text = ""
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Save SQL Connection"))
+            Assert.Equal({"Cannot save connection"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        End Using
+        Assert.Equal("Connection not saved.", status.Text)
+        Assert.Equal("", GetSetting("AlignmentDB", "Startup", "Dbcon3_Name"))
+    End Sub
+    ' In the IMPORT view a row's REFTABLE decides what goes with it: its SC_ row, its IMPORT-NOCODE row, or
+    ' nothing else; with no row chosen nothing is deleted.
+    <Fact>
+    Public Sub ManageImportedData_ImportViewDeletesFollowRefTable()
+        Exec("CREATE TABLE [SC_TREE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
+             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active) VALUES (1, 1, 'P1', 'SC_TREE', -1), (2, 1, 'P2', 'SC_TREE', -1), (3, 1, 'P3', 'IMPORT-NOCODE', -1), (4, 1, 'P4', '', -1), (5, 1, 'P5', 'SC_TREE', -1)",
+             "INSERT INTO [SC_TREE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1), (5, 1, 'P5', -1)",
+             "INSERT INTO [IMPORT-NOCODE] (IMPORTID, ProjID, PT) VALUES (3, 1, 'P3')")
+        Dim sm = BehindTheGate()
+        PickProjectAndCenterline(sm)
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Manage Imported Data"))
+            Dim md = Opened(Of Skyline.BSD_ManageImportedData)()
+            Dim list = Member(Of ListBoxControl)(md, "lsttables")
+            list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("IMPORT "))
+            Dim view = Member(Of DevExpress.XtraGrid.Views.Grid.GridView)(md, "GridImportV")
+            Assert.Equal(5, view.RowCount)
+
+            view.ClearSelection()
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnDeleteSelection").PerformClick()
+            Assert.Equal(5L, CLng(Scalar("SELECT count(*) FROM IMPORT")))
+
+            SelectImport(view, 5)
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
+            Assert.Equal(0L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 5")))
+            Assert.Equal(0L, CLng(Scalar("SELECT Active FROM IMPORT WHERE IMPORTID = 5")))
+
+            ' The toggle leaves the grid on the row's REFTABLE; Refresh and a new pick bring IMPORT back.
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnRefresh").PerformClick()
+            list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("IMPORT "))
+            view.ClearSelection()
+            For Each id In {1, 3, 4}
+                view.SelectRow(Enumerable.Range(0, view.RowCount).Single(Function(h) CInt(view.GetRowCellValue(h, "ImportID")) = id))
+            Next
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnDeleteSelection").PerformClick()
+            Assert.Equal("2,5", CStr(Scalar("SELECT group_concat(IMPORTID) FROM (SELECT IMPORTID FROM IMPORT ORDER BY IMPORTID)")))
+            Assert.Equal("2,5", CStr(Scalar("SELECT group_concat(ImportID) FROM (SELECT ImportID FROM SC_TREE ORDER BY ImportID)")))
+            Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [IMPORT-NOCODE]")))
+            Assert.Equal({"No Item Selected!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Delete records done in IMPORT!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        End Using
+    End Sub
+    ' NewProject's OK: a name already in the seed or a missing description keeps it off; a seed held open
+    ' elsewhere stops the save with nothing written.
+    <Fact>
+    Public Sub NewProject_RefusesTakenNameAndLockedSeed()
+        G("SeedPath") = _dir & "/\" : G("SeedFile") = "Skyline.mdb" : G("SeedExt") = ".mdb"
+        G("DbaseDir") = G("SeedPath") : G("DbaseFile") = "Skyline.mdb"
+        Dim sm = BehindTheGate()
+        Click(Button(sm, "New Project"))
+        Dim np = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.GetType().Name = "NewProject")
+        Dim ok = Ctl(Of Control)(np, "cmdOK")
+        Ctl(Of TextEdit)(np, "tbDesc").Text = "a line"
+        Ctl(Of TextEdit)(np, "tbName").Text = "Line 1"
+        Assert.False(ok.Enabled)
+        Ctl(Of TextEdit)(np, "tbName").Text = "Line 3"
+        Assert.True(ok.Enabled)
+        Ctl(Of TextEdit)(np, "tbDesc").Text = ""
+        Assert.False(ok.Enabled)
+        Ctl(Of TextEdit)(np, "tbDesc").Text = "a line"
+
+        Using lock As New FileStream(_file, FileMode.Open, FileAccess.ReadWrite, FileShare.None), closer As New MessageBoxCloser()
+            Click(ok)
+            Assert.Equal({"Unable to Open Seed Exclusively! Cannot Create Project Database!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        End Using
+        Assert.True(np.Visible)
+        Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM Project WHERE Name = 'Line 3'")))
+    End Sub
+    ' Project Defaults refuses a save with no name and a restore or delete of a name that isn't there.
+    <Fact>
+    Public Sub ProjectDefaults_NoNameOrUnknownNameChangesNothing()
+        Exec("INSERT INTO [Defaults] (Category, Setting, Value, Name, [User]) VALUES ('SheetExtract', 'Border', 'B-1', 'ALIGNDB', '" & Environment.UserName & "')")
+        Dim sm = BehindTheGate()
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Project Defaults"))
+            Dim pd = Opened(Of Skyline.BSD_Defaults)()
+            Dim name = Ctl(Of TextEdit)(pd, "tbName")
+            name.Text = ""
+            Click(Ctl(Of Control)(pd, "cmdSave"))
+            name.Text = "Nope"
+            Click(Ctl(Of Control)(pd, "cmdRestore"))
+            name.Text = "Nope"
+            Click(Ctl(Of Control)(pd, "cmdDelete"))
+            Dim texts = closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray()
+            Assert.Equal(3, texts.Length)
+            Assert.Equal("Error:  No Name Specified!", texts(0))
+            Assert.All(texts.Skip(1), Sub(t) Assert.StartsWith("Error: The name 'Nope' doesn't exist", t))
+        End Using
+        Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM Defaults")))
     End Sub
 End Class
