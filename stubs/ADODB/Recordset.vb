@@ -148,7 +148,7 @@ Namespace ADODB
 
         ' A single-table SELECT also reads the rowid, so rows without a key can be updated and deleted.
         Private Function WithRowid(db As SqliteConnection, text As String) As String
-            If Regex.IsMatch(text, "^\s*SELECT\s.*\bJOIN\b", RegexOptions.IgnoreCase Or RegexOptions.Singleline) AndAlso Not Regex.IsMatch(text, "\b(UNION|GROUP\s+BY|DISTINCT)\b|;.*\S", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
+            If Regex.IsMatch(text, "^\s*SELECT\s[^*]*?\sFROM\s.*\bJOIN\b", RegexOptions.IgnoreCase Or RegexOptions.Singleline) AndAlso Not Regex.IsMatch(text, "\b(UNION|GROUP\s+BY|DISTINCT)\b|;.*\S", RegexOptions.IgnoreCase Or RegexOptions.Singleline) Then
                 ' Each keyless table becomes a subquery under its own name that also gives its rowid (SQLite hides the rowid of a
                 ' table inside a parenthesized join).
                 For Each jm As Match In Regex.Matches(text, "\b(?:FROM|JOIN)[\s(]+(\[[^\]]+\]|\w+)(?=[\s)]+(?:INNER|LEFT|RIGHT|JOIN|ON|WHERE|ORDER)\b|[\s)]*$)", RegexOptions.IgnoreCase).Cast(Of Match).Reverse()

@@ -634,4 +634,31 @@ Public Class SheetSettingsTests
         Assert.Equal({10.0, 20.0}, Rows("SELECT BegSta, EndSta FROM Material").Single().Select(Function(v) CDbl(v)))
         Assert.Equal({"0.375", "Pipe"}, Rows("SELECT MatDesc, MatCategory FROM MatDesc").Single().Select(Function(v) CStr(v)))
     End Sub
+
+    <Fact>
+    Public Sub GraphView_LockedDataKeepsTheStoredRangeOnUpdate()
+        SeedDepthFeature()
+        Dim f = OpenGraphView()
+        Dim gv = M(Of DevExpress.XtraGrid.Views.Grid.GridView)(f, "lstGView")
+        C(Of TextEdit)(f, "tbName").Text = "DOC"
+        C(Of LookUpEdit)(f, "cboFeature").EditValue = "FT_DOC"
+        C(Of TextEdit)(f, "tbMin").Text = "0"
+        C(Of TextEdit)(f, "tbMax").Text = "40"
+        Click(f, "cmdAdd")
+        gv.FocusedRowHandle = 0
+
+        ' Locked: the range typed meanwhile is not written, the rest is.
+        CType(C(Of Control)(f, "TGBlock"), CheckButton).Checked = True
+        Assert.Equal("Unlock Data", C(Of Control)(f, "TGBlock").Text)
+        C(Of TextEdit)(f, "tbMax").Text = "90"
+        C(Of TextEdit)(f, "tbName").Text = "DOC locked"
+        Click(f, "cmdUpdate")
+        Assert.Equal({"DOC locked", "40"}, Rows("SELECT Name, RangeMax FROM GVTable").Single().Select(Function(v) CStr(v)))
+
+        ' Unlocked, the typed range goes in.
+        CType(C(Of Control)(f, "TGBlock"), CheckButton).Checked = False
+        C(Of TextEdit)(f, "tbMax").Text = "90"
+        Click(f, "cmdUpdate")
+        Assert.Equal("90", Scalar("SELECT RangeMax FROM GVTable"))
+    End Sub
 End Class
