@@ -5,13 +5,10 @@ Namespace Global.bsd_database_updates
     ''' Skyline.seed.sql) and says whether it is a Skyline database of a version this build knows.
     ''' </summary>
     Public Class DbUpdates
-        Public Shared ReadOnly KnownVersions As String() = {"15.1.0"}
+        Private Shared ReadOnly KnownVersions As String() = {"15.1.0"}
 
         ''' <summary>True after CheckVersion found a Skyline database of a known version.</summary>
         Public Property PorFstatus As Boolean
-        ''' <summary>"Pro" or "O&amp;M", from the version row.</summary>
-        Public Property Edition As String = ""
-        Public Property Version As String = ""
 
         ''' <summary>
         ''' Opens conn on connectionString if it is closed and reads the version once per database:
@@ -21,7 +18,6 @@ Namespace Global.bsd_database_updates
         Public Sub CheckVersion(conn As ADODB.Connection, connectionString As String, ByRef checkedVersion As String, schema As String)
             PorFstatus = False
             If Not String.IsNullOrEmpty(checkedVersion) Then
-                Version = checkedVersion
                 PorFstatus = KnownVersions.Contains(checkedVersion)
                 Return
             End If
@@ -29,14 +25,11 @@ Namespace Global.bsd_database_updates
             Try
                 If conn.State = ADODB.ObjectStateEnum.adStateClosed Then conn.Open(connectionString)
                 Dim prefix = If(Skyline.Skyline_Globals.ConnectionType = Skyline.BSD_DataTypes.ConnectionType.SQLServer AndAlso Not String.IsNullOrEmpty(schema), "[" & schema & "].", "")
-                rs.Open("SELECT TOP 1 [Version], [Edition] FROM " & prefix & "[DbVersion]", conn, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+                rs.Open("SELECT TOP 1 [Version] FROM " & prefix & "[DbVersion]", conn, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
                 If rs.EOF Then Return
-                Version = If(IsDBNull(rs.Fields("Version").Value), "", CStr(rs.Fields("Version").Value).Trim())
-                Edition = If(IsDBNull(rs.Fields("Edition").Value), "", CStr(rs.Fields("Edition").Value).Trim())
-                checkedVersion = Version
-                PorFstatus = KnownVersions.Contains(Version)
+                checkedVersion = If(IsDBNull(rs.Fields("Version").Value), "", CStr(rs.Fields("Version").Value).Trim())
+                PorFstatus = KnownVersions.Contains(checkedVersion)
             Catch ex As Exception
-                Version = ""
                 PorFstatus = False
             Finally
                 If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
