@@ -1,43 +1,14 @@
 ' Stand-in for the licence service client BSELicenseManagement.Utilities: real machine facts, local check-out store, offline check that refuses.
-Imports System.Net
 Imports System.Net.NetworkInformation
 Imports System.Security.Cryptography
-Imports System.Threading.Tasks
 
 Namespace BSELicenseManagement
     Public Class Utilities
-        Private Const ProbeUrl As String = "http://www.msftconnecttest.com/connecttest.txt"
-        Private Const ProbeMs As Integer = 2500
-        Private Shared _lastCheck As DateTime = DateTime.MinValue
-        Private Shared _lastOnline As Boolean
-
-        ' Whether the Internet can be reached: a bounded HTTP probe by host name, remembered for a
-        ' few seconds so that the checks of one sign-in agree.
+        ' Whether a connection is up: a working network card with a gateway (read off the machine, no traffic sent).
         Public Function CheckForInternetConnection() As Boolean
-            SyncLock GetType(Utilities)
-                If (DateTime.UtcNow - _lastCheck).TotalSeconds < 10 Then Return _lastOnline
-                Dim online As Boolean = False
-                If NetworkInterface.GetIsNetworkAvailable() Then
-                    Dim attempt = Task.Run(Function() Probe())
-                    online = attempt.Wait(ProbeMs) AndAlso attempt.Result
-                End If
-                _lastOnline = online
-                _lastCheck = DateTime.UtcNow
-                Return online
-            End SyncLock
-        End Function
-
-        Private Shared Function Probe() As Boolean
-            Try
-                Dim req = CType(WebRequest.Create(ProbeUrl), HttpWebRequest)
-                req.Timeout = ProbeMs
-                req.ReadWriteTimeout = ProbeMs
-                Using resp = CType(req.GetResponse(), HttpWebResponse)
-                    Return resp.StatusCode = HttpStatusCode.OK
-                End Using
-            Catch ex As Exception
-                Return False
-            End Try
+            If Not NetworkInterface.GetIsNetworkAvailable() Then Return False
+            Return NetworkInterface.GetAllNetworkInterfaces().Any(Function(n) n.OperationalStatus = OperationalStatus.Up AndAlso
+                n.NetworkInterfaceType <> NetworkInterfaceType.Loopback AndAlso n.GetIPProperties().GatewayAddresses.Count > 0)
         End Function
 
         Public Function GetComputerName() As String
