@@ -388,12 +388,10 @@ Partial Public Module AcadUtil
     End Function
 
     ''' <summary>
-    ''' Distance from pt to the nearest point of the curve ent; 0 when ent is not a curve.
+    ''' Distance from pt to the nearest point of the curve ent.
     ''' </summary>
     Public Function ComparePointToEntity(ent As Entity, pt As Point3d) As Double
-        Dim crv As Curve = TryCast(ent, Curve)
-        If crv Is Nothing Then Return 0.0
-        Return crv.GetClosestPointTo(pt, False).DistanceTo(pt)
+        Return DirectCast(ent, Curve).GetClosestPointTo(pt, False).DistanceTo(pt)
     End Function
 
 End Module

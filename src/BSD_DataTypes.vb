@@ -70,8 +70,8 @@ Public Class BSD_DataTypes
         MS_Feet_PS_Meters = 3
         MS_Meter_Ps_Mil = 4
         English = 0
-        USServey = 0
-        USEngineering = 2
+        USServey = 5
+        USEngineering = 6
         USER = 3
         MetricISO = 4
 
