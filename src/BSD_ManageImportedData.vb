@@ -406,7 +406,7 @@ Public Class BSD_ManageImportedData
 
         Dim rs As New ADODB.Recordset
         Dim dfile As String
-        Dim fList As List(Of String)
+        Dim fList As New List(Of String)
 
         Try
             If Not globalDbs.State = 0 Then

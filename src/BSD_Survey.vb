@@ -32,6 +32,52 @@ Public Class BSD_Survey
         rsCodes.Open(strCodeSQL, globalDbs, 1, 3)
         rsMenu.Open(strMenuSQL, globalDbs, 1, 3)
 
+        ' Each code as readTrimbleFile reads it: the code line, its attributes in column order
+        ' (columns 1 to 7 are the fixed ones the reader adds itself), a menu's items after it, items
+        ' with a symid as DEFAULT lines, and a blank line that ends the code. The format knows only
+        ' POINT, LINE and AREA codes, so codes of other kinds (feature tables) are left out.
+        Dim strCode As String, strAtt As String, strDict As String, strReq As String, strDefaults As String
+        Do While Not rsCodes.EOF
+            strCode = rsCodes.Fields("Code").Value & ""
+            Select Case UCase(rsCodes.Fields("EntityType").Value & "")
+                Case "POINT", "LINE", "AREA"
+                    PrintLine(1, """" & strCode & """," & UCase(rsCodes.Fields("EntityType").Value) & ",""" & rsCodes.Fields("Description").Value & """")
+                    If rsAttributes.RecordCount > 0 Then rsAttributes.MoveFirst()
+                    Do While Not rsAttributes.EOF
+                        If StrComp(rsAttributes.Fields("Code").Value & "", strCode, vbTextCompare) = 0 And Val(rsAttributes.Fields("Column").Value & "") > 7 Then
+                            strAtt = rsAttributes.Fields("Attribute").Value & ""
+                            strDict = UCase(rsAttributes.Fields("DICTIONARY").Value & "")
+                            strReq = If(Equals(rsAttributes.Fields("REQUIRED").Value, True), ",required", "")
+                            If strDict Like "TEXT*" Then
+                                PrintLine(1, """" & strAtt & """,TEXT," & rsAttributes.Fields("LENGTH").Value & strReq)
+                            ElseIf strDict = "MENU" Then
+                                PrintLine(1, """" & strAtt & """,MENU" & strReq)
+                            ElseIf strDict = "NUMBER" Then
+                                PrintLine(1, """" & strAtt & """,NUMERIC," & rsAttributes.Fields("DecimalPlaces").Value & "," & rsAttributes.Fields("MINIMUMVALUE").Value & "," & rsAttributes.Fields("MAXIMUMVALUE").Value & "," & rsAttributes.Fields("DEFAULTVALUE").Value & strReq)
+                            ElseIf strDict = "DATE" Or strDict = "TIME" Then
+                                PrintLine(1, """" & strAtt & """," & strDict & "," & If(Equals(rsAttributes.Fields("AUTOGEN").Value, True), "auto", "manual") & "," & rsAttributes.Fields("FORMAT").Value & "," & If(Equals(rsAttributes.Fields("AUTOUPDATE").Value, True), "auto", "manual"))
+                            End If
+                            strDefaults = ""
+                            If rsMenu.RecordCount > 0 Then rsMenu.MoveFirst()
+                            Do While Not rsMenu.EOF
+                                If StrComp(rsMenu.Fields("Code").Value & "", strCode, vbTextCompare) = 0 And StrComp(rsMenu.Fields("Attribute").Value & "", strAtt, vbTextCompare) = 0 Then
+                                    If strDict = "MENU" And IsDBNull(rsMenu.Fields("SymID").Value) Then
+                                        PrintLine(1, """" & rsMenu.Fields("Value").Value & """")
+                                    Else
+                                        strDefaults = strDefaults & """" & rsMenu.Fields("Value").Value & """,DEFAULT" & vbCrLf
+                                    End If
+                                End If
+                                rsMenu.MoveNext()
+                            Loop
+                            Print(1, strDefaults)
+                        End If
+                        rsAttributes.MoveNext()
+                    Loop
+                    PrintLine(1)
+            End Select
+            rsCodes.MoveNext()
+        Loop
+
         'close recordsets
 
         rsAttributes.Close()
@@ -409,9 +455,12 @@ Public Class BSD_Survey
         rsCodes.Open(strCodeSQL, globalDbs, 1, 3)
         rsMenu.Open(strMenuSQL, globalDbs, 1, 3)
         Cursor.Current = Cursors.WaitCursor
-        Do While Not EOF(1)
+        ' A line kept pending after a menu list is handled even when it was the last one.
+        Do While Not EOF(1) Or Not atts
             If atts = True Then
                 strLine = LineInput(lngFileNum)
+            Else
+                atts = True
             End If
 
             ' A "VERSION FC" line means the file is FCL. Cancel stops reading but still runs the

@@ -11,11 +11,15 @@ Namespace PMLJson
         ''' </summary>
         Public Sub ExportDataJson(conn As ADODB.Connection, dbPath As String, dfile As String, jsonfilename As String, projID As Long, alignID As Long)
             If conn.State = 0 Then conn.Open(dbPath)
-            Dim sql As String = "SELECT * FROM [IMPORT] WHERE [ProjID] = " & projID
-            If Not String.IsNullOrEmpty(dfile) Then sql &= " AND [FileName] = '" & dfile.Replace("'", "''") & "'"
-            sql &= " ORDER BY [IMPORTID]"
+            Dim cmd As New ADODB.Command With {.ActiveConnection = conn, .CommandText = "SELECT * FROM [IMPORT] WHERE [ProjID] = ?"}
+            cmd.Parameters.Append(cmd.CreateParameter("ProjID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , projID))
+            If Not String.IsNullOrEmpty(dfile) Then
+                cmd.CommandText &= " AND [FileName] = ?"
+                cmd.Parameters.Append(cmd.CreateParameter("FileName", ADODB.DataTypeEnum.adVarWChar, ADODB.ParameterDirectionEnum.adParamInput, 255, dfile))
+            End If
+            cmd.CommandText &= " ORDER BY [IMPORTID]"
             Dim rs As New ADODB.Recordset
-            rs.Open(sql, conn, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
+            rs.Open(cmd, , ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockReadOnly)
             Dim sb As New StringBuilder
             sb.Append("{""ProjectID"":").Append(projID).Append(",""AlignmentID"":").Append(alignID)
             sb.Append(",""FileName"":").Append(JsonValue(dfile)).Append(",""Rows"":[")

@@ -130,8 +130,6 @@ CheckEdit3|SheetExtract|AppendDesc|True
 CbSymbols|SheetExtract|Symbols|False
 SpMoveStationBand|SheetExtract|VerGap|0.25
 CbPI|SheetExtract|IncludePI|False
-CheckEdit1|PITable1|InsertTable|False
-CheckEdit2|PITable1|TableOnly|False
 SpMaxLeft|SheetExtract|MaxOff|10
 SpMaxright|SheetExtract|MaxOffR|10
 LookUpEdit2|SheetExtract|StationTextStyle|-1
@@ -192,32 +190,6 @@ ComboBoxEdit1|PropTable1|Just3|MiddleCenter
 cboJust4|PropTable1|Just4|MiddleCenter
 cboJust5|PropTable1|Just5|MiddleCenter
 cboJust6|PropTable1|Just6|MiddleCenter
-cbColumn1|PITable1|Title1|
-cbColumn2|PITable1|Title2|
-cbColumn3|PITable1|Title3|
-cbColumn4|PITable1|Title4|
-cbColumn5|PITable1|Title5|
-cbColumn6|PITable1|Title6|
-seColWidth1|PITable1|ColWidth1|1
-seColWidth2|PITable1|ColWidth2|1
-seColWidth3|PITable1|ColWidth3|1
-seColWidth4|PITable1|ColWidth4|1
-seColWidth5|PITable1|ColWidth5|1
-seColWidth6|PITable1|ColWidth6|1
-seColumn|PITable1|NumCols|3
-ceTitles|PITable1|Titles|True
-ceLines|PITable1|Lines|True
-CheckEdit12|PITable1|Commas|False
-CheckEdit19|PITable1|DisplayedOnly|False
-cbLayer|PITable1|Layer|PITABLE
-tbPIDistance|PITable1|Gap|0
-tbPIScale|PITable1|Scale|1
-tbPIRowHeight|PITable1|RowHT|0.125
-cboTextStyles|PITable1|TextStyleID|-1
-seLLPrec|PITable1|PrecLL|6
-seNEPrec|PITable1|PrecNE|2
-seCRVPrec|PITable1|PrecCRV|2
-cbDefAngleFormat|PITable1|DefAngleFormat|#0
 CbTextStylePI|PIBand|PITextStyle|-1
 cbUnderlinepi|PIBand|PIUnderline|False
 cbIncludeDefpi|PIBand|IncludeDef|False
@@ -400,12 +372,17 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
 #End Region
 
 #Region "Lookups"
-    Private Shared Function Query(sql As String) As DataTable
+    ' The values go to the "?" markers in order.
+    Private Shared Function Query(sql As String, ParamArray values() As Object) As DataTable
+        Dim dt As New DataTable
         Try
-            Return clsMain.CreateDatatable(sql)
+            Using cn As New OleDb.OleDbConnection(AlignDB), da As New OleDb.OleDbDataAdapter(sql, cn)
+                For Each v In values : da.SelectCommand.Parameters.AddWithValue("?", v) : Next
+                da.Fill(dt)
+            End Using
         Catch ex As Exception
-            Return New DataTable
         End Try
+        Return dt
     End Function
 
     Private Shared Sub Bind(lu As LookUpEdit, dt As DataTable, key As String, display As String)
@@ -423,7 +400,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
     End Function
 
     Public Sub LoadTextStyles()
-        Dim dt = Query("SELECT TSYMID, Name FROM [TSYMTable] WHERE ([ProjID] = " & ProjectID & " OR [ProjID] = 0 OR [ProjID] IS NULL) AND ([Class] = 0 OR [Class] IS NULL) ORDER BY Name")
+        Dim dt = Query("SELECT TSYMID, Name FROM [TSYMTable] WHERE ([ProjID] = ? OR [ProjID] = 0 OR [ProjID] IS NULL) AND ([Class] = 0 OR [Class] IS NULL) ORDER BY Name", ProjectID)
         For Each lu In TextStyleLookups() : Bind(lu, dt, "TSYMID", "Name") : Next
     End Sub
 
@@ -433,7 +410,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
     End Sub
 
     Public Sub LoadSurfaces()
-        Dim dt = Query("SELECT SID, Name FROM [Surface] WHERE AID = " & alignID & " ORDER BY Name")
+        Dim dt = Query("SELECT SID, Name FROM [Surface] WHERE AID = ? ORDER BY Name", alignID)
         Bind(cbTOPSurface, dt, "SID", "Name")
         Bind(cbNGSurface, dt.Copy, "SID", "Name")
         GridControl1.DataSource = dt.Copy
@@ -443,9 +420,9 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         LoadTextStyles()
         LoadLinearStyles()
         LoadSurfaces()
-        Bind(DdBorder, Query("SELECT BID, BorderName FROM [Border] WHERE ProjID = " & ProjectID & " OR ProjID = 0 OR ProjID IS NULL ORDER BY BorderName"), "BID", "BorderName")
-        Bind(Cbogroup, Query("SELECT GroupID, Gr_name FROM [Group] WHERE AID = " & alignID & " ORDER BY Gr_name"), "GroupID", "Gr_name")
-        Dim layers = Query("SELECT LayerName FROM [Layer] WHERE ProjID = " & ProjectID & " OR ProjID = 0 OR ProjID IS NULL ORDER BY LayerName")
+        Bind(DdBorder, Query("SELECT BID, BorderName FROM [Border] WHERE ProjID = ? OR ProjID = 0 OR ProjID IS NULL ORDER BY BorderName", ProjectID), "BID", "BorderName")
+        Bind(Cbogroup, Query("SELECT GroupID, Gr_name FROM [Group] WHERE AID = ? ORDER BY Gr_name", alignID), "GroupID", "Gr_name")
+        Dim layers = Query("SELECT LayerName FROM [Layer] WHERE ProjID = ? OR ProjID = 0 OR ProjID IS NULL ORDER BY LayerName", ProjectID)
         cbLayer.Properties.Items.Clear()
         For Each r As DataRow In layers.Rows : cbLayer.Properties.Items.Add(r(0)) : Next
         CbSCTables.Properties.Items.Clear()
@@ -454,12 +431,12 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         Next
         lstmatcat1.Items.Clear()
         For Each r As DataRow In Query("SELECT DISTINCT MatCategory FROM [MatCategory] ORDER BY MatCategory").Rows : lstmatcat1.Items.Add(r(0)) : Next
-        GridUserbands.DataSource = Query("SELECT UDBID, BName, Used, Title, Height FROM [UserDefBand] WHERE BID = " & Val(DdBorder.EditValue & ""))
+        GridUserbands.DataSource = Query("SELECT UDBID, BName, Used, Title, Height FROM [UserDefBand] WHERE BID = ?", Val(DdBorder.EditValue & ""))
     End Sub
 
     ''' <summary>The sheets of GroupID with their group's scale and neighbours, all chosen.</summary>
     Public Sub LoadSheets()
-        Dim dt = Query("SELECT s.*, g.[scale] AS GrScale FROM [sheet] s INNER JOIN [Group] g ON s.GroupID = g.GroupID WHERE s.GroupID = " & GroupID & " ORDER BY s.SheetNo")
+        Dim dt = Query("SELECT s.*, g.[scale] AS GrScale FROM [sheet] s INNER JOIN [Group] g ON s.GroupID = g.GroupID WHERE s.GroupID = ? ORDER BY s.SheetNo", GroupID)
         dt.Columns.Add("Draw", GetType(Boolean)).SetOrdinal(0)
         dt.Columns.Add("Scale", GetType(Double))
         dt.Columns.Add("Prevsheet", GetType(String))
@@ -641,7 +618,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
         Dim bid = If(Val(DdBorder.EditValue & "") > 0, CInt(Val(DdBorder.EditValue & "")), BorderID)
         Utl.readBorder(bid)
-        Dim bdr = Query("SELECT BorderName, Path FROM [Border] WHERE BID = " & bid)
+        Dim bdr = Query("SELECT BorderName, Path FROM [Border] WHERE BID = ?", bid)
         Dim bdrName = If(bdr.Rows.Count = 0, "", If(IO.File.Exists(bdr.Rows(0)("Path") & ""), bdr.Rows(0)("Path") & "", bdr.Rows(0)("BorderName") & ""))
         Utl.readAlign(CInt(alignID))
         Dim n As Integer
@@ -651,7 +628,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         Dim maxL = CDbl(SpMaxLeft.EditValue), maxR = CDbl(SpMaxright.EditValue)
         Dim profile = Band(CbProfileDraw, CbProfile)
         If profile Then Utl.readProfile(CInt(alignID), CDbl(TbOffset.EditValue), CDbl(tbMinElev.EditValue), CDbl(tbMaxElev.EditValue), Not cbIncludecl.Checked)
-        Dim userBands = Band(CbUserBandsDraw, CbUserBands) AndAlso Query("SELECT UDBID FROM [UserDefBand] WHERE Used <> 0 AND BID = " & bid).Rows.Count > 0
+        Dim userBands = Band(CbUserBandsDraw, CbUserBands) AndAlso Query("SELECT UDBID FROM [UserDefBand] WHERE Used <> 0 AND BID = ?", bid).Rows.Count > 0
         If userBands Then Utl.readUserBandsLocByBdr(bid)
 
         Dim status As New frmStatus

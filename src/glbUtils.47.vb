@@ -102,7 +102,7 @@ Partial Public Class glbUtils
             Next i
 
             'Filter Recordset by selection event ID = Handle
-            Dim CrossingqryText = "Select [Point].[PID], [Point].[Selected], " & _
+            Dim CrossingqryText = "Select [Point].[PID], [Point].[Selected], [Point].[Code], [Point].[desc], [Point].[XingType], " & _
                    "[Point].[BaseWidth], [Point].[BackClearance], [Point].[AheadClearance], " & _
                    "[Point].[ElevationClearance], [Point].[EnterGrade], [Point].[ExitGrade], " & _
                    "[Point].[UseGrade] from [Point] INNER JOIN [Event_Crossing] ON [Point].[PID] = [Event_Crossing].[RefTable_ID] " & _

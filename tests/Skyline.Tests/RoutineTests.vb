@@ -271,11 +271,12 @@ Public Class RoutineTests
         Add(New Line(New Point3d(50, -10, 0), New Point3d(50, 10, 0)), "ROADS")
         Dim sm = Switchboard()
         Run(sm, "Scan Crossings 2D")
-        Exec("UPDATE [Layer] SET BaseWidth = '30'")
+        Exec("UPDATE [Layer] SET BaseWidth = '30'", "UPDATE [Point] SET Code = NULL")
         Run(sm, "Update Crossings")
         Dim pts = Rows("SELECT * FROM [Point] WHERE Type = 2")
         Assert.Equal(1, pts.Rows.Count)
         Assert.Equal("30", CStr(pts.Rows(0)("BaseWidth")))
+        Assert.Equal("RD", CStr(pts.Rows(0)("Code")))
         Assert.Contains(_boxes, Function(b) b.Contains("1 crossings updated"))
     End Sub
 
@@ -383,7 +384,7 @@ Public Class RoutineTests
     <Fact>
     Public Sub ReadTrimbleFile_AddsEachCodeWithItsFixedAndFileAttributes()
         _pick = Path.Combine(_dir, "codes.txt")
-        System.IO.File.WriteAllLines(_pick, {"""FENCE"",LINE,""Fence line""", """MATERIAL"",TEXT,20", """TREE"",POINT,""Tree"""})
+        System.IO.File.WriteAllLines(_pick, {"""TREE"",POINT,""Tree""", """FENCE"",LINE,""Fence line""", """OWNER"",MENU", """Wood""", """MATERIAL"",TEXT,20"})
         Dim sm = Switchboard()
         Run(sm, "Read Trimble File")
         Dim codes = Rows("SELECT * FROM [Code] ORDER BY Code")
@@ -391,16 +392,27 @@ Public Class RoutineTests
         Assert.Equal("Fence line", CStr(codes.Rows(0)("Description")))
         Assert.Equal("LINE", CStr(codes.Rows(0)("EntityType")))
         Dim atts = Rows("SELECT * FROM [Attribute] WHERE Code = 'FENCE' ORDER BY [Column]")
-        Assert.Equal(8, atts.Rows.Count)
-        Assert.Equal("MATERIAL", CStr(atts.Rows(7)("Attribute")))
+        Assert.Equal(9, atts.Rows.Count)
+        Assert.Equal("MATERIAL", CStr(atts.Rows(8)("Attribute")))
     End Sub
 
     <Fact>
-    Public Sub WriteTrimbleFile_CreatesTheChosenFile()
-        _pick = Path.Combine(_dir, "out.txt")
+    Public Sub WriteTrimbleFile_WritesTheCodesSoThatTheyReadBack()
+        _pick = Path.Combine(_dir, "codes.txt")
+        System.IO.File.WriteAllLines(_pick, {"""POLE"",POINT,""Pole, wood""", """OWNER"",MENU,required", """Power""", """Telco""", """Telco"",DEFAULT",
+            """HEIGHT"",NUMERIC,1,0,100,35", """SET"",DATE,auto,DMY,manual", """TAG"",TEXT,20,required", """EP"",LINE,""Edge"""})
         Dim sm = Switchboard()
+        Run(sm, "Read Trimble File")
+        Dim dump = Function() String.Join("|", {"Code", "Attribute", "MenuItems"}.Select(Function(t) String.Join(";",
+            Rows("SELECT * FROM [" & t & "] ORDER BY 1, 2, 3, 4").Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray)))))
+        Dim before = dump()
+        _pick = Path.Combine(_dir, "out.txt")
         Run(sm, "Write Trimble File")
-        Assert.True(System.IO.File.Exists(Path.Combine(_dir, "out.txt")))
+        Exec("DELETE FROM [Code]", "DELETE FROM [Attribute]", "DELETE FROM [MenuItems]")
+        _pick = Path.Combine(_dir, "out.txt")
+        Run(sm, "Read Trimble File")
+        Assert.Equal(before, dump())
+        Assert.Contains("Telco", before)
     End Sub
 
     <Fact>

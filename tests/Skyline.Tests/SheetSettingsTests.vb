@@ -386,6 +386,8 @@ Public Class SheetSettingsTests
         Assert.Equal({"Big", "Standard"}, dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Name"))))
         Assert.Equal({0.25, 0.1}, dt.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("Height"))))
         Assert.Equal(1, CInt(styles.EditValue))
+        sheets.Close()
+        Assert.Equal(title, Setting("PITable1", "Title1"))
     End Sub
 
     ' A point feature table: Size (a required number) and Kind (an optional menu) are the attributes its form asks for.

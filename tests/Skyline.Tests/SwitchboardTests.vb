@@ -398,7 +398,7 @@ Public Class SwitchboardTests
     Public Sub ManageImportedData_ListsShowsTogglesAndDeletes()
         Exec("CREATE TABLE [SC_TREE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
              "INSERT INTO [Code] (Code, ProjID, EntityType) VALUES ('Tree', 1, 'Point')",
-             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active, FileName) VALUES (1, 1, 'P1', 'SC_TREE', -1, 'survey.txt'), (2, 1, 'P2', 'SC_TREE', -1, 'survey.txt'), (3, 1, 'P3', 'IMPORT-NOCODE', -1, 'survey.txt'), (4, 2, 'Q1', '', -1, 'survey.txt')",
+             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active, FileName) VALUES (1, 1, 'P1', 'SC_TREE', -1, 'survey.txt'), (2, 1, 'P2', 'SC_TREE', -1, 'survey.txt'), (3, 1, 'P3', 'IMPORT-NOCODE', -1, 'more.txt'), (4, 2, 'Q1', '', -1, 'survey.txt')",
              "INSERT INTO [SC_TREE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1)",
              "INSERT INTO [IMPORT-NOCODE] (IMPORTID, ProjID, PT) VALUES (3, 1, 'P3')")
         Dim sm = BehindTheGate()
@@ -421,7 +421,7 @@ Public Class SwitchboardTests
                 Member(Of DevExpress.XtraBars.BarButtonItem)(md, "BarButtonItem2").PerformClick()
             End Using
             Dim json = File.ReadAllText(Path.Combine(_dir, "import.json"))
-            Assert.Contains("""FileName"":""survey.txt""", json)
+            Assert.Contains("""PT"":""P1""", json)
             Assert.Contains("""PT"":""P3""", json)
             Assert.DoesNotContain("Q1", json)
             SelectImport(view, 1)
