@@ -35,7 +35,6 @@ Public Class CenterlineTests
         Directory.CreateDirectory(_dir)
         _file = DataTests.MakeSeed(Path.Combine(_dir, "Skyline.mdb"))
         Exec("INSERT INTO [Project] (ProjID, Name, Description, Units, ProjType, Path) VALUES (1, 'Line 1', 'first line', 0, 1, '')",
-             "INSERT INTO [MatCategory] (MatCategory, MATEvent) VALUES ('PIPE', 0)",
              "INSERT INTO [MatDesc] (MatKey, MatDesc, MatCategory, ProjID, MatNum) VALUES (7, '12in steel', 'PIPE', 0, '1')")
         CloseDb()
         Dim cs = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/\Skyline.mdb;Persist Security Info=False;"
@@ -296,6 +295,23 @@ Public Class CenterlineTests
         Assert.Equal(7, CInt(Ctl(Of LookUpEdit)(Application.OpenForms.OfType(Of Skyline.NewAlignment)().Last(), "LUMatdesc").EditValue))
     End Sub
 
+    ' The seed's PIPE category lists the PIPE materials; the END STA. row, left without a bulge, reads back as the
+    ' polyline's last vertex.
+    <Fact>
+    Public Sub NewCenterline_OffersTheSeedCategorysMaterialsAndIsDrawnToItsLastVertex()
+        Dim sm = BehindTheGate()
+        Click(sm, "New Centerline")
+        Dim na = Application.OpenForms.OfType(Of Skyline.NewAlignment)().Last()
+        Dim mats = CType(Ctl(Of LookUpEdit)(na, "LUMatdesc").Properties.DataSource, BindingSource)
+        Assert.Equal({"12in steel"}, mats.Cast(Of DataRowView)().Select(Function(r) CStr(r("matdesc"))))
+        na.Close()
+        NewCenterline(sm, AddPolyline())
+        Click(sm, "Draw Centerline 2D")
+        Dim pl = Ents(Of Polyline)().Single(Function(p) p.Layer = "ALIGNMENT_CL")
+        Near(150, 150, pl.EndPoint)
+        Assert.Equal(EndSta, pl.Length, 6)
+    End Sub
+
     <Fact>
     Public Sub NewCenterlineTelecom_PickedPolylineBecomesTheCurrentCenterline()
         G("licenseType") = CShort(4)
@@ -334,6 +350,17 @@ Public Class CenterlineTests
         Assert.Equal(1, CInt(Rows("SELECT StaType FROM [Group] WHERE GroupID = 1")(0)(0)))
         ea.Close()
         Assert.True(sm.Visible)
+    End Sub
+
+    ' A centerline written without a parent reads Parent_AID 0, so choosing it shows its own Interstate flag.
+    <Fact>
+    Public Sub EditCenterline_ChoosingACenterlineShowsItsInterstateFlag()
+        Dim sm = Seeded()
+        Exec("INSERT INTO [Alignment] (AID, ProjID, Name, Designator, ProductType, LineType, RouteType, Active, Interstate) VALUES (2, 1, 'CL-2', 'D', 'P', 'L', 'R', -1, -1)")
+        Click(sm, "Edit Centerline")
+        Dim ea = Application.OpenForms.OfType(Of Skyline.EditAlignment)().Last()
+        Ctl(Of LookUpEdit)(ea, "CboAlignments").EditValue = 2L
+        Assert.True(Ctl(Of CheckEdit)(ea, "chkInterstate").Checked)
     End Sub
 
     <Fact>

@@ -221,7 +221,7 @@ Public Class ReportTests
         Assert.Equal({"ROCK", "TREE", "TREE", "TREE"}, Col(dt, "Code"))
         Assert.Equal({"", "Oak", "Pine", ""}, Col(dt, "Value"))
         Dim codes = CType(Ctl(Of LookUpEdit)(rep, "cbCodes").Properties.DataSource, DataTable)
-        Assert.Equal({"All Codes", "TREE", "ROCK"}, Col(codes, "Code"))
+        Assert.Equal({"All Codes", "ROCK", "TREE"}, Col(codes, "Code"))
 
         Ctl(Of LookUpEdit)(rep, "cbCodes").EditValue = "ROCK"
         Assert.Equal({"Size"}, Col(Rows(rep, "grdCodes"), "Attribute"))

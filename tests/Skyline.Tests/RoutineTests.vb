@@ -395,6 +395,21 @@ Public Class RoutineTests
         Assert.Equal("MATERIAL", CStr(atts.Rows(7)("Attribute")))
     End Sub
 
+    ' Code's key turns a code read again into the import's duplicate path: replaced, not doubled.
+    <Fact>
+    Public Sub ReadTrimbleFile_ReadTwiceKeepsOneRowPerCode()
+        Dim file = Path.Combine(_dir, "codes.txt")
+        System.IO.File.WriteAllLines(file, {"""FENCE"",LINE,""Fence line""", """MATERIAL"",TEXT,20", """TREE"",POINT,""Tree"""})
+        Dim sm = Switchboard()
+        _pick = file
+        Run(sm, "Read Trimble File")
+        _pick = file
+        Run(sm, "Read Trimble File")
+        Assert.Equal({"FENCE", "TREE"}, Rows("SELECT Code FROM [Code] ORDER BY Code").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
+        Assert.Equal(8, Rows("SELECT * FROM [Attribute] WHERE Code = 'FENCE'").Rows.Count)
+        Assert.Contains(_boxes, Function(b) b.Contains("2 Duplicate codes found"))
+    End Sub
+
     <Fact>
     Public Sub WriteTrimbleFile_CreatesTheChosenFile()
         _pick = Path.Combine(_dir, "out.txt")
