@@ -1,5 +1,4 @@
 Imports System.Data.OleDb
-Imports System.Globalization
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports DevExpress.XtraEditors
@@ -14,6 +13,11 @@ Public Class SkylineMain
     Private loading As Boolean
     Private dtGroups, dtFeatureTables As DataTable
     Private btnNewCenterline As SimpleButton
+    ' The border page: a new border's draw area (length, height, X and Y distance in the border).
+    Private seDrawLen As New SpinEdit With {.Name = "seDrawLen", .ToolTip = "Draw area length"}
+    Private seDrawHgt As New SpinEdit With {.Name = "seDrawHgt", .ToolTip = "Draw area height"}
+    Private seDrawX As New SpinEdit With {.Name = "seDrawX", .ToolTip = "Draw area X distance"}
+    Private seDrawY As New SpinEdit With {.Name = "seDrawY", .ToolTip = "Draw area Y distance"}
     ' Buttons unlocked by the licence (0), by a chosen project (1) and by a chosen centerline (2).
     Private levelButtons() As List(Of SimpleButton) = {New List(Of SimpleButton), New List(Of SimpleButton), New List(Of SimpleButton)}
 
@@ -46,6 +50,9 @@ Public Class SkylineMain
         AddButton(flowPlat, "Bearing Table Settings", 1, AddressOf OpenBearingTable)
         AddButton(flowPlat, "Movement Adjustment", 1, Sub() OpenForm(New frmPopUpMove, False))
         AddButton(flowPlat, "Attribute Matching", 1, AddressOf OpenAttributeMatching)
+        flowPlat.Controls.AddRange({seDrawLen, seDrawHgt, seDrawX, seDrawY})
+        AddButton(flowPlat, "Add Border", 1, AddressOf AddBorder)
+        AddButton(flowPlat, "Delete Border", 1, AddressOf DeleteBorder)
         AddButton(flowFeatures, "Add Feature Row", 2, AddressOf OpenAddFeature)
         AddButton(flowFeatures, "Wet Types", 1, Sub() OpenForm(New BSD_EnvironmentalTypeListForm With {.MainForm = Me}, False))
         AddButton(flowFeatures, "Legal Description", 1, Sub() OpenForm(New frmAddLegalDescription With {.MainForm = Me}, False))
@@ -436,7 +443,7 @@ Public Class SkylineMain
         Dim ent As Entity = BSD_Acad_Utilities.GetEntity(bdrAtt.SelectionPrompt)
         If TypeOf ent Is AttributeDefinition Then
             bdrAtt.Text = CType(ent, AttributeDefinition).Tag
-            SaveBorderField(bdrAtt.Att_FieldName, "'" & bdrAtt.Text.Replace("'", "''") & "'")
+            SaveBorderField(bdrAtt.Att_FieldName, bdrAtt.Text)
         End If
     End Sub
 
@@ -445,8 +452,8 @@ Public Class SkylineMain
         Dim p2 As Point3d = AcadUtil.GetPointFromUser(bdrBand.SelectionPrompt & " (top)")
         bdrBand.Band_Y = Math.Min(p1.Y, p2.Y)
         bdrBand.Band_Height = Math.Abs(p2.Y - p1.Y)
-        SaveBorderField(bdrBand.Band_FieldName_Y, bdrBand.Band_Y.ToString(CultureInfo.InvariantCulture))
-        SaveBorderField(bdrBand.Band_FieldName_Height, bdrBand.Band_Height.ToString(CultureInfo.InvariantCulture))
+        SaveBorderField(bdrBand.Band_FieldName_Y, bdrBand.Band_Y)
+        SaveBorderField(bdrBand.Band_FieldName_Height, bdrBand.Band_Height)
     End Sub
 
     Private Sub bdrTable_ButtonClicked(sender As Object, e As EventArgs) Handles bdrTable.ButtonClicked
@@ -455,15 +462,38 @@ Public Class SkylineMain
         bdrTable.Table_X = p1.X
         bdrTable.Table_Y = p1.Y
         bdrTable.Table_Height = Math.Abs(p2.Y - p1.Y)
-        SaveBorderField(bdrTable.Table_FieldName_X, bdrTable.Table_X.ToString(CultureInfo.InvariantCulture))
-        SaveBorderField(bdrTable.Table_FieldName_Y, bdrTable.Table_Y.ToString(CultureInfo.InvariantCulture))
-        SaveBorderField(bdrTable.Table_FieldName_H, bdrTable.Table_Height.ToString(CultureInfo.InvariantCulture))
+        SaveBorderField(bdrTable.Table_FieldName_X, bdrTable.Table_X)
+        SaveBorderField(bdrTable.Table_FieldName_Y, bdrTable.Table_Y)
+        SaveBorderField(bdrTable.Table_FieldName_H, bdrTable.Table_Height)
     End Sub
 
-    Private Sub SaveBorderField(field As String, value As String)
+    Private Sub SaveBorderField(field As String, value As Object)
         If cboBorder.EditValue Is Nothing OrElse IsDBNull(cboBorder.EditValue) Then Return
-        If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
-        globalDbs.Execute("UPDATE [Border] SET [" & field & "] = " & value & " WHERE BID = " & CStr(cboBorder.EditValue))
+        Execute("UPDATE [Border] SET [" & field & "] = ? WHERE BID = ?", value, cboBorder.EditValue)
+    End Sub
+
+    ' A border of the project, named after its title-block template drawing: the border code finds the template as
+    ' Path & BorderName & ".dwg" and inserts it as the block BorderName. The group and sheet code read the draw area;
+    ' the insertion point, station band and key plan start at 0 (the pickers above set the bands) on layer BORDER.
+    Private Sub AddBorder()
+        Dim file As String = PickFile(False, "Drawings|*.dwg")
+        If file = "" Then Return
+        Execute("INSERT INTO [Border] (BorderName, Path, ProjID, LenDrawArea, HgtDrawArea, XDistDrawArea, YDistDrawArea, Layer, InsertX, InsertY, " &
+                "HeightStaBnd, YDistStaBnd, XDistKeyPlan, YDistKeyPlan, LenKeyPlan, HgtKeyPlan) VALUES (?, ?, ?, ?, ?, ?, ?, 'BORDER', 0, 0, 0, 0, 0, 0, 0, 0)",
+                IO.Path.GetFileNameWithoutExtension(file), IO.Path.GetDirectoryName(file) & IO.Path.DirectorySeparatorChar, ProjectID,
+                seDrawLen.Value, seDrawHgt.Value, seDrawX.Value, seDrawY.Value)
+        LoadBorders(Query("SELECT MAX(BID) FROM [Border]").Rows(0)(0))
+    End Sub
+
+    Private Sub DeleteBorder()
+        If cboBorder.EditValue Is Nothing OrElse IsDBNull(cboBorder.EditValue) Then Return
+        Execute("DELETE FROM [Border] WHERE BID = ?", cboBorder.EditValue)
+        LoadBorders(Nothing)
+    End Sub
+
+    Private Sub LoadBorders(bid As Object)
+        cboBorder.Properties.DataSource = Query("SELECT BID, BorderName FROM [Border] WHERE ProjID = ? OR ProjID = 0 OR ProjID IS NULL ORDER BY BorderName", ProjectID)
+        cboBorder.EditValue = bid
     End Sub
 #End Region
 
@@ -559,10 +589,11 @@ Public Class SkylineMain
         End Using
     End Function
 
-    Private Function Query(sql As String) As DataTable
+    Private Function Query(sql As String, ParamArray values() As Object) As DataTable
         Dim dt As New DataTable
         Try
             Using da As New OleDbDataAdapter(sql, DwgDB)
+                For Each v In values : da.SelectCommand.Parameters.AddWithValue("?", v) : Next
                 da.Fill(dt)
             End Using
         Catch ex As Exception
@@ -570,6 +601,14 @@ Public Class SkylineMain
         End Try
         Return dt
     End Function
+
+    Private Sub Execute(sql As String, ParamArray values() As Object)
+        Using cn As New OleDbConnection(DwgDB), cmd As New OleDbCommand(sql, cn)
+            For Each v In values : cmd.Parameters.AddWithValue("?", v) : Next
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
 
     Private Shared Function FindRow(dt As DataTable, column As String, value As Object) As DataRow
         If dt Is Nothing OrElse value Is Nothing OrElse IsDBNull(value) OrElse Not dt.Columns.Contains(column) Then Return Nothing

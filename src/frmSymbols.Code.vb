@@ -642,7 +642,8 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         Dim bid = If(Val(DdBorder.EditValue & "") > 0, CInt(Val(DdBorder.EditValue & "")), BorderID)
         Utl.readBorder(bid)
         Dim bdr = Query("SELECT BorderName, Path FROM [Border] WHERE BID = " & bid)
-        Dim bdrName = If(bdr.Rows.Count = 0, "", If(IO.File.Exists(bdr.Rows(0)("Path") & ""), bdr.Rows(0)("Path") & "", bdr.Rows(0)("BorderName") & ""))
+        ' The border's template drawing is Path & BorderName & ".dwg", as its other readers (frmBearingTableOptions) join it.
+        Dim bdrName = If(bdr.Rows.Count = 0, "", bdr.Rows(0)("Path") & bdr.Rows(0)("BorderName") & ".dwg")
         Utl.readAlign(CInt(alignID))
         Dim n As Integer
         Utl.calc_shtStas(n, 0, 0)

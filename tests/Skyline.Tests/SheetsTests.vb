@@ -41,7 +41,7 @@ Public Class SheetsTests
              "(1, 1, 1, 1, 0, 100, 0, 100, 'SHT-1', '1', 0, 0), (2, 2, 1, 1, 100, 200, 100, 200, 'SHT-2', '2', 0, 0)",
              "INSERT INTO [Border] (BID, BorderName, Path, Layer, ProjID, InsertX, InsertY, LenDrawArea, HgtDrawArea, XDistDrawArea, YDistDrawArea, " &
              "HeightStaBnd, YDistStaBnd, XDistKeyPlan, YDistKeyPlan, LenKeyPlan, HgtKeyPlan) VALUES " &
-             "(1, 'PLANBORDER', '" & border & "', 'BORDER', 1, 0, 0, 10, 4, 1, 3, 2, 1, 0, 0, 0, 0)",
+             "(1, 'PLANBORDER', '" & _dir & "/', 'BORDER', 1, 0, 0, 10, 4, 1, 3, 2, 1, 0, 0, 0, 0)",
              "INSERT INTO [TSYMTable] (TSYMID, Name, ProjID, Class, Height, Heightacad, Angle, Font, Fontacad, Width, Widthacad, Color, Style, Oblique, Layer, Justification) " &
              "VALUES (1, 'Stations', 1, 0, 0.08, 0.08, 90, 'romans.shx', 'romans.shx', 1, 1, '7', 'Stations', 0, 'STATIONTEXT', 'BottomLeft')")
         CloseDb()

@@ -303,6 +303,47 @@ Public Class SwitchboardTests
         Assert.True(Button(sm, "Manage Imported Data").Enabled)
     End Sub
 
+    ' The border page: the seeded border deleted, one added with its template drawing and draw area; New Group then
+    ' cuts the centerline by that draw area, and Sheets draws each sheet's border and plan view with it.
+    <Fact>
+    Public Sub BorderPage_AddedBorderCarriesNewGroupAndSheets()
+        Dim template = Path.Combine(_dir, "PLANBORDER.dwg")
+        File.WriteAllText(template, "")
+        Exec("DELETE FROM [Code]") ' Sheets reads every code; the seeded one has no SymID.
+        Dim sm = BehindTheGate()
+        PickProjectAndCenterline(sm)
+        Dim border = Ctl(Of LookUpEdit)(sm, "cboBorder")
+        border.EditValue = 1L
+        Click(Button(sm, "Delete Border"))
+        Assert.Equal(0, CType(border.Properties.DataSource, DataTable).Rows.Count)
+        Ctl(Of SpinEdit)(sm, "seDrawLen").Value = 10 : Ctl(Of SpinEdit)(sm, "seDrawHgt").Value = 4
+        Ctl(Of SpinEdit)(sm, "seDrawX").Value = 1 : Ctl(Of SpinEdit)(sm, "seDrawY").Value = 3
+        Using New FileDialogAnswer(template)
+            Click(Button(sm, "Add Border"))
+        End Using
+        Assert.Equal("PLANBORDER", border.Text)
+
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "New Group"))
+            Dim ng = Opened(Of Skyline.NewGroup)()
+            Ctl(Of TextEdit)(ng, "tbScale").Text = "5"
+            Click(Ctl(Of Control)(ng, "cmdOK"))
+            Assert.Empty(closer.Messages)
+        End Using
+        Assert.Equal(2L, CLng(Scalar("SELECT count(*) FROM [Sheet] WHERE GroupID = " & CStr(Ctl(Of LookUpEdit)(sm, "cboGroup").EditValue))))
+        Click(Button(sm, "Sheets"))
+        Dim f = Opened(Of Skyline.frmSymbols)()
+        For Each ce In Ctl(Of Control)(f, "DrawTab").Controls.OfType(Of CheckEdit)().Where(Function(c) TypeOf c.Tag Is String)
+            ce.Checked = ce.Name = "CbBorderDraw" OrElse ce.Name = "CbPlanViewDraw"
+        Next
+        AcadHost.HostSession.ClearHistory()
+        Click(Ctl(Of Control)(f, "CmdExecute"))
+        Assert.Empty(f.RunErrors)
+        Dim h = AcadHost.HostSession.History
+        Assert.Equal(2, h.Where(Function(l) l.StartsWith("INSERT") AndAlso l.Contains("PLANBORDER")).Count())
+        Assert.Equal(2, h.Where(Function(l) l.StartsWith("VIEWPORT") AndAlso l.Contains("10x4")).Count())
+    End Sub
+
     ' Closes each message box shown while it runs (Mono's MessageBoxForm) and keeps the texts it found.
     Private NotInheritable Class MessageBoxCloser
         Implements IDisposable
