@@ -414,6 +414,31 @@ Public Class SkylineMain
         End Try
     End Sub
 
+    ' A chosen saved connection becomes the working database as the start (classMain.InitSkyline) takes the
+    ' default one: SQL Server strings name a Database, Access strings a file (DBQ or Data Source).
+    Private Sub cboConnections_EditValueChanged(sender As Object, e As EventArgs) Handles cboConnections.EditValueChanged
+        Dim conStr As String = Txt(cboConnections.EditValue)
+        If conStr = "" Then Return
+        If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
+        If Bsd_Utilities.GetDataBaseName(conStr) <> "" Then
+            ConnectionType = BSD_DataTypes.ConnectionType.SQLServer
+            SeedExt = "SQL"
+            Project = ""
+        Else
+            Dim cs As New Common.DbConnectionStringBuilder(True) With {.ConnectionString = conStr}
+            Dim file As String = CStr(If(cs.ContainsKey("DBQ"), cs("DBQ"), cs("Data Source")))
+            ConnectionType = BSD_DataTypes.ConnectionType.MSAccess
+            DbaseDir = IO.Path.GetDirectoryName(file) & "\"
+            DbaseFile = IO.Path.GetFileName(file)
+            SeedPath = DbaseDir : SeedFile = DbaseFile : SeedExt = IO.Path.GetExtension(file)
+            Project = DbaseDir & DbaseFile
+        End If
+        AlignDB = conStr : DwgDB = conStr : SeedDB = conStr
+        DbUpdates.CheckVersion(globalDbs, SeedDB, CheckedVersion, "dbo")
+        If DbUpdates.PorFstatus = False Then MsgBox("the database is " & SeedDB, MsgBoxStyle.Information, "DbUpdates")
+        LoadingUP1(0)
+    End Sub
+
     Private Sub SaveConnection(asDefault As Boolean)
         Dim cs As New BSD_ConStr
         Dim conStr As String = cs.BuildSQLConStr(tbServer.Text, tbDatabase.Text, tbPassword.Text, tbUser.Text, ceWinAuth.Checked)
@@ -527,7 +552,13 @@ Public Class SkylineMain
         If code = "" Then Return "enter a code"
         If glbU.VerifyCode(code) Then Return "code exists"
         glbU.AddCode(code, cbEntityType.Text)
-        Return If(glbU.VerifyCode(code), "code added", "code not added")
+        If Not glbU.VerifyCode(code) Then Return "code not added"
+        ' A feature code keeps its rows in a table of its own name (the Add Feature Row form).
+        If cbEntityType.Text.StartsWith("FT_") Then
+            Call New TORRAVIO_BuildTable().DoBuildSubCodeTable(code, False, Nothing, cbEntityType.Text.ToUpper)
+            dtFeatureTables.Rows.Add(code, Nothing, cbEntityType.Text)
+        End If
+        Return "code added"
     End Function
 #End Region
 

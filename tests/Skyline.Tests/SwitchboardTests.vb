@@ -485,6 +485,49 @@ Public Class SwitchboardTests
         Assert.Equal("Connection not saved.", status.Text)
         Assert.Equal("", GetSetting("AlignmentDB", "Startup", "Dbcon3_Name"))
     End Sub
+    ' Choosing a saved Access connection (ODBC form) makes it the working database as the start takes the
+    ' default one: checked, and its projects listed.
+    <Fact>
+    Public Sub SavedConnection_ChosenBecomesWorkingDatabase()
+        Dim other = Path.Combine(_dir, "Other.mdb")
+        File.Copy(_file, other)
+        Exec("UPDATE [Project] SET Name = 'Line 0'")
+        SaveSetting("AlignmentDB", "Startup", "DbaseDir", _dir & "/")
+        SaveSetting("AlignmentDB", "Startup", "DbaseFile", "Skyline.mdb")
+        SaveSetting("AlignmentDB", "Startup", "Dbcon1", "Driver={Microsoft Access Driver (*.mdb, *.accdb)};DBQ=" & other)
+        SaveSetting("AlignmentDB", "Startup", "Dbcon1_Name", "Other")
+        Dim sm = BehindTheGate()
+        Assert.Equal("Line 0", CType(G("Prj"), BindingSource).Cast(Of DataRowView)().Single()("Name"))
+
+        Ctl(Of LookUpEdit)(sm, "cboConnections").EditValue = GetSetting("AlignmentDB", "Startup", "Dbcon1")
+        Assert.Equal(GetSetting("AlignmentDB", "Startup", "Dbcon1"), G("SeedDB"))
+        Assert.Equal(G("SeedDB"), G("DwgDB"))
+        Assert.Equal("Other.mdb", G("SeedFile"))
+        Assert.Equal("15.1.0", G("CheckedVersion"))
+        Assert.Equal("Line 1", CType(G("Prj"), BindingSource).Cast(Of DataRowView)().Single()("Name"))
+    End Sub
+    ' Add Code of an FT_Point code builds its feature table: Add Feature Row adds two rows that the grid shows.
+    <Fact>
+    Public Sub AddCode_FeaturePointCode_TakesFeatureRows()
+        Dim sm = BehindTheGate()
+        PickProjectAndCenterline(sm)
+        Ctl(Of TextEdit)(sm, "tbCode").Text = "FT_HYDRANT"
+        Ctl(Of ComboBoxEdit)(sm, "cbEntityType").EditValue = "FT_Point"
+        Click(Button(sm, "Add Code"))
+        Assert.Equal("Add Code: code added", Ctl(Of Control)(sm, "lblStatus").Text)
+        Ctl(Of LookUpEdit)(sm, "cboFeatureTable").EditValue = "FT_HYDRANT"
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Add Feature Row"))
+            Dim ap = Opened(Of Skyline.AddPointFeature)()
+            For Each sta In {"10", "20"}
+                Ctl(Of TextEdit)(ap, "tbBegSta").Text = sta
+                Click(Ctl(Of Control)(ap, "btnAdd"))
+            Next
+            ap.Close()
+            Assert.Equal({"Added new record into FT_HYDRANT", "Added new record into FT_HYDRANT"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        End Using
+        Assert.Equal(2, CType(Ctl(Of DevExpress.XtraGrid.GridControl)(sm, "grdFeatures").DataSource, DataTable).Rows.Count)
+    End Sub
     ' In the IMPORT view a row's REFTABLE decides what goes with it: its SC_ row, its IMPORT-NOCODE row, or
     ' nothing else; with no row chosen nothing is deleted.
     <Fact>
