@@ -309,7 +309,6 @@ Public Class SwitchboardTests
     Public Sub BorderPage_AddedBorderCarriesNewGroupAndSheets()
         Dim template = Path.Combine(_dir, "PLANBORDER.dwg")
         File.WriteAllText(template, "")
-        Exec("DELETE FROM [Code]") ' Sheets reads every code; the seeded one has no SymID.
         Dim sm = BehindTheGate()
         PickProjectAndCenterline(sm)
         Dim border = Ctl(Of LookUpEdit)(sm, "cboBorder")
