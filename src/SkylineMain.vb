@@ -100,6 +100,7 @@ Public Class SkylineMain
         AddJob("Read Codes and Symbols", Function() glbU.readCodes_Symbols())
         AddJob("Delete Symbols", Function() glbU.DeleteSymbols(appname & alignID))
         AddJob("Delete Templates", Function() glbU.DeleteTemplates(appname))
+        AddRowPages()
     End Sub
 
 #Region "Members the other forms call"
@@ -219,7 +220,9 @@ Public Class SkylineMain
 #End Region
 
 #Region "Selection"
+    ' Once: Mono raises Load again when the switchboard shows after a modal showing (Edit Materials) has closed.
     Private Sub SkylineMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        RemoveHandler MyBase.Load, AddressOf SkylineMain_Load
         Dim login As New LoginForm
         login.MainForm = Me
         login.StartPosition = FormStartPosition.CenterScreen
@@ -271,7 +274,7 @@ Public Class SkylineMain
         If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
         bHasProject = True
         Dim styles As DataTable = Query("SELECT TSYMID, Name FROM [TSYMTable] WHERE [Class] = 0 OR [Class] IS NULL ORDER BY Name")
-        grdTextStyles.DataSource = styles
+        LoadRows()
         cbMetesBounds.Properties.DataSource = styles
         cbMetesBounds.Properties.DisplayMember = "Name"
         cbMetesBounds.Properties.ValueMember = "TSYMID"
@@ -467,6 +470,89 @@ Public Class SkylineMain
     End Sub
 #End Region
 
+#Region "Materials and text styles"
+    ' The materials page (MatDesc) and the text styles page (TSYMTable): a grid over the project's rows, an editor for
+    ' each column the program reads, and Add, Change and Delete. An editor for "A,B" writes both columns: the text
+    ' style's Fontacad, Heightacad and Widthacad are read before Font, Height and Width.
+    Private pgMaterials As DevExpress.XtraBars.Navigation.NavigationPage
+    Private ReadOnly rowLoads As New List(Of Action)
+
+    Private Sub AddRowPages()
+        pgMaterials = New DevExpress.XtraBars.Navigation.NavigationPage With {.Caption = "Materials", .Name = "pgMaterials"}
+        navProject.Pages.Add(pgMaterials)
+        Dim grdMaterials As New DevExpress.XtraGrid.GridControl With {.Dock = DockStyle.Fill, .Name = "grdMaterials", .MainView = New DevExpress.XtraGrid.Views.Grid.GridView}
+        pgMaterials.Controls.Add(grdMaterials)
+        Dim category As New LookUpEdit
+        category.Properties.NullText = "MatCategory"
+        category.Properties.DisplayMember = "MatCategory"
+        category.Properties.ValueMember = "MatCategory"
+        rowLoads.Add(Sub() category.Properties.DataSource = Query("SELECT MatCategory FROM [MatCategory] ORDER BY MatCategory"))
+        AddRowEditor(pgMaterials, grdMaterials, "Material", "MatDesc", "MatKey", {"MatDesc", "MatCategory", "MatNum", "MatType", "MatUOM", "MatCost"},
+                     {New TextEdit, category, New TextEdit, New TextEdit, New TextEdit, New SpinEdit}, Nothing)
+
+        Dim just As New ComboBoxEdit, style As New ComboBoxEdit
+        just.Properties.Items.AddRange(New Object() {"Left", "Center", "Right", "TopLeft", "TopCenter", "TopRight", "MiddleLeft", "MiddleCenter", "MiddleRight", "BottomLeft", "BottomCenter", "BottomRight"})
+        style.Properties.Items.AddRange(New Object() {"DESC", "STATION", "STATION   DESC", "STATION / DESC", "DESC   STATION", "DESC / STATION", "MILEPOST", "KILOMETER"})
+        AddRowEditor(navTextStyles, grdTextStyles, "Text Style", "TSYMTable", "TSYMID", {"Name", "Font,Fontacad", "Height,Heightacad", "Width,Widthacad", "Angle", "Oblique", "Color", "Layer", "Justification", "Style", "Class"},
+                     {New TextEdit, New TextEdit, New SpinEdit, New SpinEdit, New SpinEdit, New SpinEdit, New TextEdit, New TextEdit, just, style, New SpinEdit},
+                     Sub() cbMetesBounds.Properties.DataSource = Query("SELECT TSYMID, Name FROM [TSYMTable] WHERE [Class] = 0 OR [Class] IS NULL ORDER BY Name"))
+    End Sub
+
+    ' Under the grid: editors(i) for columns(i), and the three buttons; a row focused in the grid fills the editors.
+    Private Sub AddRowEditor(page As Control, grid As DevExpress.XtraGrid.GridControl, what As String, table As String, key As String, columns() As String, editors() As BaseEdit, saved As Action)
+        Dim view = CType(grid.MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+        Dim flow As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 120}
+        page.Controls.Add(flow)
+        Dim firsts() As String = columns.Select(Function(c) c.Split(","c)(0)).ToArray()
+        For i = 0 To editors.Length - 1
+            editors(i).Name = "ed" & firsts(i)
+            editors(i).ToolTip = firsts(i)
+            editors(i).Size = New System.Drawing.Size(130, 20)
+            flow.Controls.Add(editors(i))
+        Next
+        Dim cols() As String = columns.SelectMany(Function(c) c.Split(","c)).ToArray()
+        Dim values = Function() editors.SelectMany(Function(ed, i) columns(i).Split(","c).Select(Function(c) If(Txt(ed.EditValue) = "", DBNull.Value, ed.EditValue))).ToList()
+        Dim keyValue = Function() If(view.GetFocusedDataRow() Is Nothing, DBNull.Value, view.GetFocusedDataRow()(key))
+        Dim reload As Action = Sub() grid.DataSource = Query("SELECT [" & key & "], [" & String.Join("], [", firsts) & "] FROM [" & table & "] WHERE ProjID = ? OR ProjID = 0 OR ProjID IS NULL ORDER BY [" & firsts(0) & "]", ProjectID)
+        rowLoads.Add(reload)
+        AddHandler view.FocusedRowChanged, Sub()
+                                               Dim r As DataRow = view.GetFocusedDataRow()
+                                               For i = 0 To editors.Length - 1
+                                                   editors(i).EditValue = If(r Is Nothing, Nothing, r(firsts(i)))
+                                               Next
+                                           End Sub
+        Dim save = Sub(done As String, sql As String, args As List(Of Object))
+                       Try
+                           Using cn As New OleDbConnection(DwgDB), cmd As New OleDbCommand(sql, cn)
+                               For Each v In args : cmd.Parameters.AddWithValue("?", v) : Next
+                               cn.Open()
+                               cmd.ExecuteNonQuery()
+                           End Using
+                           reload()
+                           If saved IsNot Nothing Then saved()
+                           lblStatus.Text = what & " " & done & "."
+                       Catch ex As Exception
+                           lblStatus.Text = what & ": " & ex.Message
+                       End Try
+                   End Sub
+        AddButton(flow, "Add " & what, 1, Sub() save("added", "INSERT INTO [" & table & "] ([" & String.Join("], [", cols) & "], [ProjID]) VALUES (" & String.Join(", ", cols.Select(Function(c) "?")) & ", ?)", values().Concat(New Object() {ProjectID}).ToList()))
+        AddButton(flow, "Change " & what, 1, Sub() save("changed", "UPDATE [" & table & "] SET [" & String.Join("] = ?, [", cols) & "] = ? WHERE [" & key & "] = ?", values().Concat(New Object() {keyValue()}).ToList()))
+        AddButton(flow, "Delete " & what, 1, Sub() save("deleted", "DELETE FROM [" & table & "] WHERE [" & key & "] = ?", New List(Of Object) From {keyValue()}))
+    End Sub
+
+    Private Sub LoadRows()
+        For Each reload In rowLoads : reload() : Next
+    End Sub
+
+    ' New Centerline's "Edit Materials" shows the switchboard modally with bNewAlignment set: it opens on the materials page.
+    Private Sub SkylineMain_VisibleChanged(sender As Object, e As EventArgs) Handles Me.VisibleChanged
+        If Not Visible OrElse Not bNewAlignment Then Return
+        bNewAlignment = False
+        navMain.SelectedPage = pgSetup
+        navProject.SelectedPage = pgMaterials
+    End Sub
+#End Region
+
 #Region "Drawing jobs"
     Private ReadOnly Property LabelScale As Double
         Get
@@ -559,10 +645,11 @@ Public Class SkylineMain
         End Using
     End Function
 
-    Private Function Query(sql As String) As DataTable
+    Private Function Query(sql As String, ParamArray values() As Object) As DataTable
         Dim dt As New DataTable
         Try
             Using da As New OleDbDataAdapter(sql, DwgDB)
+                For Each v In values : da.SelectCommand.Parameters.AddWithValue("?", v) : Next
                 da.Fill(dt)
             End Using
         Catch ex As Exception

@@ -260,9 +260,17 @@ Namespace AcadHost
         End Sub
 
         '--- dialogs
+        ' Mono's ShowDialog disables every open form, the dialog too when it was shown before (hidden since);
+        ' as on .NET, the dialog itself is enabled once it shows.
         Friend Shared Function ShowFormModal(f As Form) As DialogResult
-            If MainForm IsNot Nothing AndAlso Not MainForm.IsDisposed Then Return f.ShowDialog(MainForm)
-            Return f.ShowDialog()
+            Dim enable As EventHandler = Sub(s, e) If f.Visible Then f.Enabled = True
+            AddHandler f.VisibleChanged, enable
+            Try
+                If MainForm IsNot Nothing AndAlso Not MainForm.IsDisposed Then Return f.ShowDialog(MainForm)
+                Return f.ShowDialog()
+            Finally
+                RemoveHandler f.VisibleChanged, enable
+            End Try
         End Function
         Friend Shared Sub ShowFormModeless(f As Form)
             If MainForm IsNot Nothing AndAlso Not MainForm.IsDisposed Then f.Show(MainForm) Else f.Show()

@@ -250,14 +250,15 @@ Public Class CenterlineTests
     End Function
 
     ' New Centerline: the form's fields, then the pick of the polyline (its handle answers GetEntity).
-    Private Shared Function NewCenterline(sm As Skyline.SkylineMain, handle As String, Optional caption As String = "New Centerline") As Form
+    Private Shared Function NewCenterline(sm As Skyline.SkylineMain, handle As String, Optional caption As String = "New Centerline", Optional mat As Integer = 7, Optional first As Action(Of Form) = Nothing) As Form
         Click(sm, caption)
         Dim na = Application.OpenForms.Cast(Of Form)().Last(Function(f) TypeOf f Is Skyline.NewAlignment OrElse TypeOf f Is Skyline.NewCenterlineTelecom)
+        If first IsNot Nothing Then first(na)
         Ctl(Of TextEdit)(na, "tbName").EditValue = "CL-A"
         Ctl(Of SpinEdit)(na, "Tbbstation1").EditValue = 0D
         If TypeOf na Is Skyline.NewAlignment Then
             ' The material, kept as the default.
-            Ctl(Of LookUpEdit)(na, "LUMatdesc").EditValue = 7
+            Ctl(Of LookUpEdit)(na, "LUMatdesc").EditValue = mat
             CType(Member(na, "btnDefault"), DevExpress.XtraBars.BarItem).PerformClick()
         End If
         Dim sel = Ctl(Of SimpleButton)(na, "CmdSelect")
@@ -294,6 +295,35 @@ Public Class CenterlineTests
         Assert.Equal(7, CInt(al(0)(5)))
         Click(sm, "New Centerline")
         Assert.Equal(7, CInt(Ctl(Of LookUpEdit)(Application.OpenForms.OfType(Of Skyline.NewAlignment)().Last(), "LUMatdesc").EditValue))
+    End Sub
+
+    ' Edit Materials shows the switchboard modally on its materials page; the material added there is listed when it
+    ' closes, and the centerline is made with it.
+    <Fact>
+    Public Sub EditMaterials_AddedMaterialMakesTheCenterline()
+        Dim sm = BehindTheGate()
+        Dim page = ""
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                If page <> "" OrElse Not sm.Modal Then Return
+                Try
+                    page = sm.navProject.SelectedPage.Name
+                    Ctl(Of TextEdit)(sm, "edMatDesc").EditValue = "16in plastic"
+                    Ctl(Of LookUpEdit)(sm, "edMatCategory").EditValue = "PIPE"
+                    Click(sm, "Add Material")
+                Catch ex As Exception
+                    page = ex.Message
+                Finally
+                    sm.DialogResult = DialogResult.Cancel
+                End Try
+            End Sub
+            t.Start()
+            NewCenterline(sm, AddPolyline(), mat:=8, first:=Sub(na) CType(Member(na, "BtnEditMaterials"), DevExpress.XtraBars.BarItem).PerformClick())
+        End Using
+        Assert.Equal("pgMaterials", page)
+        Assert.Equal({8L, 1L}, Rows("SELECT MatKey, ProjID FROM [MatDesc] WHERE MatDesc = '16in plastic' AND MatCategory = 'PIPE'")(0))
+        Assert.Equal(8L, CLng(Rows("SELECT MatKey FROM [Alignment]")(0)(0)))
+        Assert.Empty(Application.OpenForms.OfType(Of Skyline.LoginForm)())
     End Sub
 
     <Fact>

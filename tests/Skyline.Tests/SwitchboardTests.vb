@@ -269,6 +269,36 @@ Public Class SwitchboardTests
         Assert.Equal(2, sm.navProject.SelectedPageIndex)
         Assert.True(CBool(G("bCreateLayer")))
     End Sub
+    ' The Text Styles page adds, changes and deletes TSYMTable rows; the PI table's style list offers them.
+    <Fact>
+    Public Sub TextStyles_AddChangeDeleteAndPickInPITable()
+        Dim sm = BehindTheGate()
+        PickProjectAndCenterline(sm)
+        Click(Button(sm, "PI Table"))
+        Dim pi = Opened(Of Skyline.PI_table_Form)()
+        Ctl(Of TextEdit)(sm, "edName").EditValue = "Labels"
+        Ctl(Of SpinEdit)(sm, "edHeight").EditValue = 0.2D
+        Ctl(Of ComboBoxEdit)(sm, "edStyle").EditValue = "STATION"
+        Click(Button(sm, "Add Text Style"))
+        Click(Ctl(Of Control)(pi, "btnRefreshTextStyles"))
+        Dim styles = Ctl(Of LookUpEdit)(pi, "cboTextStyles")
+        Dim id = CType(styles.Properties.DataSource, DataTable).Select("Name = 'Labels' AND Height = 0.2").Single()("TSYMID")
+        styles.EditValue = id
+        Assert.Equal("Labels", styles.Text)
+        Assert.Equal({"STATION", "1"}, {CStr(Scalar("SELECT Style FROM TSYMTable WHERE TSYMID = " & CStr(id))), CStr(Scalar("SELECT ProjID FROM TSYMTable WHERE TSYMID = " & CStr(id)))})
+
+        Dim view = CType(Ctl(Of DevExpress.XtraGrid.GridControl)(sm, "grdTextStyles").MainView, DevExpress.XtraGrid.Views.Grid.GridView)
+        view.FocusedRowHandle = view.LocateByValue("Name", "Labels")
+        Assert.Equal(0.2D, Ctl(Of SpinEdit)(sm, "edHeight").Value)
+        Ctl(Of SpinEdit)(sm, "edHeight").EditValue = 0.3D
+        Click(Button(sm, "Change Text Style"))
+        Assert.Equal(0.3, CDbl(Scalar("SELECT Heightacad FROM TSYMTable WHERE TSYMID = " & CStr(id))))
+        Assert.Equal(2, CType(sm.cbMetesBounds.Properties.DataSource, DataTable).Rows.Count)
+        view.FocusedRowHandle = view.LocateByValue("Name", "Labels")
+        Click(Button(sm, "Delete Text Style"))
+        Assert.Equal({"Standard"}, CType(sm.cbMetesBounds.Properties.DataSource, DataTable).Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Name"))).ToArray())
+        Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM TSYMTable")))
+    End Sub
     ' NewProject OK with the saved default type and projection (its "Set as default" buttons are hidden):
     ' a project row in the seed, the seed copied into the project's folder, and the switchboard selects
     ' the new project, whose database is that copy.
