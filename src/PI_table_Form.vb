@@ -255,7 +255,7 @@ Public Class PI_table_Form
 
 	End Sub
 
-	Private Sub btnTextStyles_Click(sender As Object, e As EventArgs)
+	Private Sub btnTextStyles_Click(sender As Object, e As EventArgs) Handles btnTextStyles.Click
 		If Not IsNothing(MdiParent) Then
 			Dim fm As SkylineMain = DirectCast(MdiParent, SkylineMain)
 			fm.navTextStyles.Show()

@@ -578,11 +578,7 @@ Public Class SkylineMain
                                            End Sub
         Dim save = Sub(done As String, sql As String, args As List(Of Object))
                        Try
-                           Using cn As New OleDbConnection(DwgDB), cmd As New OleDbCommand(sql, cn)
-                               For Each v In args : cmd.Parameters.AddWithValue("?", v) : Next
-                               cn.Open()
-                               cmd.ExecuteNonQuery()
-                           End Using
+                           Execute(sql, args.ToArray())
                            reload()
                            If saved IsNot Nothing Then saved()
                            lblStatus.Text = what & " " & done & "."

@@ -502,7 +502,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         sm.navMain.SelectedPageIndex = 1
         If sender Is CmdBorderEdit Then
             sm.cboBorder.EditValue = DdBorder.EditValue
-            sm.navProject.SelectedPageIndex = 0
+            sm.navProject.SelectedPageIndex = 4
         Else
             sm.navProject.SelectedPageIndex = 3
         End If

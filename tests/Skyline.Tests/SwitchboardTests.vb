@@ -269,18 +269,21 @@ Public Class SwitchboardTests
         Assert.Equal(2, sm.navProject.SelectedPageIndex)
         Assert.True(CBool(G("bCreateLayer")))
     End Sub
-    ' The Text Styles page adds, changes and deletes TSYMTable rows; the PI table's style list offers them.
+    ' The PI table's Text Style button turns to the Text Styles page, which adds, changes and deletes TSYMTable rows;
+    ' the PI table's style list offers them.
     <Fact>
     Public Sub TextStyles_AddChangeDeleteAndPickInPITable()
         Dim sm = BehindTheGate()
         PickProjectAndCenterline(sm)
         Click(Button(sm, "PI Table"))
         Dim pi = Opened(Of Skyline.PI_table_Form)()
+        Click(Ctl(Of Control)(pi, "btnTextStyles"))
+        Assert.Same(sm.navTextStyles, sm.navProject.SelectedPage)
         Ctl(Of TextEdit)(sm, "edName").EditValue = "Labels"
         Ctl(Of SpinEdit)(sm, "edHeight").EditValue = 0.2D
         Ctl(Of ComboBoxEdit)(sm, "edStyle").EditValue = "STATION"
         Click(Button(sm, "Add Text Style"))
-        Click(Ctl(Of Control)(pi, "btnRefreshTextStyles"))
+        Click(Ctl(Of Control)(pi, "btnTextStyles"))
         Dim styles = Ctl(Of LookUpEdit)(pi, "cboTextStyles")
         Dim id = CType(styles.Properties.DataSource, DataTable).Select("Name = 'Labels' AND Height = 0.2").Single()("TSYMID")
         styles.EditValue = id
@@ -371,6 +374,8 @@ Public Class SwitchboardTests
         Dim h = AcadHost.HostSession.History
         Assert.Equal(2, h.Where(Function(l) l.StartsWith("INSERT") AndAlso l.Contains("PLANBORDER")).Count())
         Assert.Equal(2, h.Where(Function(l) l.StartsWith("VIEWPORT") AndAlso l.Contains("10x4")).Count())
+        Click(Ctl(Of Control)(f, "CmdBorderEdit"))
+        Assert.Equal("pgPlat", sm.navProject.SelectedPage.Name)
     End Sub
 
     ' Closes each message box shown while it runs (Mono's MessageBoxForm) and keeps the texts it found.

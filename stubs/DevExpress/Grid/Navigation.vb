@@ -21,6 +21,13 @@ Namespace DevExpress.XtraBars.Navigation
 
         Public Property PageText As String = ""
         Public Property ImageOptions As Object
+
+        ' Showing a page selects it in its frame, and the frame's own page in turn.
+        Public Shadows Sub Show()
+            If Owner Is Nothing Then Return
+            Owner.SelectedPage = Me
+            TryCast(Owner.Parent, NavigationPageBase)?.Show()
+        End Sub
     End Class
 
     Public Class NavigationPage
