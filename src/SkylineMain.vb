@@ -277,7 +277,7 @@ Public Class SkylineMain
         ProjectionDatum = Txt(row("Projection_Datum"))
         ProjectionParam = Txt(row("Projection_Param"))
         ProjectionFileName = Txt(row("Projection_FileName"))
-        DwgDB = ProjectDatabase(Txt(row("Name")))
+        DwgDB = ProjectDatabase(Txt(row("Name"))) : AlignDB = DwgDB
         If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
         bHasProject = True
         Dim styles As DataTable = Query("SELECT TSYMID, Name FROM [TSYMTable] WHERE [Class] = 0 OR [Class] IS NULL ORDER BY Name")
@@ -305,7 +305,7 @@ Public Class SkylineMain
 
     Private Sub ClearProject()
         ProjectID = 0 : ProjDesc = "" : ProjPath = "" : bHasProject = False
-        DwgDB = SeedDB
+        DwgDB = SeedDB : AlignDB = DwgDB
         If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
         cboAlign.Properties.DataSource = Nothing
         For Each b In levelButtons(1) : b.Enabled = False : Next
