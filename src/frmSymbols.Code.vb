@@ -590,13 +590,10 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
     ''' <summary>The sheet's viewport over the drawing area: centred on the sheet's middle station, turned so the centerline runs across.</summary>
     Private Sub PlanView(pt() As Double, beg As Double, [end] As Double, SF As Double)
         Dim k = If(bViewportScale, SF, 1)
-        Utl.calc_ptFromHSta(beg)
-        Dim bx = ptCalcX, by = ptCalcY
-        Utl.calc_ptFromHSta([end])
-        Dim ang = Math.Atan2(ptCalcY - by, ptCalcX - bx)
-        If Not CbLeftToRight.Checked Then ang += Math.PI
+        Dim mid As Autodesk.AutoCAD.Geometry.Point3d
+        Dim ang = ViewAngle(beg, [end], mid)
         Dim id = AcadUtil.CreateViewport(New Autodesk.AutoCAD.Geometry.Point3d(pt(0) + (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * k, pt(1) + (ActiveBorder.BdrDrwYD + ActiveBorder.BdrDrwH * 0.5) * k, 0),
-                                ActiveBorder.BdrDrwL * k, ActiveBorder.BdrDrwH * k, -ang, "VIEWPORT", SF, New Autodesk.AutoCAD.Geometry.Point3d((bx + ptCalcX) / 2, (by + ptCalcY) / 2, 0))
+                                ActiveBorder.BdrDrwL * k, ActiveBorder.BdrDrwH * k, -ang, "VIEWPORT", SF, mid)
         ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
         ' The bands that look through the plan view use this sheet's viewport.
         ThisDrawing.MSpace = False
@@ -604,6 +601,80 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         Using tr = id.Database.TransactionManager.StartTransaction()
             Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CVPORT", CType(tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Viewport).Number)
         End Using
+    End Sub
+
+    ' The centerline's direction over the sheet, which the sheet's view turns to run across; mid is the middle of that chord.
+    Private Function ViewAngle(beg As Double, [end] As Double, Optional ByRef mid As Autodesk.AutoCAD.Geometry.Point3d = Nothing) As Double
+        Utl.calc_ptFromHSta(beg)
+        Dim bx = ptCalcX, by = ptCalcY
+        Utl.calc_ptFromHSta([end])
+        mid = New Autodesk.AutoCAD.Geometry.Point3d((bx + ptCalcX) / 2, (by + ptCalcY) / 2, 0)
+        Return Math.Atan2(ptCalcY - by, ptCalcX - bx) + If(CbLeftToRight.Checked, 0, Math.PI)
+    End Function
+
+    ''' <summary>The sheet's PIs as a table at the border's PI-table place, with PI_table_Form's settings (PITable1).</summary>
+    Private Sub PITable(X As Double, Y As Double, SF As Double, beg As Double, [end] As Double)
+        Dim k = If(bViewportScale, SF, 1)
+        Dim S = Function(key As String, def As Object) Us.GetSettings("AlignmentDB", "PITable1", key, def, "<DEFAULT>", "<NA>")
+        Dim cols = CInt(Val(S("NumCols", "3"))), rt = Val(S("RowHT", "0.125")) * k, lyr = CStr(S("Layer", "PITABLE")), lines = CBool(S("Lines", True))
+        Dim defs = {"NUMBER", "LONGITUDE", "LATITUDE", "NORTHING", "EASTING", "STATION"}
+        Dim heads = Enumerable.Range(1, cols).Select(Function(c) CStr(S("Title" & c, defs(c - 1)))).ToArray
+        Dim w = Enumerable.Range(1, cols).Select(Function(c) Val(S("ColWidth" & c, "0.50")) * k).ToArray
+        Dim ts = Drw.GetTextStyle(CLng(Val(S("TextStyleID", -1))))
+        ThisDrawing.TextStyles.Add(ts.Name).fontFile = ts.Font
+        ThisDrawing.Layers.Add(lyr)
+        Dim lst As Object = Nothing
+        Utl.readPILoc(lst, CStr(beg), CStr([end]), CBool(S("DisplayedOnly", True)))
+        Dim rows As New List(Of String())
+        If CBool(S("Titles", True)) Then rows.Add(heads.Select(Function(t) UCase(t)).ToArray)
+        Dim prec = {CInt(Val(S("PrecLL", 2))), CInt(Val(S("PrecNE", 2)))}, commas = If(CBool(S("Commas", True)), TriState.True, TriState.False)
+        For r = 0 To UBound(lst, 2)
+            Dim rr = r
+            rows.Add(heads.Select(Function(t) PICell(t, lst, rr, prec, commas)).ToArray)
+        Next
+        Dim x0 = X + ActiveBorder.BdrPITableXDis * k, y0 = Y + ActiveBorder.BdrPITableYDis * k
+        Dim L = Sub(a() As Double, b() As Double) ThisDrawing.PaperSpace.AddLine(a, b).Layer = lyr
+        For r = 0 To rows.Count - 1
+            For c = 0 To cols - 1
+                Dim p = New Double() {x0 + w.Take(c).Sum + w(c) / 2, y0 - (r + 0.5) * rt, 0}
+                If rows(r)(c) = "" Then Continue For
+                Dim t = ThisDrawing.PaperSpace.AddText(rows(r)(c), p, CDbl(ts.Height) * k)
+                t.Alignment = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter
+                t.TextAlignmentPoint = p
+                t.StyleName = ts.Name
+                t.Layer = lyr
+            Next
+            If lines Then L({x0, y0 - r * rt, 0}, {x0 + w.Sum, y0 - r * rt, 0})
+        Next
+        If Not lines Then Return
+        L({x0, y0 - rows.Count * rt, 0}, {x0 + w.Sum, y0 - rows.Count * rt, 0})
+        For c = 0 To cols
+            L({x0 + w.Take(c).Sum, y0, 0}, {x0 + w.Take(c).Sum, y0 - rows.Count * rt, 0})
+        Next
+    End Sub
+
+    ' A PI's value under a PI table column title, from readPILoc's fields.
+    Private Function PICell(title As String, lst As Object, r As Integer, prec() As Integer, commas As TriState) As String
+        Dim f = Array.IndexOf({"LATITUDE", "LONGITUDE", "EASTING", "NORTHING", Nothing, "DEFLECTION", "BULGE", "NUMBER", "DESCRIPTION", "ELEVATION", Nothing, "STATION", Nothing, "OFFSET"}, UCase(title))
+        If f < 0 OrElse IsDBNull(lst(f, r)) Then Return ""
+        Select Case f
+            Case 11 : Return Format(CDbl(lst(f, r)), Utl.SetStaformat(False, staprecision))
+            Case 0, 1 : Return FormatNumber(CDbl(lst(f, r)), prec(0), , , commas)
+            Case 2, 3, 9, 13 : Return FormatNumber(CDbl(lst(f, r)), prec(1), , , commas)
+        End Select
+        Return CStr(lst(f, r))
+    End Function
+
+    ''' <summary>A viewport in the border's key-plan area that looks at the whole centerline.</summary>
+    Private Sub KeyPlan(X As Double, Y As Double, SF As Double)
+        Dim k = If(bViewportScale, SF, 1), b = ActiveBorder
+        Dim xs = Enumerable.Range(0, alignPTs.GetLength(1)).Select(Function(p) alignPTs(0, p)).ToList
+        Dim ys = Enumerable.Range(0, alignPTs.GetLength(1)).Select(Function(p) alignPTs(1, p)).ToList
+        AcadUtil.CreateViewport(New Autodesk.AutoCAD.Geometry.Point3d(X + (b.BdrKPlanXD + b.BdrKPlanL / 2) * k, Y + (b.BdrKPlanYD + b.BdrKPlanH / 2) * k, 0),
+                                b.BdrKPlanL * k, b.BdrKPlanH * k, 0, "VIEWPORT", Math.Max((xs.Max - xs.Min) / (b.BdrKPlanL * k), (ys.Max - ys.Min) / (b.BdrKPlanH * k)),
+                                New Autodesk.AutoCAD.Geometry.Point3d((xs.Max + xs.Min) / 2, (ys.Max + ys.Min) / 2, 0))
+        ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
+        ThisDrawing.MSpace = False
     End Sub
 
     ''' <summary>Draws the chosen bands of each chosen sheet into paper space; returns the number of sheets done.</summary>
@@ -655,6 +726,10 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
                                     End Sub)
             End If
             If Band(CbPlanViewDraw, cbPLanView) Then Run(name, "plan view", Sub() PlanView(pt, beg, [end], SF))
+            If Band(CbNorthArrowDraw, cbnorth) Then
+                Dim k = If(bViewportScale, SF, 1)
+                Run(name, "north arrow", Sub() ThisDrawing.PaperSpace.InsertBlock(New Double() {X + ActiveBorder.BdrNAXDis * k, Y + ActiveBorder.BdrNAYDis * k, 0}, TbNorthArrow.EditValue & "", k, k, k, -ViewAngle(beg, [end])))
+            End If
             If Band(CbMatchLinesDraw, CbUpMatchlines) Then Run(name, "matchlines", Sub() Drw.DrawPSMLines(X, Y, dist, dist, i, SF, 0, sht))
             If Band(CBStationingDraw, CbStation) Then
                 Run(name, "stations", Sub()
@@ -667,6 +742,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
                                      Utl.readAllStas(CInt(alignID), maxL, maxR, 3, staprecision, True, beg, [end])
                                      Drw.DrawPSPIs(pt, 0.08, Us.GetSettings("AlignmentDB", "SheetExtract", "PILayer", "TEXT_PI", "<DEFAULT>", "<NA>"), SF, i, dist, sht)
                                  End Sub)
+                If cbInsertPITablepi.Checked Then Run(name, "PI table", Sub() PITable(X, Y, SF, beg, [end]))
             End If
             If Band(CbDefBandsDraw, CbDefAngle) Then Run(name, "deflection angles", Sub() Drw.DrawPSDefAngleBand(pt, dist, i, SF, sht))
             If Band(CbOwnerShipDraw, CbOwnership) Then
@@ -707,6 +783,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
                                          Drw.DrawShtProfile("PROFILE", beg, [end], i, shtProfPts, dist, sht)
                                      End Sub)
             End If
+            If Band(CbKeyPlanDraw, CbKeyPlan) Then Run(name, "key plan", Sub() KeyPlan(X, Y, SF))
             done += 1
             status.IncreaseProgress(1, chosen.Count)
         Next

@@ -170,4 +170,37 @@ Public Class SheetsTests
         Assert.True(C(Of CheckEdit)(again, "CbMatchLinesDraw").Checked)
         Assert.Equal(25D, CDec(C(Of SpinEdit)(again, "SpMaxLeft").EditValue))
     End Sub
+
+    <Fact>
+    Public Sub PITableNorthArrowAndKeyPlanAreDrawnOnEachSheet()
+        Exec("UPDATE [Border] SET PiTableXDis = 2, PITableYDis = 9, NAXDis = 13, NAYDis = 9, XDistKeyPlan = 11, YDistKeyPlan = 5, LenKeyPlan = 3, HgtKeyPlan = 2")
+        Dim north = Path.Combine(_dir, "NORTH.dwg")
+        System.IO.File.WriteAllText(north, "")
+        Dim f = Open()
+        DrawOnly(f, "CbPIBandDraw", "CbNorthArrowDraw", "CbKeyPlanDraw")
+        C(Of CheckEdit)(f, "cbInsertPITablepi").Checked = True
+        C(Of TextEdit)(f, "TbNorthArrow").EditValue = north
+        ' The table's columns, chosen on the PI table form that the PI page's Insert Table button opens.
+        C(Of DevExpress.XtraTab.XtraTabControl)(f, "XtraTabControl1").SelectedTabPage = C(Of DevExpress.XtraTab.XtraTabPage)(f, "pagePI")
+        C(Of SimpleButton)(f, "CmdInsertTablepi").PerformClick()
+        Dim pit = Application.OpenForms.OfType(Of Skyline.PI_table_Form)().Single()
+        C(Of ComboBoxEdit)(pit, "cbColumn2").Text = "Station"
+        C(Of ComboBoxEdit)(pit, "cbColumn3").Text = "Description"
+        C(Of SimpleButton)(pit, "cmdOk").PerformClick()
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Empty(f.RunErrors)
+        ' Sheet 2 lies 14 to the right: each sheet's own PIs at its table place, its north arrow (turned with the view, which
+        ' runs right to left with Left to Right off) and its key plan.
+        Dim texts = HostSession.History.Where(Function(l) l.StartsWith("TEXT")).ToList()
+        Assert.Contains(texts, Function(l) l.Contains("'STATION'") AndAlso X(l) > 16 AndAlso X(l) < 17.5)
+        Assert.Single(texts, Function(l) l.Contains("'BEGIN STA.'") AndAlso X(l) > 2 AndAlso X(l) < 3.5)
+        Assert.Single(texts, Function(l) l.Contains("'2+00'") AndAlso X(l) > 16 AndAlso X(l) < 17.5)
+        Assert.DoesNotContain(texts, Function(l) l.Contains("'END STA.'") AndAlso X(l) < 14)
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("INSERT") AndAlso l.Contains("'NORTH' at (13,9,0) rot=-3.1416"))
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("INSERT") AndAlso l.Contains("'NORTH' at (27,9,0)"))
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("VIEWPORT") AndAlso l.Contains("center=(12.5,6,0) 3x2"))
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("VIEWPORT") AndAlso l.Contains("center=(26.5,6,0) 3x2"))
+    End Sub
 End Class
