@@ -664,7 +664,8 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
             End If
             If Band(CbPIBandDraw, CbPIband) Then
                 Run(name, "PIs", Sub()
-                                     Utl.readAllStas(CInt(alignID), maxL, maxR, 3, staprecision, True, beg, [end])
+                                     ' DrawPSPIs takes the centerline's whole PI list and keeps the sheet's own PIs itself.
+                                     Utl.readAllStas(CInt(alignID), maxL, maxR, 3, staprecision)
                                      Drw.DrawPSPIs(pt, 0.08, Us.GetSettings("AlignmentDB", "SheetExtract", "PILayer", "TEXT_PI", "<DEFAULT>", "<NA>"), SF, i, dist, sht)
                                  End Sub)
             End If

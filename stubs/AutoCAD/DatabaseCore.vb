@@ -1014,6 +1014,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             _db.NoteWrite(Me)
             _db.AddObject(entity, ObjectId)
             _ents.Add(entity.ObjectId)
+            If TypeOf entity Is Viewport Then CType(entity, Viewport).Numbered()
             Return entity.ObjectId
         End Function
         Friend Overrides Sub RemoveChild(id As ObjectId)

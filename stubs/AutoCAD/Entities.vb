@@ -1221,7 +1221,21 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Property TwistAngle As Double
         Public Property LensLength As Double = 50
         Public Property PerspectiveOn As Boolean
+        Private _on As Boolean
+        ' As AutoCAD does, a viewport that is on in a layout gets the next number there (CVPORT's value when it is current).
         Public Property [On] As Boolean
+            Get
+                Return _on
+            End Get
+            Set(value As Boolean)
+                _on = value
+                Numbered()
+            End Set
+        End Property
+        Friend Sub Numbered()
+            Dim b = TryCast(OwnerId.Lookup(), BlockTableRecord)
+            If _on AndAlso Number = -1 AndAlso b IsNot Nothing Then Number = Math.Max(2, b.Entities.OfType(Of Viewport)().Max(Function(v) v.Number) + 1)
+        End Sub
         Public Property Locked As Boolean
         Public Property Number As Integer = -1
         Public Property StandardScale As StandardScaleType = StandardScaleType.CustomScale

@@ -335,6 +335,99 @@ Public Class SwitchboardTests
         Assert.Contains("Line 2.mdb", CStr(G("DwgDB")))
         Assert.True(Button(sm, "Manage Imported Data").Enabled)
     End Sub
+    ' Draws a polyline through x,y pairs in the current space, as a user does; returns its handle.
+    Private Shared Function AddPolyline(closed As Boolean, ParamArray xy() As Double) As String
+        Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr = doc.TransactionManager.StartTransaction()
+            Dim pl As New Autodesk.AutoCAD.DatabaseServices.Polyline()
+            For i = 0 To xy.Length - 1 Step 2
+                pl.AddVertexAt(i \ 2, New Autodesk.AutoCAD.Geometry.Point2d(xy(i), xy(i + 1)), 0, 0, 0)
+            Next
+            pl.Closed = closed
+            CType(tr.GetObject(doc.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord).AppendEntity(pl)
+            tr.AddNewlyCreatedDBObject(pl, True)
+            tr.Commit()
+            Return pl.Handle.ToString()
+        End Using
+    End Function
+    ' Issue 19, from the start: a New Project's own database takes the materials, the picked centerline, the border and
+    ' a group of 4 sheets; Sheets lists and draws them, each labelled in its own viewport; Plat Group works there too.
+    <Fact>
+    Public Sub NewProject_FromTheStart_SheetsDrawEachSheetAndPlatGroupWorks()
+        G("SeedPath") = _dir & "/\" : G("SeedFile") = "Skyline.mdb" : G("SeedExt") = ".mdb"
+        G("DbaseDir") = G("SeedPath") : G("DbaseFile") = "Skyline.mdb"
+        AcadHost.HostSession.EchoToConsole = False : AcadHost.HostSession.NewSession()
+        Dim sm = BehindTheGate()
+        Click(Button(sm, "New Project"))
+        Dim np = Application.OpenForms.Cast(Of Form)().Last(Function(x) x.GetType().Name = "NewProject")
+        Dim name = Ctl(Of TextEdit)(np, "tbName")
+        name.Text = "Line 15"
+        name.GetType().GetMethod("OnLeave", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(name, {EventArgs.Empty})
+        Click(Ctl(Of Control)(np, "cmdOK"))
+        Dim prj = Path.Combine(_dir, "Line 15", "Line 15.mdb")
+        For Each m In {"12in steel", "16in steel"}
+            Ctl(Of TextEdit)(sm, "edMatDesc").EditValue = m : Ctl(Of LookUpEdit)(sm, "edMatCategory").EditValue = "PIPE"
+            Click(Button(sm, "Add Material"))
+        Next
+        Ctl(Of TextEdit)(sm, "edName").EditValue = "Labels" : Ctl(Of SpinEdit)(sm, "edHeight").EditValue = 0.2D
+        Click(Button(sm, "Add Text Style"))
+
+        Click(Button(sm, "New Centerline"))
+        Dim na = Opened(Of Skyline.NewAlignment)()
+        Ctl(Of TextEdit)(na, "tbName").EditValue = "CL-15" : Ctl(Of SpinEdit)(na, "Tbbstation1").EditValue = 0D
+        Dim mats = Ctl(Of LookUpEdit)(na, "LUMatdesc")
+        mats.EditValue = CType(mats.Properties.DataSource, BindingSource).Cast(Of DataRowView)().First()("matkey")
+        AcadHost.HostSession.QueueAnswers(AddPolyline(False, 0, 0, 100, 0, 250, 0, 400, 150))
+        Click(Ctl(Of Control)(na, "CmdSelect"))
+        Dim template = Path.Combine(_dir, "PLANBORDER.dwg")
+        File.WriteAllText(template, "")
+        Ctl(Of SpinEdit)(sm, "seDrawLen").Value = 30 : Ctl(Of SpinEdit)(sm, "seDrawHgt").Value = 10
+        Ctl(Of SpinEdit)(sm, "seDrawX").Value = 1 : Ctl(Of SpinEdit)(sm, "seDrawY").Value = 3
+        Using New FileDialogAnswer(template)
+            Click(Button(sm, "Add Border"))
+        End Using
+        Click(Button(sm, "New Group"))
+        Dim ng = Opened(Of Skyline.NewGroup)()
+        Ctl(Of LookUpEdit)(ng, "DdBorder").EditValue = Ctl(Of LookUpEdit)(sm, "cboBorder").EditValue
+        Ctl(Of TextEdit)(ng, "tbScale").Text = "5"
+        Click(Ctl(Of Control)(ng, "cmdOK"))
+
+        Click(Button(sm, "Sheets"))
+        Dim f = Opened(Of Skyline.frmSymbols)()
+        Assert.Equal(4, f.Sheets.Rows.Count)
+        For Each ce In Ctl(Of Control)(f, "DrawTab").Controls.OfType(Of CheckEdit)().Where(Function(c) TypeOf c.Tag Is String)
+            ce.Checked = {"CbBorderDraw", "CbPlanViewDraw", "CBStationingDraw", "CbPIBandDraw"}.Contains(ce.Name)
+        Next
+        For Each n In {"LookUpEdit2", "LookUpEdit1", "CbTextStylePI"}
+            Dim lu = Ctl(Of LookUpEdit)(f, n)
+            lu.EditValue = CType(lu.Properties.DataSource, DataTable).Select("Name = 'Labels'").Single()("TSYMID")
+        Next
+        AcadHost.HostSession.ClearHistory()
+        Click(Ctl(Of Control)(f, "CmdExecute"))
+        Assert.Empty(f.RunErrors)
+        Dim h = AcadHost.HostSession.History
+        Assert.Equal(4, h.Where(Function(l) l.StartsWith("INSERT") AndAlso l.Contains("PLANBORDER")).Count())
+        Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+        Using tr = doc.TransactionManager.StartTransaction()
+            Dim ps = CType(tr.GetObject(doc.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+            Dim vps = ps.Cast(Of Autodesk.AutoCAD.DatabaseServices.ObjectId)().Select(Function(id) tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)).OfType(Of Autodesk.AutoCAD.DatabaseServices.Viewport)().Where(Function(v) v.Width = 30)
+            Assert.Equal({"75,0", "217.7,17.7", "338.4,88.4", "395.7,145.7"}, vps.Select(Function(v) Math.Round(v.ViewTarget.X, 1) & "," & Math.Round(v.ViewTarget.Y, 1)).ToArray())
+        End Using
+        Dim at = Function(l As String) Double.Parse(l.Substring(l.IndexOf(" at (") + 5).Split(","c)(0), Globalization.CultureInfo.InvariantCulture)
+        For Each label In {"'2+50<", "'2+50 PI"}
+            Assert.Contains(h, Function(l) l.StartsWith("TEXT") AndAlso l.Contains(label) AndAlso at(l) > 35 AndAlso at(l) < 65)
+        Next
+
+        Dim parcel = AddPolyline(True, 100, -50, 250, -50, 250, 50, 100, 50)
+        Scalar("INSERT INTO [PropLocation] (PARCEL_ID, AID, Station1, Station2, EQStation1, EQStation2) VALUES (7, " & CStr(G("alignID")) & ", 100, 250, 100, 250)", prj)
+        Scalar("INSERT INTO [Event_Crossing] (REFTABLE, RefTable_ID, Handle, AID) VALUES ('Property', 7, '" & parcel & "', " & CStr(G("alignID")) & ")", prj)
+        Click(Button(sm, "Plat Group"))
+        Ctl(Of CheckEdit)(Opened(Of Skyline.frmPlatSheetSets)(), "chkAutoScale").Checked = True
+        Using New MessageBoxCloser()
+            Click(Ctl(Of Control)(Opened(Of Skyline.frmPlatSheetSets)(), "cmdOK"))
+        End Using
+        Assert.Equal(parcel, CStr(Scalar("SELECT Handle FROM [Plat]", prj)))
+    End Sub
 
     ' The border page: the seeded border deleted, one added with its template drawing and draw area; New Group then
     ' cuts the centerline by that draw area, and Sheets draws each sheet's border and plan view with it.
@@ -419,8 +512,8 @@ Public Class SwitchboardTests
         End Sub
     End Class
 
-    Private Function Scalar(sql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & _file), cmd = cn.CreateCommand()
+    Private Function Scalar(sql As String, Optional file As String = Nothing) As Object
+        Using cn As New SqliteConnection("Data Source=" & If(file, _file)), cmd = cn.CreateCommand()
             cn.Open()
             cmd.CommandText = sql
             Return cmd.ExecuteScalar()
