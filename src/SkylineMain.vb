@@ -53,6 +53,7 @@ Public Class SkylineMain
         flowPlat.Controls.AddRange({seDrawLen, seDrawHgt, seDrawX, seDrawY})
         AddButton(flowPlat, "Add Border", 1, AddressOf AddBorder)
         AddButton(flowPlat, "Delete Border", 1, AddressOf DeleteBorder)
+        AddBorderEditors()
         AddButton(flowFeatures, "Add Feature Row", 2, AddressOf OpenAddFeature)
         AddButton(flowFeatures, "Wet Types", 1, Sub() OpenForm(New BSD_EnvironmentalTypeListForm With {.MainForm = Me}, False))
         AddButton(flowFeatures, "Legal Description", 1, Sub() OpenForm(New frmAddLegalDescription With {.MainForm = Me}, False))
@@ -468,31 +469,100 @@ Public Class SkylineMain
 
     ' Border editor picks: the value goes to the control and to the chosen Border row.
     Private Sub bdrAtt_ButtonClicked(sender As Object, e As EventArgs) Handles bdrAtt.ButtonClicked
-        Dim ent As Entity = BSD_Acad_Utilities.GetEntity(bdrAtt.SelectionPrompt)
+        Dim att = CType(sender, BorderAtts_Ctrl)
+        Dim ent As Entity = BSD_Acad_Utilities.GetEntity(att.SelectionPrompt)
         If TypeOf ent Is AttributeDefinition Then
-            bdrAtt.Text = CType(ent, AttributeDefinition).Tag
-            SaveBorderField(bdrAtt.Att_FieldName, bdrAtt.Text)
+            att.Text = CType(ent, AttributeDefinition).Tag
+            SaveBorderField(att.Att_FieldName, att.Text)
         End If
     End Sub
 
     Private Sub bdrBand_ButtonClicked(sender As Object, e As EventArgs) Handles bdrBand.ButtonClicked
-        Dim p1 As Point3d = AcadUtil.GetPointFromUser(bdrBand.SelectionPrompt & " (bottom)")
-        Dim p2 As Point3d = AcadUtil.GetPointFromUser(bdrBand.SelectionPrompt & " (top)")
-        bdrBand.Band_Y = Math.Min(p1.Y, p2.Y)
-        bdrBand.Band_Height = Math.Abs(p2.Y - p1.Y)
-        SaveBorderField(bdrBand.Band_FieldName_Y, bdrBand.Band_Y)
-        SaveBorderField(bdrBand.Band_FieldName_Height, bdrBand.Band_Height)
+        Dim band = CType(sender, BorderBand_Ctrl)
+        Dim p1 As Point3d = AcadUtil.GetPointFromUser(band.SelectionPrompt & " (bottom)")
+        Dim p2 As Point3d = AcadUtil.GetPointFromUser(band.SelectionPrompt & " (top)")
+        band.Band_Y = Math.Min(p1.Y, p2.Y)
+        band.Band_Height = Math.Abs(p2.Y - p1.Y)
+        SaveBorderField(band.Band_FieldName_Y, band.Band_Y)
+        SaveBorderField(band.Band_FieldName_Height, band.Band_Height)
     End Sub
 
     Private Sub bdrTable_ButtonClicked(sender As Object, e As EventArgs) Handles bdrTable.ButtonClicked
-        Dim p1 As Point3d = AcadUtil.GetPointFromUser(bdrTable.SelectionPrompt & " (insertion point)")
-        Dim p2 As Point3d = AcadUtil.GetPointFromUser(bdrTable.SelectionPrompt & " (row height)")
-        bdrTable.Table_X = p1.X
-        bdrTable.Table_Y = p1.Y
-        bdrTable.Table_Height = Math.Abs(p2.Y - p1.Y)
-        SaveBorderField(bdrTable.Table_FieldName_X, bdrTable.Table_X)
-        SaveBorderField(bdrTable.Table_FieldName_Y, bdrTable.Table_Y)
-        SaveBorderField(bdrTable.Table_FieldName_H, bdrTable.Table_Height)
+        Dim table = CType(sender, BorderTable_Ctrl)
+        Dim p1 As Point3d = AcadUtil.GetPointFromUser(table.SelectionPrompt & " (insertion point)")
+        Dim p2 As Point3d = AcadUtil.GetPointFromUser(table.SelectionPrompt & " (row height)")
+        table.Table_X = p1.X
+        table.Table_Y = p1.Y
+        table.Table_Height = Math.Abs(p2.Y - p1.Y)
+        SaveBorderField(table.Table_FieldName_X, table.Table_X)
+        SaveBorderField(table.Table_FieldName_Y, table.Table_Y)
+        SaveBorderField(table.Table_FieldName_H, table.Table_Height)
+    End Sub
+
+    ' The other column groups the drawing code reads (BSD_Borders_cls): title-block tags, bands (Y, height), tables
+    ' (X, Y, row height), and point pairs for the north arrow (X, Y) and the key plan (X, Y, length, height).
+    Private ReadOnly bdrEditors As New List(Of Control)
+
+    Private Sub AddBorderEditors()
+        bdrEditors.AddRange({bdrAtt, bdrBand, bdrTable})
+        For Each t In {"FromSta", "ToSta", "MPStart", "MPend", "Rev", "FileTag", "UpdateTag", "Title1", "Title2", "Drawn", "Checked", "AFE", "HScale", "VScale", "DRDate", "CHDate", "Proj",
+                       "OWNTAG1", "OWNTAG2", "OWNTAG3", "OWNTAG4", "OWNTAG5", "OWNTAG6", "OWNTAG7", "OWNTAG8", "OWNTAG9"}
+            Dim att As New BorderAtts_Ctrl With {.Name = "bdr" & t, .AttLabel = t, .Att_FieldName = t, .SelectionPrompt = "Select the " & t & " attribute"}
+            AddHandler att.ButtonClicked, AddressOf bdrAtt_ButtonClicked
+            bdrEditors.Add(att)
+        Next
+        For Each b In {"Station,YDistStaBnd,HeightStaBnd", "PI,PIBandY,PIBandHeight", "Material,YDistMatBnd,HeightMatBand", "Deflection,YDistDefBnd,HeightDefBnd",
+                       "Weld,YDistWeldBnd,HeightWeldBnd", "Environmental,YEnv,HeightEnv", "Location,YLoc,HeightLoc", "Pipe,YPipe,HeightPipe", "Profile,YDistProfBnd,HeightProfBnd",
+                       "Profile station,YDistProfStaBnd,HeightProfStaBnd", "Top of pipe,YDistProfTOPBnd,HeightProfTOPBnd", "Natural ground,YDistProfNGBnd,HeightProfNGBnd",
+                       "Depth of cover,YDistProfDCBnd,HeightProfDCBnd"}.Select(Function(x) x.Split(","c))
+            Dim band As New BorderBand_Ctrl With {.Name = "bdr" & b(1), .BandName = b(0) & " band", .Band_FieldName_Y = b(1), .Band_FieldName_Height = b(2), .SelectionPrompt = "Pick the band"}
+            AddHandler band.ButtonClicked, AddressOf bdrBand_ButtonClicked
+            bdrEditors.Add(band)
+        Next
+        For Each t In {"BD,BDTableXDis,BDTableYDis,BDTableHt", "BOM,BOMTableXDis,BOMTableYDis,BOMTableHt", "Ownership,OWNTableXDis,OWNTableYDis,OWNTableHt",
+                       "Weld,WeldTableXDis,WeldTableYDis,WeldTableHt", "Legend,LegendX,LegendY,LegendH"}.Select(Function(x) x.Split(","c))
+            Dim table As New BorderTable_Ctrl With {.Name = "bdr" & t(1), .Title = t(0) & " table", .TableName = t(0), .Table_FieldName_X = t(1), .Table_FieldName_Y = t(2), .Table_FieldName_H = t(3), .SelectionPrompt = "Pick the table"}
+            AddHandler table.ButtonClicked, AddressOf bdrTable_ButtonClicked
+            bdrEditors.Add(table)
+        Next
+        flowPlat.Controls.AddRange(bdrEditors.Skip(3).ToArray())
+        AddPointPair("Pick North Arrow", {"NAXDis", "NAYDis"})
+        AddPointPair("Pick Key Plan", {"XDistKeyPlan", "YDistKeyPlan", "LenKeyPlan", "HgtKeyPlan"})
+    End Sub
+
+    ' One point gives X and Y; two corners give X, Y, length and height.
+    Private Sub AddPointPair(caption As String, fields() As String)
+        Dim eds = fields.Select(Function(f) New SpinEdit With {.Name = "bdr" & f, .ToolTip = f, .Tag = f}).ToArray()
+        bdrEditors.AddRange(eds)
+        flowPlat.Controls.AddRange(eds)
+        AddButton(flowPlat, caption, 1, Sub()
+                                            Dim p1 As Point3d = AcadUtil.GetPointFromUser(caption)
+                                            Dim p2 As Point3d = If(eds.Length > 2, AcadUtil.GetPointFromUser(caption & " (opposite corner)"), p1)
+                                            Dim vals() As Double = {Math.Min(p1.X, p2.X), Math.Min(p1.Y, p2.Y), Math.Abs(p2.X - p1.X), Math.Abs(p2.Y - p1.Y)}
+                                            For i = 0 To eds.Length - 1
+                                                eds(i).Value = CDec(vals(i))
+                                                SaveBorderField(fields(i), vals(i))
+                                            Next
+                                        End Sub)
+    End Sub
+
+    ' The chosen border's values in its editors.
+    Private Sub cboBorder_EditValueChanged(sender As Object, e As EventArgs) Handles cboBorder.EditValueChanged
+        Dim dt As DataTable = Query("SELECT * FROM [Border] WHERE BID = ?", Num(cboBorder.EditValue))
+        Dim v = Function(f As String) If(dt.Rows.Count = 0, DBNull.Value, dt.Rows(0)(f))
+        For Each c In bdrEditors
+            If TypeOf c Is BorderAtts_Ctrl Then
+                c.Text = Txt(v(CType(c, BorderAtts_Ctrl).Att_FieldName))
+            ElseIf TypeOf c Is BorderBand_Ctrl Then
+                Dim band = CType(c, BorderBand_Ctrl)
+                band.Band_Y = Num(v(band.Band_FieldName_Y)) : band.Band_Height = Num(v(band.Band_FieldName_Height))
+            ElseIf TypeOf c Is BorderTable_Ctrl Then
+                Dim table = CType(c, BorderTable_Ctrl)
+                table.Table_X = Num(v(table.Table_FieldName_X)) : table.Table_Y = Num(v(table.Table_FieldName_Y)) : table.Table_Height = Num(v(table.Table_FieldName_H))
+            Else
+                CType(c, SpinEdit).Value = CDec(Num(v(CStr(c.Tag))))
+            End If
+        Next
     End Sub
 
     Private Sub SaveBorderField(field As String, value As Object)

@@ -378,6 +378,42 @@ Public Class SwitchboardTests
         Assert.Equal("pgPlat", sm.navProject.SelectedPage.Name)
     End Sub
 
+    ' The border page's station band: picked for one border, each border shows its own band again when chosen, and
+    ' Sheets draws the station labels at the picked band's height.
+    <Fact>
+    Public Sub BorderPage_StationBandPickedPerBorderPlacesStationLabels()
+        Exec("UPDATE [Border] SET YDistStaBnd = 1, HeightStaBnd = 0.25 WHERE BID = 1",
+             "INSERT INTO [Border] (BID, BorderName, Path, ProjID, InsertX, InsertY, LenDrawArea, HgtDrawArea, XDistDrawArea, YDistDrawArea, HeightStaBnd, YDistStaBnd, " &
+             "XDistKeyPlan, YDistKeyPlan, LenKeyPlan, HgtKeyPlan) VALUES (2, 'B-2', '', 1, 0, 0, 10, 4, 1, 3, 0, 0, 0, 0, 0, 0)",
+             "UPDATE [Group] SET BorderID = 2",
+             "INSERT INTO [Sheet] (SheetNo, GroupID, AID, Beg_Sta, End_Sta, Beg_StaEQ, End_StaEQ, DWGName, dwgno, VOffset, Modified) VALUES (1, 1, 1, 0, 100, 0, 100, 'SHT-1', '1', 0, 0)",
+             "INSERT INTO [Point] (AID, Type, Station, EQStation, slopestation, StaDisplay, desc, Code, x, Y, z, offset, Bulge) VALUES (1, 1, 50, 50, 50, 1, 'FENCE', 'FN', 50, 0, 0, 0, 0)",
+             "UPDATE [TSYMTable] SET Height = 0.08, Heightacad = 0.08, Angle = 90, Font = 'romans.shx', Fontacad = 'romans.shx', Width = 1, Widthacad = 1, Layer = 'STATIONTEXT'")
+        Dim sm = BehindTheGate()
+        PickProjectAndCenterline(sm)
+        Dim border = Ctl(Of LookUpEdit)(sm, "cboBorder")
+        Dim band = Ctl(Of Skyline.BorderBand_Ctrl)(sm, "bdrYDistStaBnd")
+        border.EditValue = 2L
+        AcadHost.HostSession.QueueAnswers("0,2", "0,2.5")
+        Click(Ctl(Of SimpleButton)(band, "cmdSelect"))
+        border.EditValue = 1L
+        Assert.Equal({1.0, 0.25}, {band.Band_Y, band.Band_Height})
+        border.EditValue = 2L
+        Assert.Equal({2.0, 0.5}, {band.Band_Y, band.Band_Height})
+
+        Ctl(Of LookUpEdit)(sm, "cboGroup").EditValue = 1L
+        Click(Button(sm, "Sheets"))
+        Dim f = Opened(Of Skyline.frmSymbols)()
+        For Each ce In Ctl(Of Control)(f, "DrawTab").Controls.OfType(Of CheckEdit)().Where(Function(c) TypeOf c.Tag Is String)
+            ce.Checked = ce.Name = "CbPlanViewDraw" OrElse ce.Name = "CBStationingDraw"
+        Next
+        Ctl(Of LookUpEdit)(f, "LookUpEdit2").EditValue = 1L
+        AcadHost.HostSession.ClearHistory()
+        Click(Ctl(Of Control)(f, "CmdExecute"))
+        Assert.Empty(f.RunErrors)
+        Assert.Single(AcadHost.HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'0+50FENCE'") AndAlso l.Contains(",2,0) h="))
+    End Sub
+
     ' Closes each message box shown while it runs (Mono's MessageBoxForm) and keeps the texts it found.
     Private NotInheritable Class MessageBoxCloser
         Implements IDisposable
