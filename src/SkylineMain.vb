@@ -382,7 +382,8 @@ Public Class SkylineMain
     ' project tables that carry an entity Handle.
     Private Sub OpenAttributeMatching()
         AcadUtil.GetAttributesFromExistingBlock(cboBorder.Text)
-        Globals.AttributeTags = New ObjectModel.ObservableCollection(Of Globals.taginfo)(Globals.DwgAttributes.Select(Function(a) New Globals.taginfo With {.tagname = a.Name}))
+        Call New clsDataBaseDefaultsUpdate().ResetAttributes() ' the saved matches
+        Globals.AttributeTags = New ObjectModel.ObservableCollection(Of Globals.taginfo)(Globals.DwgAttributes.Select(Function(a) New Globals.taginfo With {.tagname = a.Name, .isIncluded = a.IsUsed, .fieldsource = a.FieldSource}))
         Globals.ProjectConnectionString = DwgDB
         Using cn As New OleDbConnection(DwgDB)
             cn.Open()

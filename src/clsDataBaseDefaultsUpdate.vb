@@ -83,6 +83,9 @@ Class clsDataBaseDefaultsUpdate
                     Dim sValue$ = dt.Rows(i).Item("Value")
                     ' A value "a|b|c" splits into three elements.
                     Dim vals() As String = Split(sValue, "|")
+                    For Each a In Globals.DwgAttributes.Where(Function(d) d.Name = vals(0))
+                        a.TableSource = vals(1) : a.FieldSource = vals(2) : a.IsUsed = CBool(vals(3))
+                    Next
                 Next
             End If
         Catch

@@ -165,18 +165,21 @@ Partial Class frmAttributeMatching
         '
         'Selected
         '
+        Me.Selected.DataPropertyName = "isIncluded"
         Me.Selected.HeaderText = "Selected"
         Me.Selected.Name = "Selected"
         Me.Selected.Width = 70
         '
         'DataGridViewTextBoxColumn2
         '
+        Me.DataGridViewTextBoxColumn2.DataPropertyName = "tagname"
         Me.DataGridViewTextBoxColumn2.HeaderText = "Dwg. Attribute"
         Me.DataGridViewTextBoxColumn2.Name = "DataGridViewTextBoxColumn2"
         Me.DataGridViewTextBoxColumn2.Width = 215
         '
         'DataGridViewTextBoxColumn1
         '
+        Me.DataGridViewTextBoxColumn1.DataPropertyName = "fieldsource"
         Me.DataGridViewTextBoxColumn1.HeaderText = "Location"
         Me.DataGridViewTextBoxColumn1.Name = "DataGridViewTextBoxColumn1"
         Me.DataGridViewTextBoxColumn1.Width = 215

@@ -140,7 +140,7 @@ Public Class frmAttributeMatching
                     Dim conn As New ADODB.Connection
                     Dim rs As New ADODB.Recordset
                     Dim strQuery As String
-                    strQuery = "DELETE from {0}[Defaults] WHERE Category = '{1}' and Name = 'SkylinePermit' and value='{2}'"
+                    strQuery = "DELETE from {0}[Defaults] WHERE Category = '{1}' and Name = 'SkylinePlat' and value='{2}'"
                     conn.Open(Globals.ProjectConnectionString)
 
                     ' The delete has to run before the fields below are overwritten, because it
@@ -170,7 +170,7 @@ Public Class frmAttributeMatching
                     Dim conn As New ADODB.Connection
                     Dim rs As New ADODB.Recordset
                     Dim strQuery As String
-                    strQuery = "DELETE from {0}[Defaults] WHERE Category = '{1}' and Name = 'SkylinePermit' and value='{2}'"
+                    strQuery = "DELETE from {0}[Defaults] WHERE Category = '{1}' and Name = 'SkylinePlat' and value='{2}'"
                     conn.Open(Globals.ProjectConnectionString)
 
                     conn.Execute(Globals.ProcessQuery(String.Format(strQuery, Skyline_Globals.SchemaName, "TemplateLabels", (Globals.DwgAttributes.Item(x).Name & "|" & Globals.DwgAttributes.Item(x).TableSource & "|" & Globals.DwgAttributes.Item(x).FieldSource & "|" & Globals.DwgAttributes.Item(x).IsUsed).Replace("'", "''"))))

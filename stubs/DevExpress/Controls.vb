@@ -361,6 +361,7 @@ Namespace DevExpress.XtraEditors
             AddHandler _btn.MouseUp, Sub(s, e) OnMouseUp(e)
             AddHandler _btn.LostFocus, Sub(s, e) OnLostFocus(e)
             AddHandler _btn.GotFocus, Sub(s, e) OnGotFocus(e)
+            AddHandler _btn.Paint, AddressOf PaintCaption
             AddHandler ImageOptions.Changed, Sub(s, e) UpdateImage()
             Controls.Add(_btn)
             Size = New Size(75, 23)
@@ -468,7 +469,8 @@ Namespace DevExpress.XtraEditors
             Dim t = MyBase.Text
             If img Is Nothing Then
                 _btn.TextImageRelation = TextImageRelation.Overlay
-                _btn.Text = t
+                _btn.Text = ""
+                _btn.Invalidate()
                 Return
             End If
             Select Case ImageOptions.Location
@@ -484,6 +486,16 @@ Namespace DevExpress.XtraEditors
                     _btn.ImageAlign = ContentAlignment.MiddleLeft : _btn.TextImageRelation = TextImageRelation.ImageBeforeText
             End Select
             _btn.Text = t
+        End Sub
+        ' Mono's Button leaves out a caption taller than its face less 8 pixels (none on a 20-pixel button); DevExpress
+        ' draws it clipped, so a button without an image has its caption drawn here.
+        Private Sub PaintCaption(sender As Object, e As PaintEventArgs)
+            If _btn.Image IsNot Nothing OrElse Text = "" Then Return
+            Dim a = _btn.TextAlign.ToString()
+            Dim f = TextFormatFlags.SingleLine Or TextFormatFlags.NoPadding Or
+                If(a.StartsWith("Top"), TextFormatFlags.Top, If(a.StartsWith("Bottom"), TextFormatFlags.Bottom, TextFormatFlags.VerticalCenter)) Or
+                If(a.EndsWith("Left"), TextFormatFlags.Left, If(a.EndsWith("Right"), TextFormatFlags.Right, TextFormatFlags.HorizontalCenter))
+            TextRenderer.DrawText(e.Graphics, Text, _btn.Font, _btn.ClientRectangle, If(_btn.Enabled, _btn.ForeColor, SystemColors.GrayText), f)
         End Sub
         Protected Overrides Sub OnAppearanceChanged(sender As Object, e As EventArgs)
             MyBase.OnAppearanceChanged(sender, e)

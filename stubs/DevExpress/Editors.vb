@@ -1091,14 +1091,14 @@ Namespace DevExpress.XtraEditors
             If cb Is Nothing Then Return
             Dim i = SelectedIndex
             Dim t = GetDisplayText()
+            Dim typing = IsSyncing AndAlso cb.Focused
             Sync(Sub()
                      If cb.Items.Count <> Properties.Items.Count Then
                          cb.Items.Clear()
                          cb.Items.AddRange(Properties.Items.Cast(Of Object).Select(Function(o) CObj(Convert.ToString(o))).ToArray())
                      End If
                      If cb.SelectedIndex <> i Then cb.SelectedIndex = i
-                     If cb.Text <> t AndAlso Not cb.Focused Then cb.Text = t
-                     If cb.Text <> t AndAlso cb.Focused AndAlso i >= 0 Then cb.Text = t
+                     If cb.Text <> t AndAlso (Not typing OrElse i >= 0) Then cb.Text = t
                  End Sub)
         End Sub
     End Class

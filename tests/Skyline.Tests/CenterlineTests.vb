@@ -393,6 +393,27 @@ Public Class CenterlineTests
         Assert.True(Ctl(Of CheckEdit)(ea, "chkInterstate").Checked)
     End Sub
 
+    ' A product type outside the list's items shows as it is and Update keeps it; the Update button shows its caption.
+    <Fact>
+    Public Sub EditCenterline_ShowsAndKeepsAProductTypeOutsideItsList()
+        Dim sm = Seeded()
+        Exec("INSERT INTO [Alignment] (AID, ProjID, Name, Designator, ProductType, LineType, RouteType, Active, Interstate) VALUES (2, 1, 'CL-2', 'D', 'Oil', 'L', 'R', -1, 0)")
+        Click(sm, "Edit Centerline")
+        Dim ea = Application.OpenForms.OfType(Of Skyline.EditAlignment)().Last()
+        Ctl(Of LookUpEdit)(ea, "CboAlignments").EditValue = 2L
+        Assert.Equal("Oil", Ctl(Of ComboBoxEdit)(ea, "cbProductType").Text)
+        Dim update = Ctl(Of SimpleButton)(ea, "CmdUpdateAlign")
+        Dim face = update.Controls.OfType(Of ButtonBase)().Single()
+        Using bmp As New Drawing.Bitmap(face.Width, face.Height)
+            face.DrawToBitmap(bmp, face.ClientRectangle)
+            Assert.InRange(Enumerable.Range(6, face.Width - 12).Count(Function(x) bmp.GetPixel(x, face.Height \ 2).GetBrightness() < 0.4), 10, face.Width)
+        End Using
+        Using closer As New MessageBoxCloser()
+            update.PerformClick()
+        End Using
+        Assert.Equal("Oil", CStr(Rows("SELECT ProductType FROM [Alignment] WHERE AID = 2")(0)(0)))
+    End Sub
+
     <Fact>
     Public Sub StationMajor_LabelsEveryHundredAlongTheCenterline()
         Dim sm = Seeded()

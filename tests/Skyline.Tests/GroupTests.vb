@@ -464,22 +464,34 @@ Public Class GroupTests
         Assert.True(Skyline.Globals.UseUpperCaseForAttributes)
 
         ' Table source: the tag's row, a table that carries entity handles, then one of its fields.
-        tags.Rows(0).Selected = True
-        Ctl(Of RadioButton)(am, "radTabular").Checked = True
-        Dim table = Ctl(Of ComboBox)(am, "cboTableSource")
-        Assert.Contains("Event_Crossing", CType(table.DataSource, IEnumerable(Of String)))
-        table.SelectedItem = "Event_Crossing"
-        Dim field = Ctl(Of ComboBox)(am, "cbofield")
-        Assert.True(field.Visible)
-        field.SelectedIndex = field.FindStringExact("Layer")
-        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(field, {EventArgs.Empty})
+        Dim match = Sub(fieldName As String)
+                        tags.Rows(0).Selected = True
+                        Ctl(Of RadioButton)(am, "radTabular").Checked = True
+                        Dim table = Ctl(Of ComboBox)(am, "cboTableSource")
+                        Assert.Contains("Event_Crossing", CType(table.DataSource, IEnumerable(Of String)))
+                        table.SelectedItem = "Event_Crossing"
+                        Dim field = Ctl(Of ComboBox)(am, "cbofield")
+                        Assert.True(field.Visible)
+                        field.SelectedIndex = field.FindStringExact(fieldName)
+                        GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(field, {EventArgs.Empty})
+                    End Sub
+        match("Layer")
 
         Dim owner = Skyline.Globals.DwgAttributes.Single(Function(a) a.Name = "OWNER")
         Assert.Equal({"Event_Crossing", "Layer"}, {owner.TableSource, owner.FieldSource})
         Assert.True(Skyline.Globals.AttributeTags(0).isIncluded)
-        Assert.Equal({"OWNER|Event_Crossing|Layer|True"}, Rows("SELECT [Value] FROM [Defaults] WHERE Category = 'TemplateLabels' AND Setting = 'LabelData'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Dim saved = Function() Rows("SELECT [Value] FROM [Defaults] WHERE Category = 'TemplateLabels' AND Setting = 'LabelData'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))
+        Assert.Equal({"OWNER|Event_Crossing|Layer|True"}, saved())
         Ctl(Of Button)(am, "btnrclose").PerformClick()
         Assert.Null(Opened(Of Skyline.frmAttributeMatching)())
+
+        ' Opened again, the grid shows the saved match; matching the tag again replaces its row.
+        Click(sm, "Attribute Matching")
+        am = Opened(Of Skyline.frmAttributeMatching)()
+        tags = Ctl(Of DataGridView)(am, "Gridlabeltags")
+        Assert.Equal({"True", "OWNER", "Layer"}, {"Selected", "DataGridViewTextBoxColumn2", "DataGridViewTextBoxColumn1"}.Select(Function(c) CStr(tags.Rows(0).Cells(c).Value)))
+        match("Handle")
+        Assert.Equal({"OWNER|Event_Crossing|Handle|True"}, saved())
     End Sub
 
     <Fact>
