@@ -739,7 +739,8 @@ Public Class BSD_Survey
                                 ' example, "Steel" preceded by spaces becomes Steel.
                                 strTempValue = Mid(strTempValue, 2, Len(strTempValue) - 2)
                                 globalDbs.Execute("INSERT INTO MenuItems ( Code, Attribute, [Value] ) VALUES('" & Replace(strCodeID, "'", "''") & "','" & Replace(strAttributeID, "'", "''") & "','" & Replace(strTempValue, "'", "''") & "')")
-                                strLine = LineInput(lngFileNum)
+                                ' The end of the file ends the list as a blank line does.
+                                strLine = If(EOF(lngFileNum), "", LineInput(lngFileNum))
                             Loop
 
                             ' The line that stopped the menu list is still in strLine. atts =

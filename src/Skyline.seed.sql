@@ -1,5 +1,5 @@
 -- Skyline seed schema (SQLite). Build the seed: sqlite3 Skyline.mdb < Skyline.seed.sql
--- Access conventions kept: autonumber keys, Yes/No stored as -1/0, text compared without case.
+-- Access conventions kept: autonumber keys, Yes/No stored as -1/0, text compared without case, memos MEMO TEXT (text affinity).
 PRAGMA page_size=4096;
 BEGIN;
 CREATE TABLE [Project] (
@@ -11,7 +11,7 @@ CREATE TABLE [Project] (
   [AID] LONG,
   [Projection_Desc] TEXT(255) COLLATE NOCASE,
   [Projection_Datum] TEXT(255) COLLATE NOCASE,
-  [Projection_Param] MEMO COLLATE NOCASE,
+  [Projection_Param] MEMO TEXT COLLATE NOCASE,
   [Projection_FileName] TEXT(255) COLLATE NOCASE,
   [createdby] TEXT(255) COLLATE NOCASE,
   [Date_Created] DATETIME,
@@ -87,7 +87,7 @@ CREATE TABLE [defpoints] (
 CREATE TABLE [Defaults] (
   [Category] TEXT(255) COLLATE NOCASE,
   [Setting] TEXT(255) COLLATE NOCASE,
-  [Value] MEMO COLLATE NOCASE,
+  [Value] MEMO TEXT COLLATE NOCASE,
   [Name] TEXT(255) COLLATE NOCASE,
   [User] TEXT(255) COLLATE NOCASE,
   [ProjID] LONG,
@@ -331,7 +331,7 @@ CREATE TABLE [Property] (
   [Page] TEXT(255) COLLATE NOCASE,
   [Survey] TEXT(255) COLLATE NOCASE,
   [Abstract] TEXT(255) COLLATE NOCASE,
-  [LegalDescription] MEMO COLLATE NOCASE,
+  [LegalDescription] MEMO TEXT COLLATE NOCASE,
   [Area] DOUBLE,
   [displayRoddage] YESNO DEFAULT 0);
 CREATE TABLE [PropLocation] (
@@ -476,7 +476,7 @@ CREATE TABLE [Group] (
   [Date_Created] DATETIME,
   [PadBegSht] TEXT(255) COLLATE NOCASE,
   [PadEndSht] TEXT(255) COLLATE NOCASE,
-  [SelectedAIDs] MEMO COLLATE NOCASE,
+  [SelectedAIDs] MEMO TEXT COLLATE NOCASE,
   [LastUsed] YESNO DEFAULT 0);
 CREATE TABLE [MatCategory] (
   [MatCategory] TEXT(255) COLLATE NOCASE,
@@ -651,7 +651,7 @@ CREATE TABLE [Projections] (
   [Datum] TEXT(255) COLLATE NOCASE,
   [FileName] TEXT(255) COLLATE NOCASE,
   [ProjID] LONG,
-  [Param] MEMO COLLATE NOCASE);
+  [Param] MEMO TEXT COLLATE NOCASE);
 CREATE TABLE [ANNOREF] (
   [ANNOREFID] INTEGER PRIMARY KEY AUTOINCREMENT,
   [Path] TEXT(255) COLLATE NOCASE,
@@ -666,7 +666,7 @@ CREATE TABLE [Equation] (
   [EQType] TEXT(255) COLLATE NOCASE,
   [Active] YESNO DEFAULT 0);
 CREATE TABLE [ErrorLog] (
-  [Error] MEMO COLLATE NOCASE,
+  [Error] MEMO TEXT COLLATE NOCASE,
   [x] DOUBLE,
   [Y] DOUBLE,
   [createdby] TEXT(255) COLLATE NOCASE,
@@ -675,7 +675,7 @@ CREATE TABLE [ErrorLog] (
   [CADFile] TEXT(255) COLLATE NOCASE);
 CREATE TABLE [LinearAttrib] (
   [Entity_ID] LONG,
-  [Attributes] MEMO COLLATE NOCASE);
+  [Attributes] MEMO TEXT COLLATE NOCASE);
 CREATE TABLE [MatAttribute] (
   [ID] INTEGER PRIMARY KEY AUTOINCREMENT,
   [MatKey] LONG);

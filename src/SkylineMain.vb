@@ -182,6 +182,8 @@ Public Class SkylineMain
                 lblStatus.Text = "Group: " & ex.Message
             End Try
         End If
+        ' The group forms read other centerlines (New Vertical Group each chosen one): the chosen one is read back.
+        glbU.readAlign(CInt(alignID))
         Show()
     End Sub
 

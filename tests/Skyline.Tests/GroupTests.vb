@@ -297,6 +297,10 @@ Public Class GroupTests
         Assert.Equal(Enumerable.Range(1, sheets.Rows.Count), sheets.Rows.Cast(Of DataRow).Select(Function(r) CInt(r("SheetNo"))))
         Assert.Null(Opened(Of Skyline.NewVerticalGroup)())
         Assert.Equal(CStr(grp.Rows(0)("GroupID")), CStr(Ctl(Of LookUpEdit)(sm, "cboGroup").EditValue))
+        ' Station Major then labels the chosen CL-1 (to 13+00), not CL-2 (to 7+00) the group read last.
+        HostSession.ClearHistory()
+        Click(sm, "Station Major")
+        Assert.Contains(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'13+00.0' at (1300,0,0)"))
     End Sub
 
     <Fact>
@@ -305,6 +309,9 @@ Public Class GroupTests
         Exec("INSERT INTO [PropLocation] (PARCEL_ID, AID, Station1, Station2, EQStation1, EQStation2) VALUES (7, 1, 100, 400, 100, 400)",
              "INSERT INTO [Event_Crossing] (REFTABLE, RefTable_ID, Handle, AID) VALUES ('Property', 7, '" & parcel & "', 1)")
         Dim sm = Switchboard()
+        ' Its first showing saves the start number 001, which the next one reads back.
+        Click(sm, "Plat Group")
+        Opened(Of Skyline.frmPlatSheetSets)().Close()
         Click(sm, "Plat Group")
         Dim pg = Opened(Of Skyline.frmPlatSheetSets)()
         Assert.Same(sm, pg.Mainform)
@@ -328,6 +335,7 @@ Public Class GroupTests
         Dim plat = Rows("SELECT * FROM [Plat]")
         Assert.Equal(1, plat.Rows.Count)
         Assert.Equal(parcel, plat.Rows(0)("Handle"))
+        Assert.Equal({"SHT001", "P1-001"}, {CStr(plat.Rows(0)("DWGName")), CStr(plat.Rows(0)("dwgno"))})
         Assert.Equal("20", CStr(plat.Rows(0)("scale")))
         Assert.Equal(250.0, CDbl(plat.Rows(0)("CentroidX")))
         Assert.Equal({-50.0, 550.0}, {CDbl(plat.Rows(0)("MidLeftPtX")), CDbl(plat.Rows(0)("MidRightPtX"))})
