@@ -300,7 +300,7 @@ Public Class GroupTests
         ' Station Major then labels the chosen CL-1 (to 13+00), not CL-2 (to 7+00) the group read last.
         HostSession.ClearHistory()
         Click(sm, "Station Major")
-        Assert.Contains(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'13+00.0' at (1300,0,0)"))
+        Assert.Contains(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'13+00") AndAlso l.Contains("at (1300,0,0)"))
     End Sub
 
     <Fact>

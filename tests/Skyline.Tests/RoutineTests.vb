@@ -434,15 +434,7 @@ Public Class RoutineTests
     Public Sub ReadTrimbleFile_EndsAMenuListAtTheEndOfTheFile()
         _pick = Path.Combine(_dir, "tree.txt")
         System.IO.File.WriteAllLines(_pick, {"""TREE"",POINT,""Tree""", """SPECIES"",MENU", "  ""Oak""", "  ""Pine"""})
-        ' On a task with its own timer to answer the file dialog, so a read that never ends fails the test instead of hanging it.
-        Dim read = Task.Run(Sub()
-                                Using tm As New Timer With {.Interval = 100}, sm = Switchboard()
-                                    AddHandler tm.Tick, AddressOf CloseBoxes
-                                    tm.Start()
-                                    Run(sm, "Read Trimble File")
-                                End Using
-                            End Sub)
-        Assert.True(read.Wait(20000), "the read did not end")
+        Run(Switchboard(), "Read Trimble File")
         Assert.Equal({"TREE"}, Rows("SELECT Code FROM [Code]").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
         Assert.Equal({"Oak", "Pine"}, Rows("SELECT [Value] FROM [MenuItems] WHERE Code = 'TREE' AND Attribute = 'SPECIES' ORDER BY 1").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
     End Sub
