@@ -382,25 +382,16 @@ Public Class CenterlineTests
         Assert.True(sm.Visible)
     End Sub
 
-    ' A centerline written without a parent reads Parent_AID 0, so choosing it shows its own Interstate flag.
+    ' A centerline written without a parent reads Parent_AID 0, so choosing it shows its own Interstate flag; a product
+    ' type outside the list's items shows as it is and Update keeps it; the Update button shows its caption.
     <Fact>
-    Public Sub EditCenterline_ChoosingACenterlineShowsItsInterstateFlag()
+    Public Sub EditCenterline_ChoosingACenterlineShowsItsInterstateFlagAndProductType()
         Dim sm = Seeded()
-        Exec("INSERT INTO [Alignment] (AID, ProjID, Name, Designator, ProductType, LineType, RouteType, Active, Interstate) VALUES (2, 1, 'CL-2', 'D', 'P', 'L', 'R', -1, -1)")
+        Exec("INSERT INTO [Alignment] (AID, ProjID, Name, Designator, ProductType, LineType, RouteType, Active, Interstate) VALUES (2, 1, 'CL-2', 'D', 'Oil', 'L', 'R', -1, -1)")
         Click(sm, "Edit Centerline")
         Dim ea = Application.OpenForms.OfType(Of Skyline.EditAlignment)().Last()
         Ctl(Of LookUpEdit)(ea, "CboAlignments").EditValue = 2L
         Assert.True(Ctl(Of CheckEdit)(ea, "chkInterstate").Checked)
-    End Sub
-
-    ' A product type outside the list's items shows as it is and Update keeps it; the Update button shows its caption.
-    <Fact>
-    Public Sub EditCenterline_ShowsAndKeepsAProductTypeOutsideItsList()
-        Dim sm = Seeded()
-        Exec("INSERT INTO [Alignment] (AID, ProjID, Name, Designator, ProductType, LineType, RouteType, Active, Interstate) VALUES (2, 1, 'CL-2', 'D', 'Oil', 'L', 'R', -1, 0)")
-        Click(sm, "Edit Centerline")
-        Dim ea = Application.OpenForms.OfType(Of Skyline.EditAlignment)().Last()
-        Ctl(Of LookUpEdit)(ea, "CboAlignments").EditValue = 2L
         Assert.Equal("Oil", Ctl(Of ComboBoxEdit)(ea, "cbProductType").Text)
         Dim update = Ctl(Of SimpleButton)(ea, "CmdUpdateAlign")
         Dim face = update.Controls.OfType(Of ButtonBase)().Single()
