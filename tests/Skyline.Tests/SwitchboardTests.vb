@@ -350,10 +350,9 @@ Public Class SwitchboardTests
             Return pl.Handle.ToString()
         End Using
     End Function
-    ' Issue 19, from the start: a New Project's own database takes the materials, the picked centerline, the border and
-    ' a group of 4 sheets; Sheets lists and draws them, each labelled in its own viewport; Plat Group works there too.
-    <Fact>
-    Public Sub NewProject_FromTheStart_SheetsDrawEachSheetAndPlatGroupWorks()
+    ' From the start: a New Project "Line 15" whose own database takes the materials, the text style "Labels", the picked
+    ' centerline (0,0) (100,0) (250,0) (400,150), the border PLANBORDER 30x10 at (1,3) and a group of 4 sheets at scale 5.
+    Private Function NewProjectWithGroup(ByRef prj As String) As Skyline.SkylineMain
         G("SeedPath") = _dir & "/\" : G("SeedFile") = "Skyline.mdb" : G("SeedExt") = ".mdb"
         G("DbaseDir") = G("SeedPath") : G("DbaseFile") = "Skyline.mdb"
         AcadHost.HostSession.EchoToConsole = False : AcadHost.HostSession.NewSession()
@@ -364,7 +363,7 @@ Public Class SwitchboardTests
         name.Text = "Line 15"
         name.GetType().GetMethod("OnLeave", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(name, {EventArgs.Empty})
         Click(Ctl(Of Control)(np, "cmdOK"))
-        Dim prj = Path.Combine(_dir, "Line 15", "Line 15.mdb")
+        prj = Path.Combine(_dir, "Line 15", "Line 15.mdb")
         For Each m In {"12in steel", "16in steel"}
             Ctl(Of TextEdit)(sm, "edMatDesc").EditValue = m : Ctl(Of LookUpEdit)(sm, "edMatCategory").EditValue = "PIPE"
             Click(Button(sm, "Add Material"))
@@ -391,7 +390,15 @@ Public Class SwitchboardTests
         Ctl(Of LookUpEdit)(ng, "DdBorder").EditValue = Ctl(Of LookUpEdit)(sm, "cboBorder").EditValue
         Ctl(Of TextEdit)(ng, "tbScale").Text = "5"
         Click(Ctl(Of Control)(ng, "cmdOK"))
+        Return sm
+    End Function
 
+    ' Issue 19, from the start: Sheets lists and draws the new project's 4 sheets, each labelled in its own viewport;
+    ' Plat Group works there too.
+    <Fact>
+    Public Sub NewProject_FromTheStart_SheetsDrawEachSheetAndPlatGroupWorks()
+        Dim prj As String = Nothing
+        Dim sm = NewProjectWithGroup(prj)
         Click(Button(sm, "Sheets"))
         Dim f = Opened(Of Skyline.frmSymbols)()
         Assert.Equal(4, f.Sheets.Rows.Count)
