@@ -587,20 +587,53 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         End Try
     End Sub
 
+    ''' <summary>The entities DrawSheets or a band drew on sheet i of this centerline, by their tag (app, DwgDB, alignID, sheet index).</summary>
+    Private Function Tagged(app As String, i As Integer) As DatabaseServices.ObjectId()
+        Dim res = ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(New EditorInput.SelectionFilter({New DatabaseServices.TypedValue(1001, "AD_SHT032404" & app)}))
+        If res.Status <> EditorInput.PromptStatus.OK Then Return {}
+        Using tr = res.Value.GetObjectIds()(0).Database.TransactionManager.StartTransaction()
+            Return res.Value.GetObjectIds().Where(Function(id)
+                                                      ' BSD_DRAW's texts repeat the application name before each value; without it the values read DwgDB, alignID, sheet index.
+                                                      Dim a = tr.GetObject(id, DatabaseServices.OpenMode.ForRead).GetXDataForApplication("AD_SHT032404" & app).AsArray()
+                                                      Dim v = a.Select(Function(x) CStr(x.Value)).Where(Function(x) x <> CStr(a(0).Value)).ToArray()
+                                                      Return v.Length > 2 AndAlso v(1) = CStr(alignID) AndAlso v(2) = CStr(i)
+                                                  End Function).ToArray()
+        End Using
+    End Function
+
+    ' DrawSheets tags what it draws itself as the bands tag theirs, so Update replaces it too.
+    Private Function Tag(Of T)(e As T, app As String, i As Integer) As T
+        CObj(e).SetXData(New Short() {1001, 1000, 1000, 1000}, New Object() {"AD_SHT032404" & app, DwgDB, CStr(alignID), CStr(i)})
+        Return e
+    End Function
+
+    ' On Update, erases what these bands drew on sheet i before they draw it again.
+    Private Sub Clear(i As Integer, ParamArray apps() As String)
+        If Not Updating Then Return
+        For Each id In apps.SelectMany(Function(a) Tagged(a, i))
+            ThisDrawing.HandleToObject(id.Handle.ToString()).Delete()
+        Next
+    End Sub
+
     ''' <summary>The sheet's viewport over the drawing area: centred on the sheet's middle station, turned so the centerline runs across.</summary>
-    Private Sub PlanView(pt() As Double, beg As Double, [end] As Double, SF As Double)
+    Private Sub PlanView(pt() As Double, beg As Double, [end] As Double, SF As Double, i As Integer)
         Dim k = If(bViewportScale, SF, 1)
         Dim mid As Autodesk.AutoCAD.Geometry.Point3d
         Dim ang = ViewAngle(beg, [end], mid)
         Dim id = AcadUtil.CreateViewport(New Autodesk.AutoCAD.Geometry.Point3d(pt(0) + (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * k, pt(1) + (ActiveBorder.BdrDrwYD + ActiveBorder.BdrDrwH * 0.5) * k, 0),
                                 ActiveBorder.BdrDrwL * k, ActiveBorder.BdrDrwH * k, -ang, "VIEWPORT", SF, mid)
-        ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
-        ' The bands that look through the plan view use this sheet's viewport.
-        ThisDrawing.MSpace = False
-        If id.IsNull Then Return
-        Using tr = id.Database.TransactionManager.StartTransaction()
-            Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CVPORT", CType(tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Viewport).Number)
-        End Using
+        If Not id.IsNull Then Tag(ThisDrawing.HandleToObject(id.Handle.ToString()), "PLANVIEW", i)
+    End Sub
+
+    ' The bands that look through the plan view use sheet i's viewport: it is made the active one.
+    Private Sub ActivatePlanView(i As Integer)
+        For Each id In Tagged("PLANVIEW", i)
+            ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
+            ThisDrawing.MSpace = False
+            Using tr = id.Database.TransactionManager.StartTransaction()
+                Autodesk.AutoCAD.ApplicationServices.Core.Application.SetSystemVariable("CVPORT", CType(tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.Viewport).Number)
+            End Using
+        Next
     End Sub
 
     ' The centerline's direction over the sheet, which the sheet's view turns to run across; mid is the middle of that chord.
@@ -613,7 +646,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
     End Function
 
     ''' <summary>The sheet's PIs as a table at the border's PI-table place, with PI_table_Form's settings (PITable1).</summary>
-    Private Sub PITable(X As Double, Y As Double, SF As Double, beg As Double, [end] As Double)
+    Private Sub PITable(X As Double, Y As Double, SF As Double, beg As Double, [end] As Double, i As Integer)
         Dim k = If(bViewportScale, SF, 1)
         Dim S = Function(key As String, def As Object) Us.GetSettings("AlignmentDB", "PITable1", key, def, "<DEFAULT>", "<NA>")
         Dim cols = CInt(Val(S("NumCols", "3"))), rt = Val(S("RowHT", "0.125")) * k, lyr = CStr(S("Layer", "PITABLE")), lines = CBool(S("Lines", True))
@@ -633,12 +666,12 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
             rows.Add(heads.Select(Function(t) PICell(t, lst, rr, prec, commas)).ToArray)
         Next
         Dim x0 = X + ActiveBorder.BdrPITableXDis * k, y0 = Y + ActiveBorder.BdrPITableYDis * k
-        Dim L = Sub(a() As Double, b() As Double) ThisDrawing.PaperSpace.AddLine(a, b).Layer = lyr
+        Dim L = Sub(a() As Double, b() As Double) Tag(ThisDrawing.PaperSpace.AddLine(a, b), "PITABLE", i).Layer = lyr
         For r = 0 To rows.Count - 1
             For c = 0 To cols - 1
                 Dim p = New Double() {x0 + w.Take(c).Sum + w(c) / 2, y0 - (r + 0.5) * rt, 0}
                 If rows(r)(c) = "" Then Continue For
-                Dim t = ThisDrawing.PaperSpace.AddText(rows(r)(c), p, CDbl(ts.Height) * k)
+                Dim t = Tag(ThisDrawing.PaperSpace.AddText(rows(r)(c), p, CDbl(ts.Height) * k), "PITABLE", i)
                 t.Alignment = Autodesk.AutoCAD.Interop.Common.AcAlignment.acAlignmentMiddleCenter
                 t.TextAlignmentPoint = p
                 t.StyleName = ts.Name
@@ -666,13 +699,14 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
     End Function
 
     ''' <summary>A viewport in the border's key-plan area that looks at the whole centerline.</summary>
-    Private Sub KeyPlan(X As Double, Y As Double, SF As Double)
+    Private Sub KeyPlan(X As Double, Y As Double, SF As Double, i As Integer)
         Dim k = If(bViewportScale, SF, 1), b = ActiveBorder
         Dim xs = Enumerable.Range(0, alignPTs.GetLength(1)).Select(Function(p) alignPTs(0, p)).ToList
         Dim ys = Enumerable.Range(0, alignPTs.GetLength(1)).Select(Function(p) alignPTs(1, p)).ToList
-        AcadUtil.CreateViewport(New Autodesk.AutoCAD.Geometry.Point3d(X + (b.BdrKPlanXD + b.BdrKPlanL / 2) * k, Y + (b.BdrKPlanYD + b.BdrKPlanH / 2) * k, 0),
+        Dim id = AcadUtil.CreateViewport(New Autodesk.AutoCAD.Geometry.Point3d(X + (b.BdrKPlanXD + b.BdrKPlanL / 2) * k, Y + (b.BdrKPlanYD + b.BdrKPlanH / 2) * k, 0),
                                 b.BdrKPlanL * k, b.BdrKPlanH * k, 0, "VIEWPORT", Math.Max((xs.Max - xs.Min) / (b.BdrKPlanL * k), (ys.Max - ys.Min) / (b.BdrKPlanH * k)),
                                 New Autodesk.AutoCAD.Geometry.Point3d((xs.Max + xs.Min) / 2, (ys.Max + ys.Min) / 2, 0))
+        If Not id.IsNull Then Tag(ThisDrawing.HandleToObject(id.Handle.ToString()), "KEYPLAN", i)
         ThisDrawing.ActiveSpace = Autodesk.AutoCAD.Interop.Common.AcActiveSpace.acPaperSpace
         ThisDrawing.MSpace = False
     End Sub
@@ -720,71 +754,81 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
             Dim pt() As Double = {X, Y, 0}
             status.txtStatus.Text = "Sheet " & name
             If Band(CbBorderDraw, cbborder) AndAlso bdrName <> "" Then
+                Clear(CInt(sht("SheetNo")) - 1, "BORDER")
                 Run(name, "border", Sub()
                                         Dim hgt = SF, blk As Autodesk.AutoCAD.Interop.Common.AcadBlockReference = Nothing
                                         Drw.InsertPSBorder(bdrName, pt, hgt, CStr(alignID), ActiveBorder.bdrlayer, CInt(sht("SheetNo")), CInt(sht("SID")), ActiveBorder, sht, blk)
                                     End Sub)
             End If
-            If Band(CbPlanViewDraw, cbPLanView) Then Run(name, "plan view", Sub() PlanView(pt, beg, [end], SF))
+            If Band(CbPlanViewDraw, cbPLanView) Then Clear(i, "PLANVIEW") : Run(name, "plan view", Sub() PlanView(pt, beg, [end], SF, i))
+            Run(name, "plan view", Sub() ActivatePlanView(i))
             If Band(CbNorthArrowDraw, cbnorth) Then
                 Dim k = If(bViewportScale, SF, 1)
-                Run(name, "north arrow", Sub() ThisDrawing.PaperSpace.InsertBlock(New Double() {X + ActiveBorder.BdrNAXDis * k, Y + ActiveBorder.BdrNAYDis * k, 0}, TbNorthArrow.EditValue & "", k, k, k, -ViewAngle(beg, [end])))
+                Clear(i, "NORTHARROW")
+                Run(name, "north arrow", Sub() Tag(ThisDrawing.PaperSpace.InsertBlock(New Double() {X + ActiveBorder.BdrNAXDis * k, Y + ActiveBorder.BdrNAYDis * k, 0}, TbNorthArrow.EditValue & "", k, k, k, -ViewAngle(beg, [end])), "NORTHARROW", i))
             End If
-            If Band(CbMatchLinesDraw, CbUpMatchlines) Then Run(name, "matchlines", Sub() Drw.DrawPSMLines(X, Y, dist, dist, i, SF, 0, sht))
+            If Band(CbMatchLinesDraw, CbUpMatchlines) Then Clear(i, "MATCHLINE") : Run(name, "matchlines", Sub() Drw.DrawPSMLines(X, Y, dist, dist, (i), SF, 0, sht))
             If Band(CBStationingDraw, CbStation) Then
+                Clear(i, "STATION")
                 Run(name, "stations", Sub()
                                           Utl.readAllStas(CInt(alignID), maxL, maxR, 1, staprecision, True, beg, [end])
-                                          Drw.DrawPSStations(pt, SF, i, dist, dist, ActiveBorder, sht, AllDesc, AllCodes, status)
+                                          Drw.DrawPSStations(pt, SF, (i), dist, dist, ActiveBorder, sht, AllDesc, AllCodes, status)
                                       End Sub)
             End If
             If Band(CbPIBandDraw, CbPIband) Then
+                Clear(i, "PI")
                 Run(name, "PIs", Sub()
                                      ' DrawPSPIs takes the centerline's whole PI list and keeps the sheet's own PIs itself.
                                      Utl.readAllStas(CInt(alignID), maxL, maxR, 3, staprecision)
-                                     Drw.DrawPSPIs(pt, 0.08, Us.GetSettings("AlignmentDB", "SheetExtract", "PILayer", "TEXT_PI", "<DEFAULT>", "<NA>"), SF, i, dist, sht)
+                                     Drw.DrawPSPIs(pt, 0.08, Us.GetSettings("AlignmentDB", "SheetExtract", "PILayer", "TEXT_PI", "<DEFAULT>", "<NA>"), SF, (i), dist, sht)
                                  End Sub)
-                If cbInsertPITablepi.Checked Then Run(name, "PI table", Sub() PITable(X, Y, SF, beg, [end]))
+                If cbInsertPITablepi.Checked Then Clear(i, "PITABLE") : Run(name, "PI table", Sub() PITable(X, Y, SF, beg, [end], i))
             End If
-            If Band(CbDefBandsDraw, CbDefAngle) Then Run(name, "deflection angles", Sub() Drw.DrawPSDefAngleBand(pt, dist, i, SF, sht))
+            If Band(CbDefBandsDraw, CbDefAngle) Then Clear(i, "DeflectionAngleBAND") : Run(name, "deflection angles", Sub() Drw.DrawPSDefAngleBand(pt, dist, (i), SF, sht))
             If Band(CbOwnerShipDraw, CbOwnership) Then
-                Run(name, "ownership plan", Sub() Drw.DrawPSOwnerPlan(X, Y, dist, i, SF))
-                If CbTable.Checked Then Run(name, "ownership table", Sub() Drw.DrawPSOwnTable(X, Y, dist, i, SF, sht))
+                Clear(i, "OWNERBAND")
+                Run(name, "ownership plan", Sub() Drw.DrawPSOwnerPlan(X, Y, dist, (i), SF))
+                If CbTable.Checked Then Run(name, "ownership table", Sub() Drw.DrawPSOwnTable(X, Y, dist, (i), SF, sht))
             End If
             If Band(CbEventFeaturesDraw, CbEfeatures) Then
-                Run(name, "material band", Sub() Drw.DrawPSMaterial(X, Y, dist, i, SF))
-                Run(name, "material table", Sub() Drw.DrawPSMatTable(X, Y, dist, i, SF, True, sht))
-                If Cbbom.Checked Then Run(name, "BOM", Sub() Drw.DrawBOMTable(X, Y, dist, i, SF, True, sht))
+                Clear(i, "MATBAND")
+                Run(name, "material band", Sub() Drw.DrawPSMaterial(X, Y, dist, (i), SF))
+                Run(name, "material table", Sub() Drw.DrawPSMatTable(X, Y, dist, (i), SF, True, sht))
+                If Cbbom.Checked Then Run(name, "BOM", Sub() Drw.DrawBOMTable(X, Y, dist, (i), SF, True, sht))
             End If
-            If Band(CbEnvironmentalDraw, CbEnvironment) Then Run(name, "environmental", Sub() Drw.DrawPSEnvironmental(X, Y, dist, i, SF, sht))
+            If Band(CbEnvironmentalDraw, CbEnvironment) Then Clear(i, "ENVBAND") : Run(name, "environmental", Sub() Drw.DrawPSEnvironmental(X, Y, dist, (i), SF, sht))
             If Band(CbWeldBandsDraw, CbWeldBands) Then
-                Run(name, "weld band", Sub() Drw.DrawPSWeldBand(X, Y, dist, i, SF, sht))
-                Run(name, "weld table", Sub() Drw.DrawWeldTable(X, Y, dist, i, SF, True, sht))
+                Clear(i, "WELDSCHEMATICBAND", "WELDTABLE")
+                Run(name, "weld band", Sub() Drw.DrawPSWeldBand(X, Y, dist, (i), SF, sht))
+                Run(name, "weld table", Sub() Drw.DrawWeldTable(X, Y, dist, (i), SF, True, sht))
             End If
             If Band(chkSurfacesDraw, chkSurfaces) Then
-                If chkChainage.Checked Then Run(name, "chainage", Sub() Drw.DrawProfileStationing(dist, beg, [end], i, sht))
-                If chkTopOfPipe.Checked Then Run(name, "top of pipe", Sub() Drw.DrawProgenTopOfPipe(dist, beg, [end], i, sht))
-                If chkNaturalGround.Checked Then Run(name, "natural ground", Sub() Drw.DrawProgenNaturalGround(dist, beg, [end], i, sht))
-                If chkDepthOfCover.Checked Then Run(name, "depth of cover", Sub() Drw.DrawProgenDepthOfCover(dist, beg, [end], i, sht))
+                If chkChainage.Checked Then Clear(i, "PROFSTATION") : Run(name, "chainage", Sub() Drw.DrawProfileStationing(dist, beg, [end], (i), sht))
+                If chkTopOfPipe.Checked Then Clear(i, "PROFTOP") : Run(name, "top of pipe", Sub() Drw.DrawProgenTopOfPipe(dist, beg, [end], (i), sht))
+                If chkNaturalGround.Checked Then Clear(i, "PROFNG") : Run(name, "natural ground", Sub() Drw.DrawProgenNaturalGround(dist, beg, [end], (i), sht))
+                If chkDepthOfCover.Checked Then Clear(i, "PROFDOC") : Run(name, "depth of cover", Sub() Drw.DrawProgenDepthOfCover(dist, beg, [end], (i), sht))
             End If
             If userBands Then
+                Clear(i, "USERBAND")
                 For k = 0 To AllUserBandsLoc.GetUpperBound(1)
                     Dim kk = k
                     Run(name, "user band " & AllUserBandsLoc(2, k), Sub()
                                                                        Dim cnt = Utl.readUserBands(AllUserBandsLoc(2, kk))
                                                                        For b = 0 To cnt - 1
-                                                                           Drw.DrawUserBandPT(X, Y, dist, i, SF, AllUserBands(2, b), kk, b, sht)
+                                                                           Drw.DrawUserBandPT(X, Y, dist, (i), SF, AllUserBands(2, b), kk, b, sht)
                                                                        Next
                                                                    End Sub)
                 Next
             End If
             If profile Then
-                Run(name, "grid", Sub() Drw.DrawPSGrid(X, Y, dist, i, SF, sht, 0))
+                Clear(i, "PROFBAND")
+                Run(name, "grid", Sub() Drw.DrawPSGrid(X, Y, dist, (i), SF, sht, 0))
                 Run(name, "profile", Sub()
                                          Utl.calc_shtProf(beg, [end])
-                                         Drw.DrawShtProfile("PROFILE", beg, [end], i, shtProfPts, dist, sht)
+                                         Drw.DrawShtProfile("PROFILE", beg, [end], (i), shtProfPts, dist, sht)
                                      End Sub)
             End If
-            If Band(CbKeyPlanDraw, CbKeyPlan) Then Run(name, "key plan", Sub() KeyPlan(X, Y, SF))
+            If Band(CbKeyPlanDraw, CbKeyPlan) Then Clear(i, "KEYPLAN") : Run(name, "key plan", Sub() KeyPlan(X, Y, SF, i))
             done += 1
             status.IncreaseProgress(1, chosen.Count)
         Next

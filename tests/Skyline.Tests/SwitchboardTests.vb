@@ -393,8 +393,8 @@ Public Class SwitchboardTests
         Return sm
     End Function
 
-    ' Issue 19, from the start: Sheets lists and draws the new project's 4 sheets, each labelled in its own viewport;
-    ' Plat Group works there too.
+    ' Issue 19, from the start: Sheets lists and draws the new project's 4 sheets, each labelled in its own viewport, and Update
+    ' redraws the chosen bands of the chosen sheets in place; Plat Group works there too.
     <Fact>
     Public Sub NewProject_FromTheStart_SheetsDrawEachSheetAndPlatGroupWorks()
         Dim prj As String = Nothing
@@ -403,8 +403,9 @@ Public Class SwitchboardTests
         Dim f = Opened(Of Skyline.frmSymbols)()
         Assert.Equal(4, f.Sheets.Rows.Count)
         For Each ce In Ctl(Of Control)(f, "DrawTab").Controls.OfType(Of CheckEdit)().Where(Function(c) TypeOf c.Tag Is String)
-            ce.Checked = {"CbBorderDraw", "CbPlanViewDraw", "CBStationingDraw", "CbPIBandDraw"}.Contains(ce.Name)
+            ce.Checked = {"CbBorderDraw", "CbPlanViewDraw", "CBStationingDraw", "CbPIBandDraw", "CbKeyPlanDraw"}.Contains(ce.Name)
         Next
+        Ctl(Of CheckEdit)(f, "cbInsertPITablepi").Checked = True
         For Each n In {"LookUpEdit2", "LookUpEdit1", "CbTextStylePI"}
             Dim lu = Ctl(Of LookUpEdit)(f, n)
             lu.EditValue = CType(lu.Properties.DataSource, DataTable).Select("Name = 'Labels'").Single()("TSYMID")
@@ -423,6 +424,24 @@ Public Class SwitchboardTests
         Dim at = Function(l As String) Double.Parse(l.Substring(l.IndexOf(" at (") + 5).Split(","c)(0), Globalization.CultureInfo.InvariantCulture)
         For Each label In {"'2+50<", "'2+50 PI"}
             Assert.Contains(h, Function(l) l.StartsWith("TEXT") AndAlso l.Contains(label) AndAlso at(l) > 35 AndAlso at(l) < 65)
+        Next
+        ' Update (Stationing, PI) replaces each chosen sheet's labels and PI table where Draw put them; the others stay.
+        Dim texts = Function()
+                        Using tr = doc.TransactionManager.StartTransaction()
+                            Dim ps = CType(tr.GetObject(doc.Database.CurrentSpaceId, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead), Autodesk.AutoCAD.DatabaseServices.BlockTableRecord)
+                            Return ps.Cast(Of Autodesk.AutoCAD.DatabaseServices.ObjectId)().Select(Function(id) tr.GetObject(id, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)).OfType(Of Autodesk.AutoCAD.DatabaseServices.DBText)().Select(Function(t) t.TextString & " at " & Math.Round(t.AlignmentPoint.X, 1)).OrderBy(Function(t) t).ToList()
+                        End Using
+                    End Function
+        Dim drawn = texts()
+        Ctl(Of DevExpress.XtraTab.XtraTabControl)(f, "XtraTabControl2").SelectedTabPage = Ctl(Of DevExpress.XtraTab.XtraTabPage)(f, "UpdateTab")
+        For Each ce In Ctl(Of Control)(f, "UpdateTab").Controls.OfType(Of CheckEdit)().Where(Function(c) TypeOf c.Tag Is String)
+            ce.Checked = ce.Name = "CbStation" OrElse ce.Name = "CbPIband"
+        Next
+        For Each chosen In {"1234", "2"}
+            For Each r As DataRow In f.Sheets.Rows : r("Draw") = chosen.Contains(CStr(r("SheetNo"))) : Next
+            Click(Ctl(Of Control)(f, "CmdExecute"))
+            Assert.Empty(f.RunErrors)
+            Assert.Equal(drawn, texts())
         Next
 
         Dim parcel = AddPolyline(True, 100, -50, 250, -50, 250, 50, 100, 50)
