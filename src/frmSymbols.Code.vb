@@ -677,6 +677,43 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         ThisDrawing.MSpace = False
     End Sub
 
+    ''' <summary>
+    ''' Graph view gvid in user band k of sheet i, with the sheet's datum (the stored one, else the view's user datum, else
+    ''' the grid's). The graph routines lay a sheet out at its scale (a station a drawing unit), so on sheets drawn at 1:1
+    ''' what they drew is scaled down by the sheet scale about the sheet's corner.
+    ''' </summary>
+    Private Sub GraphView(gvid As Integer, k As Integer, X As Double, Y As Double, i As Integer, SF As Double, beg As Double, [end] As Double, sht As DataRow)
+        Dim gv As Object = Nothing, sid = CInt(sht("SID")), n = ThisDrawing.PaperSpace.Count
+        If Utl.ReadGVDef(gvid, gv) = 0 OrElse Utl.readGVProfile(gv(3, 0), gv(4, 0), gv(5, 0), gv(6, 0), gv(7, 0), Val(gv(14, 0)), Val(gv(8, 0)), Val(gv(9, 0))) = 0 Then Return
+        Utl.calc_shtProf(beg, [end])
+        shtProfWidth = [end] - beg ' the sheet's length, from which the graph routines lay out right-to-left sheets
+        Dim datm = Utl.GetDatum(sid, gvid, "GVTable"), grid As Object = -10000.0
+        If datm = -10000 AndAlso CBool(gv(26, 0)) Then datm = Val(gv(28, 0))
+        Dim by = CDbl(AllUserBandsLoc(3, k)), ht = CDbl(AllUserBandsLoc(4, k)), lyr = gv(11, 0) & "", type = CInt(gv(2, 0))
+        If CBool(gv(15, 0)) Then
+            Select Case type
+                Case 2 : Drw.DrawGVGridClock(X, Y, [end] - beg, i, SF, gv, by, ht, gv(29, 0))
+                Case 3 : grid = Drw.DrawGVGridLog(X, Y, [end] - beg, i, SF, gv, by, ht, gv(29, 0), datm)
+                Case Else : grid = Drw.DrawGVGrid(X, Y, [end] - beg, i, SF, gv, by, ht, gv(29, 0), datm, CBool(gv(27, 0)), CBool(AllUserBandsLoc(8, k)), CBool(AllUserBandsLoc(9, k)),
+                                                  AllUserBandsLoc(10, k), CBool(AllUserBandsLoc(7, k)), AllUserBandsLoc(11, k), AllUserBandsLoc(5, k))
+            End Select
+        End If
+        If datm = -10000 AndAlso TypeOf grid Is Double Then datm = grid
+        Select Case type
+            Case 0 : Drw.DrawGVLine(lyr, beg, i, gv, SF, by, ht, datm)
+            Case 1, 5 : Drw.DrawGVBar(lyr, beg, i, gv, datm, ht, (Y + by * SF) / GroupScale, stepgraph:=type = 5, titletext:=gv(1, 0))
+            Case 2 : Drw.DrawGVPT(lyr, beg, i, gv, by, ht)
+            Case 3 : Drw.DrawGVLog(lyr, beg, i, gv, grid, ht)
+            Case 4 : Drw.DrawGVTruePT(lyr, beg, i, gv, datm, ht, by, gv(1, 0))
+        End Select
+        If Not bViewportScale Then
+            For e = n To ThisDrawing.PaperSpace.Count - 1
+                ThisDrawing.PaperSpace.Item(e).ScaleEntity(New Double() {X, Y, 0}, 1 / SF)
+            Next
+        End If
+        Utl.WriteDatum(sid, gvid, "GVTable", datm)
+    End Sub
+
     ''' <summary>Draws the chosen bands of each chosen sheet into paper space; returns the number of sheets done.</summary>
     Public Function DrawSheets() As Integer
         RunErrors.Clear()
@@ -770,9 +807,10 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
                 For k = 0 To AllUserBandsLoc.GetUpperBound(1)
                     Dim kk = k
                     Run(name, "user band " & AllUserBandsLoc(2, k), Sub()
+                                                                       ' readUserBands returns 1 once it has read the band's rows into AllUserBands.
                                                                        Dim cnt = Utl.readUserBands(AllUserBandsLoc(2, kk))
-                                                                       For b = 0 To cnt - 1
-                                                                           Drw.DrawUserBandPT(X, Y, dist, i, SF, AllUserBands(2, b), kk, b, sht)
+                                                                       For b = 0 To If(cnt = 1, AllUserBands.GetUpperBound(1), -1)
+                                                                           If Val(AllUserBands(11, b)) > 0 Then GraphView(CInt(AllUserBands(11, b)), kk, X, Y, i, SF, beg, [end], sht) Else Drw.DrawUserBandPT(X, Y, dist, i, SF, AllUserBands(2, b), kk, b, sht)
                                                                        Next
                                                                    End Sub)
                 Next

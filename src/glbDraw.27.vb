@@ -30,18 +30,18 @@ Partial Public Class glbDraw
         xDataTypes(2) = 1000 : xdataValues(2) = alignID
         xDataTypes(3) = 1000 : xdataValues(3) = i
 
-        scl = GVLst(14)(0)
+        scl = GVLst(14, 0)
         vScale = GroupScale
         ' -10000 is treated as no datum, so values are measured from 0.
         If Datm = -10000 Then Datm = 0
 
-        valtxtlyr = GVLst(18)(0)
+        valtxtlyr = GVLst(18, 0)
 
         Direction = US.GetSettings("AlignmentDB", "SheetExtract", "Direction", True)
 
-        Dim TxtHt As Double = GVLst(13)(0)
-        Dim Xscl As Double = GVLst(21)(0)
-        Dim vtxtAng As Double = GVLst(22)(0)
+        Dim TxtHt As Double = GVLst(13, 0)
+        Dim Xscl As Double = GVLst(21, 0)
+        Dim vtxtAng As Double = GVLst(22, 0)
         Dim XstretchScale As Double
         ' XstretchScale is GroupScale divided by the sheet scale, e.g. 100/10 = 10. A zero or
         ' negative scale falls back to 1.
@@ -165,7 +165,7 @@ Partial Public Class glbDraw
 
 
                 pline.SetXData(xDataTypes, xdataValues)
-                pline.SetWidth(0, GVLst(10)(0) * CDbl(vScale), GVLst(10)(0) * CDbl(vScale))
+                pline.SetWidth(0, GVLst(10, 0) * CDbl(vScale), GVLst(10, 0) * CDbl(vScale))
                 If boxClr = True Then
                     pline.color = ACAD_COLOR.acRed
                 End If
@@ -181,17 +181,17 @@ Partial Public Class glbDraw
                     ptdim2(2) = 0 : ptdim2(5) = 0
                     ' The step bar is inset half a bar width at each end so it meets the vertical
                     ' bars edge to edge.
-                    ptdim2(0) = dpt3(0) + (GVLst(10)(0) * CDbl(vScale)) / 2
+                    ptdim2(0) = dpt3(0) + (GVLst(10, 0) * CDbl(vScale)) / 2
                     ' tht/hnum/Xscl reduces to XstretchScale, so the step bar width is
                     ' XstretchScale*(value-Datm). For example, value 120, Datm 100 and stretch 10
                     ' give width 200, and the centerline sits 100 below the bar top so the top
                     ' edge meets it. bandht and GVLst(21) must be non-zero.
                     ptdim2(1) = dpt3(1) - ((tht / hnum) / Xscl * (shtProfPts(1, cnt) - (Datm))) / 2
-                    ptdim2(3) = (pt2(0) + shtProfPts(0, cnt + 1)) - ((GVLst(10)(0) * CDbl(vScale)) / 2)
+                    ptdim2(3) = (pt2(0) + shtProfPts(0, cnt + 1)) - ((GVLst(10, 0) * CDbl(vScale)) / 2)
                     If ptcnt = cnt Then
                         ' The last station has no following point, so the step bar ends at the
                         ' sheet end station instead.
-                        ptdim2(3) = (pt2(0) + shtStas(1, i)) - ((GVLst(10)(0) * CDbl(vScale)) / 2)
+                        ptdim2(3) = (pt2(0) + shtStas(1, i)) - ((GVLst(10, 0) * CDbl(vScale)) / 2)
                     End If
                     ptdim2(4) = ptdim2(1)
                     pline2 = ThisDrawing.PaperSpace.AddPolyline(ptdim2)
@@ -209,8 +209,8 @@ Partial Public Class glbDraw
 
                     ' The label always shows the first station's value with two decimals.
                     titlebox = Format(shtProfPts(1, 0), "####.00")
-                    PT3(0) = dpt3(0) + GVLst(19)(0) * GroupScale / 4
-                    PT3(1) = dpt3(1) + GVLst(19)(0) * GroupScale / 3
+                    PT3(0) = dpt3(0) + GVLst(19, 0) * GroupScale / 4
+                    PT3(1) = dpt3(1) + GVLst(19, 0) * GroupScale / 3
 
                     PT3(2) = 0
 
@@ -264,20 +264,20 @@ Partial Public Class glbDraw
         xDataTypes(2) = 1000 : xdataValues(2) = alignID
         xDataTypes(3) = 1000 : xdataValues(3) = i
 
-        scl = GVLst(14)(0)
+        scl = GVLst(14, 0)
         vScale = GroupScale
         xScale = GroupScale
-        valtxtlyr = GVLst(18)(0)
+        valtxtlyr = GVLst(18, 0)
 
         Direction = US.GetSettings("AlignmentDB", "SheetExtract", "Direction", True)
-        TxtHt = GVLst(13)(0)
+        TxtHt = GVLst(13, 0)
         ' Double-log scale: shtMinEl 100 gives log10 2, then log10 0.301, so minExp is 0, and
         ' shtMaxEl 1e10 gives maxExp 1. Both extremes must be above 1, and maxExp must differ from
         ' minExp or barhht divides by zero.
         Dim minExp As Integer = Int(Log(Log(shtMinEl, 10), 10))
         Dim maxExp As Integer = Int(Log(Log(shtMaxEl, 10), 10) + 0.99999)
         barhht = Round(bandht / (maxExp - minExp) * xScale, 2)
-        vtxtAng = GVLst(22)(0)
+        vtxtAng = GVLst(22, 0)
         lblang = 1
         cxt_layer = ThisDrawing.Layers.Add(Trim(lyr))
         cxt_layer = Nothing

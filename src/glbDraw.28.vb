@@ -60,11 +60,11 @@ Partial Public Class glbDraw
         XDataValue = New Object() {"AD_SHT032404USERBAND", DwgDB, alignID, i} 'sets the Xrecord Values
 
         sfdir = US.GetSettings("AlignmentDB", "SheetExtract", "Direction", True, "<DEFAULT>", "<NA>")
-        TxtAngle = GVLst(13)(0)
+        TxtAngle = GVLst(13, 0)
         TextSize = 1.0#
-        pt_X_off = GVLst(22)(0)
-        VerticalGridIncrmnt = GVLst(18)(0)
-        TxtAlignFlag = CBool(GVLst(27)(0))
+        pt_X_off = GVLst(22, 0)
+        VerticalGridIncrmnt = GVLst(14, 0)
+        TxtAlignFlag = CBool(GVLst(27, 0))
 
         ipt1 = ConvertShtProfile3PtGV(1 / (VertOff / GroupScale))
         Col1 = ThisDrawing.Layers.Add(Trim(lyr))
@@ -73,9 +73,9 @@ Partial Public Class glbDraw
         ' nothing drawn, though the layer already exists.
         If UBound(plinepts) <= 1 Then
             Dim cstatus As New frmStatus
-            cstatus.Text = GVLst(1)(0) & " Not enough Data for Graph View Build!"
+            cstatus.Text = GVLst(1, 0) & " Not enough Data for Graph View Build!"
             cstatus.Show()
-            glbu1.Write_Error_Log(GVLst(1)(0) & " Not enough Data for Graph View Build!", 0.0, 0.0)
+            glbu1.Write_Error_Log(GVLst(1, 0) & " Not enough Data for Graph View Build!", 0.0, 0.0)
             Return "0"
         End If
         Dim j3 = UBound(shtProfPts, 2)
@@ -145,7 +145,7 @@ Partial Public Class glbDraw
                 ' GVLst(10) acts as a diameter in plotted units. Example: 0.1 * 20 / 2 gives a
                 ' radius of 1.0.
                 ssCircle = ThisDrawing.PaperSpace.AddCircle(points,
-                                                            ((CDbl(GVLst(10)(0)) * CDbl(GroupScale)) / 2))
+                                                            ((CDbl(GVLst(10, 0)) * CDbl(GroupScale)) / 2))
 
 
                 ' Translating by p2-p1 puts the first graph value on the band at p2.
@@ -228,7 +228,7 @@ Partial Public Class glbDraw
         Dim ScaledLinesFlag As Boolean
         Dim vscale As Double
 
-        ScaledLinesFlag = CBool(GVLst(27)(0))
+        ScaledLinesFlag = CBool(GVLst(27, 0))
 
         'sets up Xrecord array and the Xrecord Values
         XDataType(0) = 1001
@@ -240,7 +240,7 @@ Partial Public Class glbDraw
         XDataType(3) = 1000
         XDataValue(3) = i
 
-        TextScale = GVLst(14)(0)
+        TextScale = GVLst(14, 0)
         GrpScale = CStr(GroupScale)
 
         ' A value of 0 draws one polyline through plinepts; any other value is handed to
@@ -250,13 +250,13 @@ Partial Public Class glbDraw
                                                   "<DEFAULT>",
                                                   "<NA>"))
 
-        GVLayer = GVLst(18)(0)
+        GVLayer = GVLst(18, 0)
         GVFindValue = GVLayer & "_Value"
 
         sfdir = US.GetSettings("AlignmentDB", "SheetExtract", "Direction", True, "<DEFAULT>", "<NA>")
-        TextSize = GVLst(13)(0)
-        MText_Scale = GVLst(21)(0)
-        pt_X_off = GVLst(22)(0)
+        TextSize = GVLst(13, 0)
+        MText_Scale = GVLst(21, 0)
+        pt_X_off = GVLst(22, 0)
 
         'X, Y, and Z coordinate settings for a draw a line
         If CDbl(TextScale) > 0 Then
@@ -272,13 +272,13 @@ Partial Public Class glbDraw
         Col1 = Nothing
         Col1 = ThisDrawing.Layers.Add(Trim(GVLayer))
 
-        ipt1 = ConvertShtProfile3PtGV(GVLst(14)(0))    'Text Size
+        ipt1 = ConvertShtProfile3PtGV(GVLst(14, 0))    'Text Size
 
         If UBound(plinepts) <= 1 Then
             Dim cstatus As New frmStatus
-            cstatus.Text = GVLst(1)(0) & " Not enough Data for Graph View Build!"
+            cstatus.Text = GVLst(1, 0) & " Not enough Data for Graph View Build!"
             cstatus.Show()
-            glbu1.Write_Error_Log(GVLst(1)(0) & " Not enough Data for Graph View Build!", 0.0, 0.0)
+            glbu1.Write_Error_Log(GVLst(1, 0) & " Not enough Data for Graph View Build!", 0.0, 0.0)
 
             Exit Sub
 
@@ -343,10 +343,10 @@ Partial Public Class glbDraw
         End If
         ' Small text scales take the base elevation directly from GVLst(8).
         If CDbl(TextScale) <= 5 Then
-            p_temp = GVLst(8)(0)
+            p_temp = GVLst(8, 0)
         End If
 
-        ScaledLinesFlag = CBool(GVLst(27)(0))
+        ScaledLinesFlag = CBool(GVLst(27, 0))
         ' A Datm of -9999 or less selects the Datum band branch; any other value is subtracted as
         ' that band's datum.
         If Datm > -9999 Then   'Separate logic for all User Bands other Than Datum Band

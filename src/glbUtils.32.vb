@@ -30,9 +30,9 @@ Partial Public Class glbUtils
                 AllUserBands(1, i) = CStr(rsSearch.Fields("BName").Value) 'Band Name
                 AllUserBands(2, i) = CStr(rsSearch.Fields("CAT").Value) 'Band Category
                 AllUserBands(3, i) = CStr(rsSearch.Fields("Priority").Value) 'Band Priority
-                AllUserBands(4, i) = CStr(rsSearch.Fields("LSYMID").Value)  'Leader Text & Symbol SymID
-                AllUserBands(5, i) = CStr(rsSearch.Fields("PSYMID").Value) 'Symbol SymID
-                AllUserBands(6, i) = CStr(rsSearch.Fields("TSYMID").Value) 'Text SymID
+                AllUserBands(4, i) = rsSearch.Fields("LSYMID").Value & ""  'Leader Text & Symbol SymID
+                AllUserBands(5, i) = rsSearch.Fields("PSYMID").Value & "" 'Symbol SymID
+                AllUserBands(6, i) = rsSearch.Fields("TSYMID").Value & "" 'Text SymID
                 If IsDBNull(rsSearch.Fields("Separator").Value) = True Then
                     ' Null optional fields are stored as 0 so later readers never see DBNull in
                     ' the array.

@@ -128,8 +128,8 @@ Partial Public Class glbUtils
             ' The station window is used only when both optional bounds are passed. If either is
             ' left at its default, the whole alignment is read.
             If begstation <> -9999999 And endstation <> 9999999 Then
-                ' "Not Selected" in either Filter or value turns the filter off.
-                If Filter <> "Not Selected" And value <> "Not Selected" Then
+                ' An empty Filter, or "Not Selected" in either Filter or value, turns the filter off.
+                If Filter <> "" And Filter <> "Not Selected" And value <> "Not Selected" Then
                     ' The window starts 3000 before begstation and ends at 1.5 times endstation.
                     ' For example, 1000 to 5000 reads stations from -2000 to 7500.
                     sSQL = "select [" & StationCol & "], [" & DataCol & "] from [" & Cat & "] WHERE [AID] = " & alignID & _
@@ -139,7 +139,7 @@ Partial Public Class glbUtils
                             " and [" & StationCol & "] >= " & begstation - 3000 & " and [" & StationCol & "] <= " & endstation + (endstation * 0.5) & " order by [" & StationCol & "]"
                 End If
             Else
-                If Filter <> "Not Selected" And value <> "Not Selected" Then
+                If Filter <> "" And Filter <> "Not Selected" And value <> "Not Selected" Then
                     sSQL = "select [" & StationCol & "], [" & DataCol & "] from [" & Cat & "] WHERE [AID] = " & alignID & _
                             " and [" & Filter & "] = '" & Replace(value, "'", "''") & "' order by [" & StationCol & "]"
                 Else

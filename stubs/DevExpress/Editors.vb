@@ -1066,6 +1066,8 @@ Namespace DevExpress.XtraEditors
             Sync(Sub() SetEditValue(text))
         End Sub
         Protected Overrides Sub OnEditValueChangedCore()
+            ' Text already shows the new item when SelectedIndexChanged runs, as in DevExpress.
+            RefreshDisplay()
             CheckIndexChanged()
         End Sub
         Private Sub CheckIndexChanged()

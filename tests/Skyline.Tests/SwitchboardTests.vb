@@ -436,6 +436,65 @@ Public Class SwitchboardTests
         Assert.Equal(parcel, CStr(Scalar("SELECT Handle FROM [Plat]", prj)))
     End Sub
 
+    ' The User Defined band's graph view, added on the Graph View form: Sheets draws it with its grid in its band on each
+    ' sheet and keeps each sheet's datum, which the Datums form lists and changes; a Bar view draws bars.
+    <Fact>
+    Public Sub NewProject_UserBandGraphViewDrawnWithItsDatum()
+        Dim prj As String = Nothing
+        Dim sm = NewProjectWithGroup(prj)
+        For Each q In {"INSERT INTO [MatCategory] (MatCategory, MatCODE, MatEvent) VALUES ('Depth readings', 'EV_DEPTH', 2)",
+                       "CREATE TABLE [EV_DEPTH] ([ID] INTEGER PRIMARY KEY AUTOINCREMENT, [AID] LONG, [Station] DOUBLE, [Depth] DOUBLE)",
+                       "INSERT INTO [EV_DEPTH] (AID, Station, Depth) SELECT AID, s, d FROM Alignment, (SELECT 20 s, 3 d UNION SELECT 60, 5 UNION SELECT 110, 4 UNION SELECT 180, 6 UNION SELECT 260, 2)",
+                       "INSERT INTO [Attribute] (Code, [Column], Attribute) VALUES ('EV_DEPTH', 1, 'Station'), ('EV_DEPTH', 2, 'Depth')",
+                       "INSERT INTO [UserDefBand] (BID, BName, YDist, Height, Used) SELECT BID, 'GRAPHS', 0.5, 2, -1 FROM Border"}
+            Scalar(q, prj)
+        Next
+        Click(Button(sm, "Sheets"))
+        Dim f = Opened(Of Skyline.frmSymbols)()
+        For Each ce In Ctl(Of Control)(f, "DrawTab").Controls.OfType(Of CheckEdit)().Where(Function(c) TypeOf c.Tag Is String)
+            ce.Checked = ce.Name = "CbUserBandsDraw" OrElse ce.Name = "CbLeftToRight"
+        Next
+        Dim pg = Member(Of DevExpress.XtraTab.XtraTabPage)(f, "pageUserDefined")
+        CType(pg.Parent, DevExpress.XtraTab.XtraTabControl).SelectedTabPage = pg
+        Click(Ctl(Of Control)(f, "cmdGraphView"))
+        Dim gv = Opened(Of Skyline.frmGraphView)()
+        Ctl(Of TextEdit)(gv, "tbName").Text = "Depth" : Ctl(Of CheckEdit)(gv, "optLine").Checked = True
+        Ctl(Of LookUpEdit)(gv, "cboFeature").EditValue = "EV_DEPTH"
+        Ctl(Of LookUpEdit)(gv, "cboStation").EditValue = "Station" : Ctl(Of LookUpEdit)(gv, "cboData").EditValue = "Depth"
+        Ctl(Of TextEdit)(gv, "tbMin").Text = "0" : Ctl(Of TextEdit)(gv, "tbMax").Text = "10" : Ctl(Of CheckEdit)(gv, "cbDrawGrid").Checked = True
+        Click(Ctl(Of Control)(gv, "cmdAdd"))
+        Scalar("INSERT INTO [BAND] (BName, CAT, Priority, GVID) SELECT 'GRAPHS', 'EV_DEPTH', 1, GVID FROM GVTable", prj)
+        ' Each run: the lines and polylines it drew, as "layer: x y z ..." with the graph view's polylines on OBJECT.
+        Dim run = Function()
+                      Dim ps = CType(Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument).PaperSpace, IEnumerable).Cast(Of Object)(), n = ps.Count()
+                      Using closer As New MessageBoxCloser()
+                          Click(Ctl(Of Control)(f, "CmdExecute"))
+                          Assert.Empty(closer.Messages.Concat(f.RunErrors))
+                      End Using
+                      Return ps.Skip(n).Where(Function(e) TypeOf e Is Autodesk.AutoCAD.Interop.Common.AcadLine OrElse TypeOf e Is Autodesk.AutoCAD.Interop.Common.AcadPolyline).Select(Function(e) CStr(e.Layer & ": " & String.Join(" ",
+                          If(TypeOf e Is Autodesk.AutoCAD.Interop.Common.AcadLine, CType(e.StartPoint, Double()).Concat(CType(e.EndPoint, Double())), CType(e.Coordinates, Double())).Select(Function(v) Math.Round(v, 2))))).ToList()
+                  End Function
+        Dim graph = Function(r As List(Of String)) r.Where(Function(l) l.StartsWith("OBJECT")).ToArray()
+        ' Sheet 1 (stations 0 to 150 from x 1 at 1:5) and sheet 2 (150 to 300 from x 35), in the band y 0.5 to 2.5 with its grid.
+        Dim drawn = run()
+        Assert.Equal({"OBJECT: 5 1.1 0 13 1.5 0 23 1.3 0 31 1.53 0", "OBJECT: 35 1.53 0 41 1.7 0 57 0.9 0"}, graph(drawn))
+        Assert.Contains("GRID1: 1 2.5 0 31 2.5 0", drawn)
+        Assert.Equal(4L, CLng(Scalar("SELECT count(*) FROM Datum WHERE Datum = 0 AND RefTable_ID = (SELECT GVID FROM GVTable)", prj)))
+
+        Ctl(Of CheckEdit)(gv, "cbUserDatum").Checked = True
+        Click(Ctl(Of Control)(gv, "cmdDatums"))
+        Dim d = Opened(Of Skyline.frmDatums)()
+        Assert.Equal({"Depth"}, Ctl(Of ListBoxControl)(d, "lbgv").Items.Cast(Of Object)().Select(Function(o) CStr(o)))
+        Ctl(Of ComboBoxEdit)(d, "cbSheets").SelectedIndex = 0
+        Ctl(Of ListBoxControl)(d, "lbgv").SelectedIndex = 0
+        Ctl(Of TextEdit)(d, "tbDatum").Text = "2"
+        Click(Ctl(Of Control)(d, "cmdsave"))
+        Assert.Equal({"OBJECT: 5 0.7 0 13 1.1 0 23 0.9 0 31 1.13 0", "OBJECT: 35 1.53 0 41 1.7 0 57 0.9 0"}, graph(run()))
+
+        Scalar("UPDATE [GVTable] SET GVType = 1", prj)
+        Assert.Equal({"5 0.7 0 5 0.5 0", "13 1.1 0 13 0.5 0", "23 0.9 0 23 0.5 0", "31 1.13 0 31 0.5 0", "35 1.53 0 35 0.5 0", "41 1.7 0 41 0.5 0", "57 0.9 0 57 0.5 0"}.Select(Function(b) "OBJECT: " & b), graph(run()))
+    End Sub
+
     ' The border page: the seeded border deleted, one added with its template drawing and draw area; New Group then
     ' cuts the centerline by that draw area, and Sheets draws each sheet's border and plan view with it.
     <Fact>
