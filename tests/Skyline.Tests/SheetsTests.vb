@@ -53,6 +53,11 @@ Public Class SheetsTests
         G("ProjectID") = 1L : G("alignID") = 1L : G("GroupID") = 1L : G("BorderID") = 1 : G("GroupScale") = 10.0 : G("MastDWG") = "CL-1.dwg"
         HostSession.EchoToConsole = False
         HostSession.NewSession()
+        ' The form keeps its choices (the border among them) in the registry, which outlives another test's database.
+        Try
+            DeleteSetting("AlignmentDB", "SheetExtract")
+        Catch
+        End Try
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
