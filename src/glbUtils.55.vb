@@ -220,7 +220,7 @@ changeError:
                 Dim just As AttachmentPoint = GetAcadTextAlignment(txtS.Just, AttachmentPoint.BottomLeft)
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
                 ' Each pass labels the segment from point n to point n+1.
-                For n = 0 To maxPoint - 2
+                For n = 0 To maxPoint - 1
                     ' Points with a zero display flag in row 3 are skipped when only displayed PIs
                     ' are wanted, and point numbering leaves out the first point.
                     If (onlyDisplayPIs AndAlso alignPTs(3, n) = 0) OrElse (annoType = AnnotationType.Number AndAlso (n = 0 OrElse n = maxPoint - 1)) Then GoTo nextNum

@@ -586,6 +586,25 @@ Public Class RoutineTests
         Assert.False(Erased(untagged))
         Assert.False(Erased(elsewhere))
     End Sub
+
+    ' AnnotateRoute has no button: it is called on the chosen centerline, here one of three segments.
+    <Fact>
+    Public Sub AnnotateRoute_LabelsEachSegmentWithItsBearingOverItsDistance()
+        Exec("DELETE FROM [Point]",
+             "INSERT INTO [Point] (AID, Type, Station, StaDisplay, x, Y, z, Bulge) VALUES (1, 0, 0, 1, 0, 0, 0, 0), (1, 0, 100, 1, 100, 0, 0, 0), (1, 0, 250, 1, 250, 0, 0, 0), (1, 0, 462.13, 1, 400, 150, 0, 0)")
+        Switchboard()
+        Assert.True(New Skyline.glbUtils().AnnotateRoute())
+        Dim doc = Core.Application.DocumentManager.MdiActiveDocument
+        Dim texts As New List(Of String)
+        Using tr = doc.TransactionManager.StartTransaction()
+            For Each id As ObjectId In CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(doc.Database), OpenMode.ForRead), BlockTableRecord)
+                Dim t = TryCast(tr.GetObject(id, OpenMode.ForRead), DBText)
+                If t IsNot Nothing Then texts.Add(t.TextString)
+            Next
+        End Using
+        Assert.Equal({"100", "150", "212", "E", "E", "N 45%%d E"}, texts.OrderBy(Function(t) t, StringComparer.Ordinal).ToArray())
+        Assert.Contains(_boxes, Function(b) b.Contains("Annotate Alignment"))
+    End Sub
     ' The crossing rules: the MELVOVO_LD_052412 tag overrides the layer's code and description, each crossing of one
     ' entity is a row at its own station, and a polyline above elevation 0 is a Type 21 crossing.
     <Fact>
