@@ -168,7 +168,10 @@ Partial Public Module AcadUtil
                                             enc.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(bms))
                                             enc.Save(strm)
                                             ldrbmp = New System.Drawing.Bitmap(strm)
-                                            ldrbmp = ResizeImage(ldrbmp, 90, 40)
+                                            Using origbmp As System.Drawing.Bitmap = ldrbmp
+                                                ldrbmp = ResizeImage(ldrbmp, 90, 40)
+                                            End Using
+                                            ldrbmp.Dispose()
                                             Dim defcolor As Color = Color.FromColorIndex(ColorMethod.ByColor, 7)
                                             Dim defc As System.Drawing.Color = System.Drawing.Color.FromArgb(0, 0, 0)
                                         End Using
@@ -199,10 +202,11 @@ Partial Public Module AcadUtil
         Dim mydwg = Application.DocumentManager.MdiActiveDocument
         Dim dbasextract = mydwg.Database
         Dim vpTable2 As ViewportTable
-        Dim viewporttable As Viewport
+        Dim viewporttable As ViewportTableRecord
+        Dim docLock As DocumentLock = Nothing
         Using myTrans As Transaction = dbasextract.TransactionManager.StartTransaction
             Try
-                mydwg.LockDocument()
+                docLock = mydwg.LockDocument()
                 Dim vpTable As ViewportTable = myTrans.GetObject(dbasextract.ViewportTableId, OpenMode.ForRead)
                 ' The result is the null ObjectId unless the name exists. Since the loop never
                 ' exits early, the last matching record wins.
@@ -213,7 +217,7 @@ Partial Public Module AcadUtil
                             While VptRcrd.MoveNext
                                 System.Windows.Forms.Application.DoEvents()
                                 viewporttable = resbuf_trans.GetObject(VptRcrd.Current, OpenMode.ForRead)
-                                If viewporttable.BlockName = vpname Then
+                                If String.Equals(viewporttable.Name, vpname, StringComparison.OrdinalIgnoreCase) Then
                                     GetVPObjectID = VptRcrd.Current
                                 End If
                             End While
@@ -225,6 +229,7 @@ Partial Public Module AcadUtil
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Finally
                 mydwg.LockMode(False)
+                If docLock IsNot Nothing Then docLock.Dispose()
             End Try
         End Using
     End Function
@@ -249,7 +254,7 @@ Partial Public Module AcadUtil
                     ' "KEY"), (1000 "42") and searchvalue "KEY", the result is {"1000", "42"}.
                     ' Both elements stay Nothing when there is no match or the match is the last
                     ' item.
-                    If typedVal.Value = searchvalue Then
+                    If Convert.ToString(typedVal.Value) = searchvalue Then
                         foundvalue = True
                     Else
                         If foundvalue = True Then
@@ -261,13 +266,14 @@ Partial Public Module AcadUtil
                         End If
                     End If
                 End While
+                rbXData.Dispose()
             End If
         End Using
         Return rtnarray
     End Function
 
     Public Sub HighlightEntity(ByVal ent As Entity, ByVal highlight As Boolean)
-        Using currentWorkingDatabase As Database = HostApplicationServices.WorkingDatabase
+        Dim currentWorkingDatabase As Database = HostApplicationServices.WorkingDatabase
             Using myTrans As Transaction = Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction
                 Dim myDoc = Application.DocumentManager.MdiActiveDocument
                 Dim ed As Editor = myDoc.Editor
@@ -283,7 +289,6 @@ Partial Public Module AcadUtil
                 End If
 
             End Using
-        End Using
     End Sub
 
     Public Sub ImportBlock(ByVal BlockFile As String, ByVal BlockName As String, Optional ByVal myDwg As Autodesk.AutoCAD.ApplicationServices.Document = Nothing)
@@ -298,12 +303,14 @@ Partial Public Module AcadUtil
 
             Dim dbExtract As Database = myDwg.Database
 
-            ' The file is opened for shared reading, with code-page conversion allowed.
-            ExtractDB.ReadDwgFile(BlockFile, FileShare.Read, True, "")
-            ' Update Block with new file
-            dbExtract.Insert(BlockName, ExtractDB, True)
-
-            ExtractDB.Dispose()
+            Try
+                ' The file is opened for shared reading, with code-page conversion allowed.
+                ExtractDB.ReadDwgFile(BlockFile, FileShare.Read, True, "")
+                ' Update Block with new file
+                dbExtract.Insert(BlockName, ExtractDB, True)
+            Finally
+                ExtractDB.Dispose()
+            End Try
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox(String.Format("ImportBlock Error - {0}", ex.Message))
