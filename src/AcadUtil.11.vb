@@ -20,9 +20,10 @@ Partial Public Module AcadUtil
         Dim mtxt As MText
         Dim objectID As ObjectId
         Dim matReverseRotate As Matrix3d = New Matrix3d
+        Dim docLock As DocumentLock = Nothing
         Using acidTrans As Transaction = ThisDrawing.TransactionManager.StartTransaction
             Try
-                ThisDrawing.LockDocument()
+                docLock = ThisDrawing.LockDocument()
                 Dim readMode As OpenMode = OpenMode.ForRead
 
                 ' Create a reference to the paper space BlockTableRecord object
@@ -107,10 +108,10 @@ Partial Public Module AcadUtil
                 End If
 
 
-                ' The rotation about npoint runs before the shift, so the shift below stays along
-                ' world X and does not follow the rotated baseline.
-                mtxt.TransformBy(Matrix3d.Rotation(DegreesToRadians(iRotationAngle), Vector3d.ZAxis, npoint))
+                ' The shift runs before the rotation about npoint, so the shift follows the
+                ' rotated baseline.
                 mtxt.TransformBy(Matrix3d.Displacement(displacementvector))
+                mtxt.TransformBy(Matrix3d.Rotation(DegreesToRadians(iRotationAngle), Vector3d.ZAxis, npoint))
                 objectID = oBTR.AppendEntity(mtxt)
                 acidTrans.AddNewlyCreatedDBObject(mtxt, True)
                 ' Save the changes and dispose of the transaction
@@ -119,7 +120,7 @@ Partial Public Module AcadUtil
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Finally
-                ThisDrawing.LockMode(False)
+                If docLock IsNot Nothing Then docLock.Dispose()
             End Try
         End Using
         GC.Collect()
@@ -238,8 +239,8 @@ Partial Public Module AcadUtil
             ' Do the scaling first
             Dim matTemp As Matrix3d = Matrix3d.Displacement(Point3d.Origin - ptCenterPt)
             ' PreMultiplyBy applies its argument after the matrix it is called on, so this moves
-            ' ptCenterPt to the origin and then scales about ptCenterPt.
-            matTemp = matTemp.PreMultiplyBy(Matrix3d.Scaling(dViewRatio, ptCenterPt))
+            ' ptCenterPt to the origin and then scales about the origin.
+            matTemp = matTemp.PreMultiplyBy(Matrix3d.Scaling(dViewRatio, Point3d.Origin))
 
             ' Translate back to the center (but sitting on the plan)
             Dim matPlanToVpCenter As Matrix3d = Matrix3d.Displacement(ptCenter - Point3d.Origin)
@@ -304,9 +305,8 @@ Partial Public Module AcadUtil
             Return matModelToView
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-            ' Callers get the structure's default value instead of an exception, and PaperToModel
-            ' inverts whatever is returned here.
-            Return Nothing
+            ' Callers get the exception rather than a matrix that PaperToModel could not invert.
+            Throw
         End Try
     End Function
     Public Sub ModifyStyle(name As String, FontName As String)
@@ -333,6 +333,7 @@ Partial Public Module AcadUtil
                 Next
                 trans.Commit()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Throw
             End Try
         End Using
     End Sub
@@ -358,8 +359,7 @@ Partial Public Module AcadUtil
             ' defaults of zero, the entity is not moved.
             displacementvector = npointlocation.GetVectorTo(New Point3d(XVal, YVal, ZVal))
 
-            ent.TransformBy(Matrix3d.Displacement(displacementvector))
-            oBTR.AppendEntity(ent)
+            ent2.TransformBy(Matrix3d.Displacement(displacementvector))
             ent2.DowngradeOpen()
 
             ' Commit the changes
@@ -383,7 +383,7 @@ Partial Public Module AcadUtil
         Try
             Dim docmgr As DocumentCollection = Application.DocumentManager
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-            Dim db As Database = doc.Database
+            Dim db As Database = If(doc IsNot Nothing, doc.Database, Nothing)
             If isreadonly = False Then
                 docmgr.Open(dwgname, False)
             Else
