@@ -102,7 +102,7 @@ Partial Public Module AcadUtil
             Using tr As Transaction = db.TransactionManager.StartTransaction
                 Try
                     selres = ed.SelectCrossingPolygon(pntCol)
-                    If selres.Value.GetObjectIds.Count > 0 Then
+                    If selres.Status = PromptStatus.OK AndAlso selres.Value.GetObjectIds.Count > 0 Then
                         For Each id As ObjectId In selres.Value.GetObjectIds
                             col.Add(id)
                         Next
@@ -135,6 +135,7 @@ Partial Public Module AcadUtil
                         ' BYLAYER and BYBLOCK are skipped because they are not real line types.
                         If ltr.Name.ToUpper = "BYLAYER" = False And ltr.Name.ToUpper = "BYBLOCK" = False Then
                             If filter.IndexOf(ltr.Name) < 0 Then
+                                sourceimage = Nothing
                                 For X = 0 To DrawingLayers.Count - 1
                                     ' The image comes from the first DrawingLayers entry with the
                                     ' same line type name.
@@ -262,7 +263,7 @@ Partial Public Module AcadUtil
             pntCol.Add(New Point3d(Extents.MinPoint.X, Extents.MaxPoint.Y, 0.0))
             pntCol.Add(Extents.MaxPoint)
             pntCol.Add(New Point3d(Extents.MaxPoint.X, Extents.MinPoint.Y, 0.0))
-            Dim Selection As ObservableCollection(Of ObjectId) = AcadUtil.SelectByCrossing(pntCol)
+            Dim Selection As ObservableCollection(Of ObjectId) = If(AcadUtil.SelectByCrossing(pntCol), New ObservableCollection(Of ObjectId))
             For X = 0 To Selection.Count - 1
                 If Selection.Count > 0 Then
                     If Selection(X) <> ent.ObjectId Then
@@ -302,7 +303,7 @@ Partial Public Module AcadUtil
                 pntCol.Add(New Point3d(Extents.MinPoint.X, Extents.MaxPoint.Y, 0.0))
                 pntCol.Add(Extents.MaxPoint)
                 pntCol.Add(New Point3d(Extents.MaxPoint.X, Extents.MinPoint.Y, 0.0))
-                Dim Selection As ObservableCollection(Of ObjectId) = AcadUtil.SelectByCrossing(pntCol)
+                Dim Selection As ObservableCollection(Of ObjectId) = If(AcadUtil.SelectByCrossing(pntCol), New ObservableCollection(Of ObjectId))
                 Dim bfound As Boolean = False
                 For X = 0 To Selection.Count - 1
                     ' With more than one hit, every object other than the text decides the result.
