@@ -98,7 +98,7 @@ Partial Public Module AcadUtil
                                 Else
                                     vec = p3d.GetVectorTo(New Point3d(0, xdist, 0))
                                 End If
-                                retLensth = vec.X
+                                retLensth = vec.Y
                             End If
 
                             Dim ent1 As Entity = tr.GetObject(ent.ObjectId, OpenMode.ForRead)
@@ -337,7 +337,7 @@ Partial Public Module AcadUtil
                 Dim vpids As ObjectIdCollection = paperSpaceLayout.GetViewports()
                 Dim activeviewportid As ObjectId = ed.CurrentViewportObjectId
                 ' Only the first id that GetViewports returns is used. If there are none, vp stays
-                ' Nothing, the catch swallows the error, and the result is the origin.
+                ' Nothing and the error is passed on to the caller.
                 For Each currentvpid As ObjectId In vpids
                     vp = tr.GetObject(currentvpid, OpenMode.ForWrite)
                     Exit For
@@ -368,12 +368,14 @@ Partial Public Module AcadUtil
                 ' view coordinates, then is shifted and scaled onto paper. A world point at the
                 ' view centre lands on vp.CenterPoint.
                 Dim mspaceToPspaceTransfMat As Geometry.Matrix3d = pMatrix.PreMultiplyBy(mspaceToPspaceSCLMat)
-                'apply transformation matrix to convert to paperspace
-                pointOutput = pointInput.TransformBy(mspaceToPspaceROTMat)
+                'apply inverse transformation matrix to convert to modelspace
+                pointOutput = pointInput.TransformBy(mspaceToPspaceTransfMat.Inverse())
                 tr.Commit()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 ed.WriteMessage("Error: ")
+                Throw
             Catch ex As System.Exception
+                Throw
             Finally
                 GC.Collect()
             End Try
@@ -433,7 +435,7 @@ Partial Public Module AcadUtil
         Try
             Dim localDB As Database = HostApplicationServices.WorkingDatabase
             ' Each recursive call starts its own transaction while the caller's is still open.
-            ' Every exception is swallowed without a message.
+            ' Every exception is passed on to the caller.
             Using localTransaction As Transaction = localDB.TransactionManager.StartTransaction
                 Dim blockTableRecord As BlockTableRecord = DirectCast(localTransaction.GetObject(btRecordId, OpenMode.ForRead), BlockTableRecord)
                 For Each objId As ObjectId In blockTableRecord
@@ -470,7 +472,9 @@ Partial Public Module AcadUtil
                 localTransaction.Commit()
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Throw
         Catch ex As System.Exception
+            Throw
         End Try
 
     End Sub
