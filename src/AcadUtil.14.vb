@@ -13,6 +13,7 @@ Partial Public Module AcadUtil
 	' Attributes are contained within a block which is within a block which is in the dwg.
 	Public Function UpdateAttributesInBlock(ByVal btrId As ObjectId, ByVal blockhandle As String,
 	ByVal blockName As String, ByVal attbName As String, ByVal attbValue As String) As Integer
+		Dim updated As Integer = 0
 		Try
 			Dim acDoc As Document = Application.DocumentManager.MdiActiveDocument
 			Using tr As Transaction = acDoc.TransactionManager.StartTransaction()
@@ -37,6 +38,7 @@ Partial Public Module AcadUtil
 											ar.UpgradeOpen()
 											ar.TextString = attbValue
 											ar.DowngradeOpen()
+											updated += 1
 										End If
 									End If
 								Next
@@ -47,8 +49,11 @@ Partial Public Module AcadUtil
 				' Without a commit, disposing the transaction would discard the attribute edits.
 				tr.Commit()
 			End Using
+			Return updated
 		Catch ex As Autodesk.AutoCAD.Runtime.Exception
+			Return 0
 		Catch ex As System.Exception
+			Return 0
 		End Try
 	End Function
 
@@ -76,7 +81,9 @@ Partial Public Module AcadUtil
 			' Regen redraws the changed attribute text.
 			ed.Regen()
 		Catch ex As Autodesk.AutoCAD.Runtime.Exception
+			Throw
 		Catch ex As System.Exception
+			Throw
 		End Try
 	End Sub
 
@@ -136,7 +143,7 @@ Partial Public Module AcadUtil
 		Using trans As Transaction = db.TransactionManager.StartTransaction()
 			Dim ent As Entity = trans.GetObject(objid, OpenMode.ForWrite)
 			If Not Read Then
-				Dim rat As RegAppTable = trans.GetObject(db.RegAppTableId, OpenMode.ForWrite)
+				Dim rat As RegAppTable = trans.GetObject(db.RegAppTableId, OpenMode.ForRead)
 				' An application name must be registered before xdata under that name can be
 				' attached.
 				If Not rat.Has(appName) Then
@@ -155,6 +162,7 @@ Partial Public Module AcadUtil
 					rb.Add(New TypedValue(1000, xdataStr))
 					ent.XData = rb
 				End Using
+				rb = ent.GetXDataForApplication(appName)
 
 				trans.Commit()
 			Else
