@@ -17,7 +17,7 @@ Imports Autodesk.AutoCAD.ApplicationServices.Application
 
 Partial Public Module AcadUtil
     ''' <summary>
-    ''' The layout called lytname is made current, and the first Viewport found in its block record
+    ''' The layout called lytname is made current, and the first floating Viewport found in its block record
     ''' gets a custom scale of 1/scale. That viewport then becomes the active one. If no layout has
     ''' that name, nothing changes, but the transaction still commits. The scale must be non-zero.
     ''' </summary>
@@ -37,12 +37,12 @@ Partial Public Module AcadUtil
                             ' refers to one of its viewports.
                             Autodesk.AutoCAD.DatabaseServices.LayoutManager.Current.CurrentLayout = lay.LayoutName
                             Dim spacerec As BlockTableRecord = TryCast(tr.GetObject(lay.BlockTableRecordId, OpenMode.ForRead), BlockTableRecord)
-                            ' Only the first Viewport entity met in this record is changed,
+                            ' Only the first floating Viewport entity met in this record is changed,
                             ' because Exit For leaves the loop after it.
                             For Each objid As ObjectId In spacerec
                                 Dim vp As Viewport = TryCast(tr.GetObject(objid, OpenMode.ForRead), Viewport)
 
-                                If vp IsNot Nothing Then
+                                If vp IsNot Nothing AndAlso vp.Number <> 1 Then
                                     ' The viewport was opened ForRead, so it must be upgraded
                                     ' before its properties can be written.
                                     vp.UpgradeOpen()
