@@ -54,7 +54,7 @@ Partial Public Module AcadUtil
 
                 If acDbDic.Contains(ItemTextStyle) = True Then
                     acTblStyId = acDbDic.GetAt(ItemTextStyle)
-                End If
+                Else
 
                 Dim acTblSty As TableStyle = New TableStyle()
                 ' The dictionary was opened for read, so it must be upgraded before SetAt, then
@@ -63,10 +63,15 @@ Partial Public Module AcadUtil
                 acTblStyId = acDbDic.SetAt(ItemTextStyle, acTblSty)
                 tr.AddNewlyCreatedDBObject(acTblSty, True)
                 acDbDic.DowngradeOpen()
+                End If
+
+                Dim acTxtStyTbl As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForRead)
+                Dim acTxtStyId As ObjectId = db.Textstyle
+                If acTxtStyTbl.Has(ItemTextStyle) Then acTxtStyId = acTxtStyTbl(ItemTextStyle)
 
                 ' Create the table object and set its properties
                 Dim acTbl As Table = New Table()
-                ' Every cell below reuses this id as its TextStyleId.
+                ' Every cell below uses acTxtStyId as its TextStyleId.
                 acTbl.TableStyle = acTblStyId
 
                 acTbl.Width = 3.0
@@ -102,7 +107,7 @@ Partial Public Module AcadUtil
 
 
                 acTbl.Cells(0, 0).TextHeight = 0.125
-                acTbl.Cells(0, 0).TextStyleId = acTblStyId
+                acTbl.Cells(0, 0).TextStyleId = acTxtStyId
                 acTbl.Cells(0, 0).Alignment = CellAlignment.MiddleCenter
                 For Each ct As Dictionary(Of String, String) In tblcontents
 
@@ -123,18 +128,18 @@ Partial Public Module AcadUtil
                     If cnt = 1 Then celalign = CellAlignment.MiddleCenter
                     acTbl.Cells(cnt, 0).TextString = lab
                     acTbl.Cells(cnt, 0).TextHeight = textsize
-                    acTbl.Cells(cnt, 0).TextStyleId = acTblStyId
+                    acTbl.Cells(cnt, 0).TextStyleId = acTxtStyId
                     acTbl.Cells(cnt, 0).Alignment = CellAlignment.MiddleCenter
 
                     acTbl.Cells(cnt, 1).TextHeight = textsize
                     acTbl.Cells(cnt, 1).TextString = bear
-                    acTbl.Cells(cnt, 1).TextStyleId = acTblStyId
+                    acTbl.Cells(cnt, 1).TextStyleId = acTxtStyId
                     acTbl.Cells(cnt, 1).Alignment = celalign
 
                     If quad <> "" Then
                         acTbl.Cells(cnt, 2).TextHeight = textsize
                         acTbl.Cells(cnt, 2).TextString = quad
-                        acTbl.Cells(cnt, 2).TextStyleId = acTblStyId
+                        acTbl.Cells(cnt, 2).TextStyleId = acTxtStyId
                         acTbl.Cells(cnt, 2).Alignment = celalign
                         ' Column 2 gets its narrow width only once a quadrant has actually been
                         ' written.
@@ -147,7 +152,7 @@ Partial Public Module AcadUtil
                 acTbl.GenerateLayout()
 
                 'get layer
-                If Not DoesLayoutExist(drawlayer) Then
+                If Not BSD_Acad_Utilities.DoesLayerExist(drawlayer) Then
                     BSD_Acad_Utilities.CreateLayer(drawlayer, 0, "Continuous")
                 End If
                 acTbl.Layer = drawlayer
@@ -175,10 +180,11 @@ Partial Public Module AcadUtil
     Public Function CreateTextStyle(name As String, FontName As String, Optional FontHeight As Double = 0, Optional oblique As Double = 0, Optional FontWidth As Double = 1.0) As ObjectId
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
+        Dim docLock As DocumentLock = Nothing
         Try
             ' A trailing ".shx" is stripped in any case, so "romans.SHX" becomes "romans".
             If FontName.ToUpper.EndsWith(".SHX") Then FontName = FontName.Substring(0, FontName.Length - 4)
-            doc.LockDocument()
+            docLock = doc.LockDocument()
             Dim db As Database = doc.Database
             Using tr As Transaction = db.TransactionManager.StartTransaction
                 Dim acTxtStyTbl As TextStyleTable = tr.GetObject(db.TextStyleTableId, OpenMode.ForWrite)
@@ -212,12 +218,11 @@ Partial Public Module AcadUtil
                     db.Textstyle = txtStyId
                 End If
                 tr.Commit()
-                db.Dispose()
                 Return txtStyId
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         Finally
-            doc.LockMode(False)
+            If docLock IsNot Nothing Then docLock.Dispose()
         End Try
 
     End Function
@@ -235,10 +240,11 @@ Partial Public Module AcadUtil
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
+        Dim docLock As DocumentLock = Nothing
         Using tr As Transaction = db.TransactionManager.StartTransaction()
 
             Try
-                doc.LockDocument()
+                docLock = doc.LockDocument()
 
                 Dim acBlkTbl As BlockTable
 
@@ -261,10 +267,10 @@ Partial Public Module AcadUtil
                     acVport.ViewDirection = New Vector3d(0, 0, 1)
 
                     'get layer
-                    If Not BSD_Acad_Utilities.DoesLayerExist(DrawLayer) Then
+                    If DrawLayer <> "" AndAlso Not BSD_Acad_Utilities.DoesLayerExist(DrawLayer) Then
                         BSD_Acad_Utilities.CreateLayer(DrawLayer, 0, "Continuous")
                     End If
-                    acVport.Layer = DrawLayer
+                    If DrawLayer <> "" Then acVport.Layer = DrawLayer
 
                     ' Add it to the block table record
                     acBlkTblRec.AppendEntity(acVport)
@@ -296,7 +302,7 @@ Partial Public Module AcadUtil
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 tr.Abort()
             Finally
-                doc.LockMode(False)
+                If docLock IsNot Nothing Then docLock.Dispose()
             End Try
 
         End Using
@@ -375,7 +381,7 @@ Partial Public Module AcadUtil
                 ' Get the layout dictionary of the current database
                 Dim layoutDict As DBDictionary = tr.GetObject(db.LayoutDictionaryId, OpenMode.ForRead)
 
-                For Each entry As DictionaryEntry In layoutDict ' Get the layout object
+                For Each entry As DBDictionaryEntry In layoutDict ' Get the layout object
                     Dim lay As Layout = tr.GetObject(entry.Value, OpenMode.ForRead)
                     ' Open the associated block table record
                     Dim btr As BlockTableRecord = tr.GetObject(lay.BlockTableRecordId, OpenMode.ForWrite)
@@ -388,8 +394,9 @@ Partial Public Module AcadUtil
                                 Dim br As BlockReference = CType(ent, BlockReference)
                                 If br.Name = dwgname Then
                                     br.Erase()
-                                    btr.Erase()
-                                    btr.IsUnloaded = True
+                                    Dim blkDef As BlockTableRecord = tr.GetObject(br.BlockTableRecord, OpenMode.ForWrite)
+                                    blkDef.IsUnloaded = True
+                                    blkDef.Erase()
                                     ' Commit happens only on a match. When nothing matches, the
                                     ' transaction is disposed uncommitted in the Finally block,
                                     ' which rolls it back.
@@ -496,13 +503,14 @@ Partial Public Module AcadUtil
         Try
             Dim doc As Document = Application.DocumentManager.MdiActiveDocument
             Dim db As Database = doc.Database
+            Dim docLock As DocumentLock = Nothing
 
             ' Use a transaction to wrap database operations
             Using tr As Transaction = db.TransactionManager.StartTransaction()
 
                 Try
                     ' Lock the document
-                    doc.LockDocument()
+                    docLock = doc.LockDocument()
 
                     ' Access the block table
                     Dim blkTbl As BlockTable = db.BlockTableId.GetObject(OpenMode.ForRead)
@@ -526,7 +534,7 @@ Partial Public Module AcadUtil
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
                 Finally
-                    doc.LockMode(False)
+                    If docLock IsNot Nothing Then docLock.Dispose()
                 End Try
             End Using
         Catch ex As System.Exception
