@@ -34,9 +34,10 @@ Partial Public Module AcadUtil
             Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction()
                 ' A runtime exception returns before Commit, so disposing acTrans rolls back
                 ' every erase made so far: all or nothing. Callers get no signal either way.
+                Dim acLckDoc As DocumentLock = Nothing
                 Try
                     ' Open the Block table for read
-                    acDoc.LockDocument()
+                    acLckDoc = acDoc.LockDocument()
                     Dim acBlkTbl As BlockTable
                     acBlkTbl = acCurDb.BlockTableId.GetObject(OpenMode.ForRead)
 
@@ -69,6 +70,7 @@ Partial Public Module AcadUtil
                     Return
                 Finally
                     acDoc.LockMode(False)
+                    If acLckDoc IsNot Nothing Then acLckDoc.Dispose()
                 End Try
             End Using
         Catch ew As System.Exception
@@ -154,7 +156,7 @@ Partial Public Module AcadUtil
 
         Dim acEnt As Entity
         For zx As Integer = 0 To AllObjectIDArray.Length - 1
-            acEnt = AllObjectIDArray(zx).GetObject(OpenMode.ForWrite)
+            acEnt = AllObjectIDArray(zx).GetObject(OpenMode.ForRead)
 
             Dim acResBuf As ResultBuffer
             acResBuf = acEnt.GetXDataForApplication(appname)
@@ -171,6 +173,7 @@ Partial Public Module AcadUtil
                             If tv.Value = xdatastr Then
                                 acEnt.UpgradeOpen()
                                 acEnt.Erase()
+                                Exit For
                             End If
                     End Select
 
@@ -197,7 +200,7 @@ Partial Public Module AcadUtil
 
         Try
             Using objTrans As Transaction = acCurDb.TransactionManager.StartTransaction
-                ' The lock is released before Commit because this Using closes first. Both
+                ' Commit runs before this Using closes and releases the lock. Both
                 ' happen before the transaction is disposed.
                 Using acLckDoc As DocumentLock = Core.Application.DocumentManager.MdiActiveDocument.LockDocument()
                     Dim dbDic As DBDictionary = objTrans.GetObject(acCurDb.GroupDictionaryId, OpenMode.ForWrite)
@@ -222,6 +225,7 @@ Partial Public Module AcadUtil
                                                     Case DxfCode.ExtendedDataAsciiString
                                                         If tv.Value = xdataStr Then
                                                             acEnt.Erase()
+                                                            Exit For
                                                         End If
                                                 End Select
 
@@ -240,8 +244,8 @@ Partial Public Module AcadUtil
                         End If
                     Next
 
+                    objTrans.Commit()
                 End Using
-                objTrans.Commit()
             End Using
             ' Any exception skips this line and Commit, so the result stays False and nothing
             ' is changed.
@@ -428,6 +432,7 @@ Partial Public Module AcadUtil
                                             If tv.Value = xdataStr Then
                                                 Dim acEnti As Entity = item1.GetObject(OpenMode.ForWrite)
                                                 acEnti.Erase()
+                                                Exit For
                                             End If
                                     End Select
 
@@ -435,10 +440,10 @@ Partial Public Module AcadUtil
                             End If
                         Next
 
+                        ' Commit comes before the lock's Using closes, as in
+                        ' DeleteGroupEntityByXData.
+                        acTrans.Commit()
                     End Using
-                    ' Commit comes after the lock's Using has closed, as in
-                    ' DeleteGroupEntityByXData.
-                    acTrans.Commit()
                     DeleteLayoutEntityByXData = True
                 End Using
             End If
