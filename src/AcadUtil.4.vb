@@ -28,8 +28,9 @@ Partial Public Module AcadUtil
 
             ' Start a transaction
             Using oTr As Transaction = oDb.TransactionManager.StartTransaction()
+                Dim oLock As DocumentLock = Nothing
                 Try
-                    oLockDoc.LockDocument()
+                    oLock = oLockDoc.LockDocument()
                     'Access the Layout Manager
                     Dim oLytMgr As LayoutManager = LayoutManager.Current
 
@@ -89,6 +90,7 @@ Partial Public Module AcadUtil
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 Finally
                     oLockDoc.LockMode(False)
+                    If oLock IsNot Nothing Then oLock.Dispose()
                 End Try
 
             End Using
@@ -113,8 +115,9 @@ Partial Public Module AcadUtil
 
             ' Start a transaction
             Using oTr As Transaction = oDb.TransactionManager.StartTransaction()
+                Dim oLock As DocumentLock = Nothing
                 Try
-                    oLockDoc.LockDocument()
+                    oLock = oLockDoc.LockDocument()
                     Dim bt As BlockTable = oTr.GetObject(oDb.BlockTableId, OpenMode.ForRead)
                     Dim btr As BlockTableRecord
 
@@ -139,6 +142,7 @@ Partial Public Module AcadUtil
                     Return False
                 Finally
                     oLockDoc.LockMode(False)
+                    If oLock IsNot Nothing Then oLock.Dispose()
                 End Try
             End Using
 
@@ -170,7 +174,7 @@ Partial Public Module AcadUtil
             ' The user picks two points and the measured value is shown in an alert dialog;
             ' any error is ignored.
             Dim pneDistance As PromptDoubleResult = oDoc.Editor.GetDistance("" & vbLf & "Pick two points: ")
-            Application.ShowAlertDialog(vbLf & "Distance between points: " & pneDistance.Value.ToString())
+            If pneDistance.Status = PromptStatus.OK Then Application.ShowAlertDialog(vbLf & "Distance between points: " & pneDistance.Value.ToString())
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
         Catch ex As System.Exception
@@ -252,8 +256,9 @@ Partial Public Module AcadUtil
             Dim iDb As Database = iDoc.Database
 
             Using iTrans As Transaction = iDoc.TransactionManager.StartTransaction()
+                Dim iLock As DocumentLock = Nothing
                 Try
-                    iDoc.LockDocument()
+                    iLock = iDoc.LockDocument()
                     ' When pline is Nothing, pnts is required; if both are Nothing the loop
                     ' throws and 0 is returned.
                     If IsNothing(pline) Then
@@ -276,7 +281,9 @@ Partial Public Module AcadUtil
                             iPLine.AppendVertex(iVert)
                             iTrans.AddNewlyCreatedDBObject(iVert, True)
                         Next
-                        Return GetDistanceFromNearestPoint(pt, pnts)
+                        DistatPnt = GetDistanceFromNearestPoint(pt, pline:=iPLine)
+                        iTrans.Commit()
+                        Return DistatPnt
                     Else
                         iPLine = pline
                         Return GetDistanceFromNearestPoint(pt, pline:=iPLine)
@@ -286,6 +293,7 @@ Partial Public Module AcadUtil
 
                 Finally
                     iDoc.LockMode(False)
+                    If iLock IsNot Nothing Then iLock.Dispose()
                 End Try
 
             End Using
@@ -313,8 +321,9 @@ Partial Public Module AcadUtil
             Dim iDb As Database = iDoc.Database
 
             Using iTrans As Transaction = iDoc.TransactionManager.StartTransaction()
+                Dim iLock As DocumentLock = Nothing
                 Try
-                    iDoc.LockDocument()
+                    iLock = iDoc.LockDocument()
                     If IsNothing(pline) Then
                         Dim acBlkTbl As BlockTable
                         acBlkTbl = iTrans.GetObject(iDb.BlockTableId,
@@ -359,6 +368,7 @@ Partial Public Module AcadUtil
                     iTrans.Abort()
                 Finally
                     iDoc.LockMode(False)
+                    If iLock IsNot Nothing Then iLock.Dispose()
                 End Try
 
             End Using
@@ -411,9 +421,10 @@ Partial Public Module AcadUtil
         ' Also replaces Globals.workingDocument with the current document as a side effect.
         Globals.workingDocument = GetCurrentDocument()
         Dim doc As Document = Globals.workingDocument
+        Dim docLock As DocumentLock = Nothing
         Try
             'Lock the document
-            doc.LockDocument()
+            docLock = doc.LockDocument()
 
             db = doc.Database
 
@@ -434,6 +445,7 @@ Partial Public Module AcadUtil
         Finally
             'Unlock the document
             doc.LockMode(False)
+            If docLock IsNot Nothing Then docLock.Dispose()
         End Try
 
         Return olayerNames
