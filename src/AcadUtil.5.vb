@@ -41,9 +41,10 @@ Partial Public Module AcadUtil
             Dim db As Database = doc.Database
 
             Using acTrans As Transaction = doc.TransactionManager.StartTransaction()
+                Dim docLock As DocumentLock = Nothing
                 Try
                     'lock current document
-                    doc.LockDocument()
+                    docLock = doc.LockDocument()
                     If IsNothing(pline) Then
                         'Open the Block table for read
                         Dim acBlkTbl As BlockTable
@@ -92,6 +93,7 @@ Partial Public Module AcadUtil
                     'failed
                 Finally
                     doc.LockMode(False)
+                    If docLock IsNot Nothing Then docLock.Dispose()
                 End Try
             End Using
 
@@ -168,9 +170,10 @@ Partial Public Module AcadUtil
             Dim db As Database = doc.Database
 
             Using acTrans As Transaction = db.TransactionManager.StartTransaction
+                Dim docLock As DocumentLock = Nothing
                 Try
                     'lock current document
-                    doc.LockDocument()
+                    docLock = doc.LockDocument()
                     Using acDic As DBDictionary = TryCast(acTrans.GetObject(db.LayoutDictionaryId, OpenMode.ForRead), DBDictionary)
 
                         For Each entry As DBDictionaryEntry In acDic
@@ -187,6 +190,7 @@ Partial Public Module AcadUtil
                     'do Nothing
                 Finally
                     doc.LockMode(False)
+                    If docLock IsNot Nothing Then docLock.Dispose()
                 End Try
             End Using
 
@@ -324,7 +328,7 @@ Partial Public Module AcadUtil
                     ' Pumps the Windows message queue on each record so the UI keeps responding
                     ' during the scan.
                     System.Windows.Forms.Application.DoEvents()
-                    Dim acTextSty As TextStyleTableRecord = acTrans.GetObject(objID, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForWrite)
+                    Dim acTextSty As TextStyleTableRecord = acTrans.GetObject(objID, Autodesk.AutoCAD.DatabaseServices.OpenMode.ForRead)
 
 
                     ' Case-insensitive match. A Nothing stylename throws to the caller because
@@ -353,7 +357,7 @@ Partial Public Module AcadUtil
         Using acTrans As Transaction = doc.TransactionManager.StartTransaction()
 
             'lock current document
-            doc.LockDocument()
+            Dim docLock As DocumentLock = doc.LockDocument()
 
             Dim mline2d As Polyline = Nothing
             Try
@@ -407,6 +411,7 @@ Partial Public Module AcadUtil
                 Return Nothing
             Finally
                 doc.LockMode(False)
+                docLock.Dispose()
             End Try
         End Using
 
