@@ -75,13 +75,13 @@ Partial Public Module AcadUtil
                     .Associative = True
                     ' The angle is in radians, as everywhere in the AutoCAD API.
                     .PatternAngle = hatchangle
-                    .DowngradeOpen()
                 End With
 
                 ' Only the predefined "Solid" pattern takes the Default loop type. Every other
                 ' pattern is bounded as an External loop.
                 If HatchPattern <> "Solid" Then NewHatch.AppendLoop(HatchLoopTypes.External, objIdsHa) Else NewHatch.AppendLoop(HatchLoopTypes.Default, objIdsHa)
                 NewHatch.EvaluateHatch(True)
+                NewHatch.DowngradeOpen()
 
                 ' The boundary is erased only after EvaluateHatch has built the hatch geometry
                 ' from it.
@@ -199,7 +199,7 @@ Partial Public Module AcadUtil
         Dim db As Database = doc.Database
         Using aTrans As Transaction = doc.TransactionManager.StartTransaction()
             ' The document is locked so it can be changed from a Windows Forms context.
-            doc.LockDocument()
+            Dim docLock As DocumentLock = doc.LockDocument()
 
             Try
                 Dim bt As BlockTable = aTrans.GetObject(db.BlockTableId, OpenMode.ForRead)
@@ -264,6 +264,7 @@ Partial Public Module AcadUtil
                 Return Nothing
             Finally
                 doc.LockMode(False)
+                docLock.Dispose()
             End Try
 
         End Using
@@ -278,7 +279,7 @@ Partial Public Module AcadUtil
         Dim db As Database = doc.Database
 
         Using aTrans As Transaction = doc.TransactionManager.StartTransaction()
-            doc.LockDocument()
+            Dim docLock As DocumentLock = doc.LockDocument()
 
             Try
                 Dim bt As BlockTable = aTrans.GetObject(db.BlockTableId, OpenMode.ForRead)
@@ -334,6 +335,7 @@ Partial Public Module AcadUtil
                 Return Nothing
             Finally
                 doc.LockMode(False)
+                docLock.Dispose()
             End Try
 
         End Using
