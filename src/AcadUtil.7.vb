@@ -302,6 +302,7 @@ exitthefunction:
         addedWipeout.SetFrom(pts, New Vector3d(0, 0, 0.1))
         BlkTblRec.AppendEntity(addedWipeout)
         acTrans.AddNewlyCreatedDBObject(addedWipeout, True)
+        newWipeout = addedWipeout
 
         acTrans.Commit()
       End Using
@@ -349,11 +350,10 @@ exitthefunction:
     Try
       Dim acDoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
       Dim acDb As Database = acDoc.Database
-      Dim tr As Transaction = acDb.TransactionManager.StartTransaction()
-      Dim pl As Polyline = tr.GetObject(id, OpenMode.ForWrite)
+      Using tr As Transaction = acDb.TransactionManager.StartTransaction()
+      Dim pl As Polyline2d = TryCast(tr.GetObject(id, OpenMode.ForWrite), Polyline2d)
       If Not pl Is Nothing Then
 
-        Using tr
           ' The replacement goes into the same block as the original, whether that is model space,
           ' paper space or a block definition.
           Dim btr As BlockTableRecord = CType(tr.GetObject(pl.OwnerId, OpenMode.ForWrite), BlockTableRecord)
@@ -374,8 +374,8 @@ exitthefunction:
 
           tr.Commit()
 
-        End Using
       End If
+      End Using
     Catch ex As Autodesk.AutoCAD.Runtime.Exception
       ' On an AutoCAD error the message is shown and the function returns Nothing.
       MsgBox(ex.Message)
