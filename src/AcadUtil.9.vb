@@ -127,13 +127,15 @@ Partial Public Module AcadUtil
     Public Function BitmapImage2Bitmap(ByVal bitmapImage As System.Windows.Media.Imaging.BitmapImage) As System.Drawing.Bitmap
 
 
-        Dim memstream As System.IO.MemoryStream = New System.IO.MemoryStream()
-        Dim bmpEncoder As System.Windows.Media.Imaging.BitmapEncoder = New System.Windows.Media.Imaging.BmpBitmapEncoder()
-        bmpEncoder.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(bitmapImage))
-        bmpEncoder.Save(memstream)
+        Using memstream As System.IO.MemoryStream = New System.IO.MemoryStream()
+            Dim bmpEncoder As System.Windows.Media.Imaging.BitmapEncoder = New System.Windows.Media.Imaging.BmpBitmapEncoder()
+            bmpEncoder.Frames.Add(System.Windows.Media.Imaging.BitmapFrame.Create(bitmapImage))
+            bmpEncoder.Save(memstream)
 
-        Dim newImageBitmap As System.Drawing.Bitmap = New System.Drawing.Bitmap(memstream)
-        Return New System.Drawing.Bitmap(newImageBitmap)
+            Using newImageBitmap As System.Drawing.Bitmap = New System.Drawing.Bitmap(memstream)
+                Return New System.Drawing.Bitmap(newImageBitmap)
+            End Using
+        End Using
 
     End Function
     Public Function GetEntityByHandle(ByVal entityhandle As String) As Entity
@@ -150,9 +152,10 @@ Partial Public Module AcadUtil
             Dim objid As ObjectId = db.GetObjectId(False, hand, 0) 'Convert string to handle
 
             Using acTrans As Transaction = acDoc.TransactionManager.StartTransaction()
+                Dim docLock As DocumentLock = Nothing
                 Try
                     Dim acBlkRef As Entity
-                    acDoc.LockDocument()
+                    docLock = acDoc.LockDocument()
                     ' TryCast yields Nothing when the object is not an Entity.
                     acBlkRef = TryCast(acTrans.GetObject(objid, OpenMode.ForRead), Entity)
                     entres = acBlkRef
@@ -161,6 +164,7 @@ Partial Public Module AcadUtil
                 Catch exp As Autodesk.AutoCAD.Runtime.Exception
                 Finally
                     acDoc.LockMode(False)
+                    If docLock IsNot Nothing Then docLock.Dispose()
                 End Try
             End Using
 
@@ -269,9 +273,9 @@ Partial Public Module AcadUtil
                 Dim layertbl As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForRead)
                 For Each layerid As ObjectId In layertbl
 
-                    Dim layerrec As LayerTableRecord = tr.GetObject(layerid, OpenMode.ForWrite)
+                    Dim layerrec As LayerTableRecord = tr.GetObject(layerid, OpenMode.ForRead)
                     If layerrec.Name.ToUpper = name.ToUpper Then
-                        layertabrec = layerrec
+                        layertabrec = CType(layerrec.Clone(), LayerTableRecord)
                         Exit For
                     End If
                 Next
@@ -299,7 +303,7 @@ Partial Public Module AcadUtil
                 Dim layertbl As LayerTable = tr.GetObject(db.LayerTableId, OpenMode.ForRead)
                 For Each layerid As ObjectId In layertbl
 
-                    Dim layerrec As LayerTableRecord = tr.GetObject(layerid, OpenMode.ForWrite)
+                    Dim layerrec As LayerTableRecord = tr.GetObject(layerid, OpenMode.ForRead)
                     If layerrec.Name.ToUpper = layername.ToUpper Then
                         clr = layerrec.Color.ColorIndex
                         Exit For
