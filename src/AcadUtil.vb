@@ -78,6 +78,7 @@ Partial Public Module AcadUtil
                     trans.Commit()
                 Catch
                     trans.Abort()
+                    grp = Nothing
                 Finally
 
                 End Try
@@ -123,8 +124,9 @@ Partial Public Module AcadUtil
                 loc_trans.Commit()
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Throw
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -170,6 +172,7 @@ Partial Public Module AcadUtil
                             ' Only a matching group commits. When no name matches, the transaction
                             ' is disposed without Commit and nothing changes.
                             loc_trans.Commit()
+                            Insok = True
 
                             Exit For
                         End If
@@ -177,11 +180,14 @@ Partial Public Module AcadUtil
                 End Using
 
             End Using
-            Insok = True
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         Catch ex As Exception
         End Try
 
+        If Insok Then
+            Return grp
+        End If
+        Return Nothing
     End Function
 
     Public Function CreateGroup(ByVal grpName As String, ByVal ids As ObjectIdCollection) As DBObject
@@ -210,6 +216,7 @@ Partial Public Module AcadUtil
                 trans.Commit()
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 trans.Abort()
+                grp = Nothing
             Finally
             End Try
 
@@ -224,7 +231,7 @@ Partial Public Module AcadUtil
         Dim Lid As ObjectId
         Dim layout_rtn As Layout = Nothing
 
-        doc.LockDocument()
+        Dim docLock As DocumentLock = doc.LockDocument()
 
         Try
             Try
@@ -250,7 +257,7 @@ Partial Public Module AcadUtil
 
                         End If
                     Else
-                        Dim pdb As New Database()
+                        Using pdb As New Database()
                         ' The side database is opened read-only with sharing, so the source file
                         ' can stay open elsewhere.
                         pdb.ReadDwgFile(CopyFrom, FileOpenMode.OpenForReadAndAllShare, False, "")
@@ -271,6 +278,7 @@ Partial Public Module AcadUtil
 
                             LayoutManager.Current.CurrentLayout = layout_rtn.LayoutName
                         End Using
+                        End Using
 
                     End If
                     trans.Commit()
@@ -284,6 +292,8 @@ Partial Public Module AcadUtil
 
         Catch ex As Exception
             Return Nothing
+        Finally
+            docLock.Dispose()
         End Try
     End Function
 
