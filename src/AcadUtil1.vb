@@ -27,10 +27,11 @@ Partial Public Module AcadUtil
             Dim pl3d As Autodesk.AutoCAD.DatabaseServices.Polyline3d = TryCast(GetObjectbyID(ent.ObjectId), Autodesk.AutoCAD.DatabaseServices.Polyline3d)
 
             Using AcTrans As Transaction = acCurDb.TransactionManager.StartTransaction
+                Dim docLock As DocumentLock = Nothing
                 Try
 
 
-                    acDoc.LockDocument()
+                    docLock = acDoc.LockDocument()
 
 
                     ' The Polyline2d branch is tested first and goes through getAll2DVertices,
@@ -68,6 +69,7 @@ Partial Public Module AcadUtil
 
                     ' This runs on both the success path and the failure path.
                     acDoc.LockMode(False)
+                    If docLock IsNot Nothing Then docLock.Dispose()
 
                 End Try
             End Using
@@ -304,8 +306,9 @@ Partial Public Module AcadUtil
 
         Try
             Using AcTrans As Transaction = acCurDb.TransactionManager.StartTransaction
+                Dim docLock As DocumentLock = Nothing
                 Try
-                    acDoc.LockDocument()
+                    docLock = acDoc.LockDocument()
                     Dim acBlkTbl As BlockTable = TryCast(AcTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead), BlockTable)
                     If acBlkTbl.Has(blockname) Then
                         Dim fclbtr As BlockTableRecord = AcTrans.GetObject(acBlkTbl(blockname), OpenMode.ForRead)
@@ -317,6 +320,7 @@ Partial Public Module AcadUtil
                 Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 Finally
                     acDoc.LockMode(False)
+                    If docLock IsNot Nothing Then docLock.Dispose()
                 End Try
             End Using
 
@@ -442,7 +446,7 @@ Partial Public Module AcadUtil
                     ' Lets Windows Forms process pending messages between records so the UI stays
                     ' responsive during long tables.
                     System.Windows.Forms.Application.DoEvents()
-                    Dim acTextStyTblRec As TextStyleTableRecord = tr.GetObject(tsr, OpenMode.ForWrite)
+                    Dim acTextStyTblRec As TextStyleTableRecord = tr.GetObject(tsr, OpenMode.ForRead)
                     ' Records with an empty name are skipped.
                     If Not acTextStyTblRec.Name = "" Then
 
@@ -492,7 +496,7 @@ Partial Public Module AcadUtil
         drawing.Dispose()
 
         'create a new image of the right size
-        img = New Bitmap(CType(textSize.Width, Integer), CType(textSize.Height, Integer))
+        img = New Bitmap(Math.Max(1, CType(textSize.Width, Integer)), Math.Max(1, CType(textSize.Height, Integer)))
 
         drawing = Graphics.FromImage(img)
 
