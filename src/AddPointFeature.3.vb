@@ -504,6 +504,8 @@ Partial Public Class AddPointFeature
             ' or a value that cannot be converted. Slots filled before the failure stay as they
             ' were, and the form still opens.
             MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, "Loading Add Form")
+        Finally
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         End Try
 
     End Sub
