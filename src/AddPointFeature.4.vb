@@ -62,6 +62,7 @@ Partial Public Class AddPointFeature
                     ' Only the first matching row's FTID and MID are kept. They are assigned
                     ' before the confirmation, so they stay set even if the user answers No.
                     lastFTMID = rsStationCheck.Fields("MID").Value
+                    rsStationCheck.Close()
                     Dim dlgmsg As Integer = MsgBox("Station values aleady exists. Do you want to deactivate the old record and add the new record into " & strTableName & "?", vbYesNo + vbInformation, "Confirm")
                     If dlgmsg = vbNo Then Exit Sub
                     ' The old record is deactivated before the new one is inserted, so only the
@@ -76,7 +77,10 @@ Partial Public Class AddPointFeature
                     ftid = rsStationCheck.Fields("FTID").Value
                     lastFTMID = rsStationCheck.Fields("MID").Value
                     Dim dlgmsg As Integer = MsgBox("Station value exists more that once. Do you want to deactivate the old records and add the new record into " & strTableName & "?", vbYesNo + vbInformation, "Confirm")
-                    If dlgmsg = vbNo Then Exit Sub
+                    If dlgmsg = vbNo Then
+                        rsStationCheck.Close()
+                        Exit Sub
+                    End If
 
                     ' Every matching active row is deactivated, but ftid and lastFTMID still refer
                     ' to the first one.
@@ -86,8 +90,10 @@ Partial Public Class AddPointFeature
                         globalDbs.Execute(sSqlUpdate)
                         rsStationCheck.MoveNext()
                     Loop
+                    rsStationCheck.Close()
                     AddRecordIntoFTTableMatDescMaterial()
                 Else
+                    rsStationCheck.Close()
                     'insert material description
                     AddRecordIntoFTTableMatDescMaterial()
                 End If
@@ -149,6 +155,7 @@ Partial Public Class AddPointFeature
                     rsAttributeLabels.MoveNext()
                 Loop
             End If
+            rsAttributeLabels.Close()
 
             Dim strFields As String = Join(lstFields.ToArray(), ", ")
             lstValues.Clear()
@@ -418,6 +425,7 @@ Partial Public Class AddPointFeature
                 GetMatKeyFromMatDesc(matDesc, True, begsta, endsta)
                 rsMatDesc.Close()
             Else
+                rsMatDesc.Close()
                 sSql = "INSERT INTO MatDesc (MatDesc, MatCategory) VALUES ('" & Replace(matDesc, "'", "''") & "', '" & Replace(matcategory, "'", "''") & "')"
                 Try
                     globalDbs.Execute(sSql, intReturnValue)
