@@ -158,7 +158,7 @@ Public Module BSD_Acad_Utilities
     Public Function DoesLayerExist(ByVal layername As String) As Boolean
         Dim bLayerExits As Boolean = False
         Dim acADoc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        acADoc.LockDocument()
+        Using acADoc.LockDocument()
         Try
             Dim acCurDb As Database = acADoc.Database
             Dim acLyrTbl As LayerTable
@@ -177,6 +177,7 @@ Public Module BSD_Acad_Utilities
             End Using
         Catch e As Autodesk.AutoCAD.Runtime.Exception
         End Try
+        End Using
         Return bLayerExits
     End Function
 
@@ -212,7 +213,7 @@ Public Module BSD_Acad_Utilities
             xTpoint(3) = i  'sequence order of data band on this sheet
 
 
-            doc.LockDocument()
+            Using doc.LockDocument()
 
             ' The settings value decides which angle the text is rotated by below.
             bScaleBySheet = US.GetSettingsBatch(globalDbs, "AlignmentDB", "SheetExtract", "Direction", True, "<DEFAULT>", "<NA>")
@@ -257,7 +258,7 @@ Public Module BSD_Acad_Utilities
                     Dim mtxRotate As Matrix3d = Matrix3d.Rotation(ang, Autodesk.AutoCAD.Geometry.Vector3d.ZAxis, ptCenter)
                     wpo.TransformBy(mtxRotate)
                     If bScaleBySheet Then
-                        txt.Rotate(pt, ang - 3.141576)
+                        txt.Rotate(pt, ang - Math.PI)
                     Else
                         txt.Rotate(pt, ang)
                     End If
@@ -289,6 +290,7 @@ Public Module BSD_Acad_Utilities
 
                 trans.Commit()
             End Using
+            End Using
         Catch e As Autodesk.AutoCAD.Runtime.Exception
         End Try
     End Function
@@ -318,7 +320,7 @@ Public Module BSD_Acad_Utilities
                     filename = filename.Substring(0, filename.Length - 4)
 
                 End If
-                doc.LockDocument()
+                Using doc.LockDocument()
                 Using trans As Transaction = doc.Database.TransactionManager.StartTransaction()
 
                     Dim tst As TextStyleTable = Nothing
@@ -358,6 +360,7 @@ Public Module BSD_Acad_Utilities
                         doc.Database.Textstyle = styleID
                     End If
                 End Using
+                End Using
             Catch ex As Exception
                 If Debugger.IsAttached Then
                     MessageBox.Show("Error creating text style: " & vbCrLf & ex.Message)
@@ -396,7 +399,7 @@ Public Module BSD_Acad_Utilities
                 Dim btrPS As BlockTableRecord = tr.GetObject(btr(BlockTableRecord.PaperSpace), OpenMode.ForWrite)
                 ed.SwitchToPaperSpace()
 
-                Using vprt As New Viewport
+                Dim vprt As New Viewport
                     vprt.CenterPoint = ctr
                     vprt.Width = width
                     vprt.Height = height
@@ -428,7 +431,6 @@ Public Module BSD_Acad_Utilities
                     vprt.Locked = True
 
                     ed.SwitchToPaperSpace()
-                End Using
                 tr.Commit()
             End Using
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
@@ -446,8 +448,8 @@ Public Module BSD_Acad_Utilities
     Public Sub closeDWG(ByVal dwgname As String, Optional saveit As Boolean = False)
         Dim docs As Autodesk.AutoCAD.ApplicationServices.DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
         For Each doc As Document In docs
-            Dim DW As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DWGTITLED")
-            Dim DB As Integer = Convert.ToInt32(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DBMOD"))
+            Dim DW As Object = CType(doc.GetAcadDocument, Autodesk.AutoCAD.Interop.AcadDocument).GetVariable("DWGTITLED")
+            Dim DB As Integer = Convert.ToInt32(CType(doc.GetAcadDocument, Autodesk.AutoCAD.Interop.AcadDocument).GetVariable("DBMOD"))
             If doc.Name.ToUpper.Contains(dwgname.ToUpper) Then
                 If saveit Then
                     doc.CloseAndSave(doc.Name)
@@ -488,12 +490,14 @@ Public Module BSD_Acad_Utilities
             Using sourceDb.TransactionManager.StartTransaction()
                 basePt = sourceDb.Insbase
             End Using
-            sourceDb = Nothing
+            sourceDb.Dispose()
             rtnPoint = basePt
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox(ex.Message)
         Catch ex As Exception
             MsgBox(ex.Message)
+        Finally
+            If Not sourceDb.IsDisposed Then sourceDb.Dispose()
         End Try
         Return rtnPoint
     End Function
@@ -804,7 +808,7 @@ Public Module BSD_Acad_Utilities
     ''' </summary>
     Public Function getDWGlayerlist() As List(Of BSD_Layers)
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        doc.LockDocument()
+        Using doc.LockDocument()
         Dim db As Database
         Dim lyr As BSD_Layers = Nothing
         Dim sortedLayers As SortedList(Of String, ObjectId)
@@ -854,6 +858,7 @@ Public Module BSD_Acad_Utilities
         Finally
             doc.LockMode(False)
         End Try
+        End Using
         Return layerlist
     End Function
 
@@ -892,7 +897,7 @@ Public Module BSD_Acad_Utilities
     ''' </summary>
     Public Function GetLayerByName(name As String) As LayerTableRecord
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
-        doc.LockDocument()
+        Using doc.LockDocument()
         Try
             Try
                 Dim db As Database = doc.Database
@@ -911,6 +916,7 @@ Public Module BSD_Acad_Utilities
         Finally
             doc.LockMode(False)
         End Try
+        End Using
         Return Nothing
     End Function
 
@@ -924,7 +930,7 @@ Public Module BSD_Acad_Utilities
             '-  Retrieving the layer assigned to an entity
 
             Using tr As Transaction = db.TransactionManager.StartTransaction
-                Dim ent As Entity = tr.GetObject(id, OpenMode.ForWrite)
+                Dim ent As Entity = tr.GetObject(id, OpenMode.ForRead)
                 Return ent.Layer
             End Using
         End Using
@@ -1201,7 +1207,8 @@ Public Module BSD_Acad_Utilities
         Dim angPrevToCenter As Double = AngleFromXAxis(ptPrev, ptCenter)
         Dim angCenterToNext As Double = AngleFromXAxis(ptCenter, ptNext)
         Dim Angletan As Double
-        Angletan = R2D(angPrevToCenter + 0.5 * (angCenterToNext - angPrevToCenter))
+        Dim angDiff As Double = Math.IEEERemainder(angCenterToNext - angPrevToCenter, 2 * Math.PI)
+        Angletan = R2D(angPrevToCenter + 0.5 * angDiff)
         ' Angles between 90° and 270° are turned by 180° so text reads upright; for example, 120°
         ' becomes 300°. Results can then reach up to 450°.
         If forceRightSideUp Then
@@ -1228,6 +1235,7 @@ Public Module BSD_Acad_Utilities
                 For Each id As ObjectId In all_oids
                     Dim ent As Entity = tr.GetObject(id, OpenMode.ForWrite)
                     Dim rb As ResultBuffer = ent.XData
+                    If rb Is Nothing Then Continue For
                     Dim tvs() As TypedValue = rb.AsArray()
                     If Not tvs Is Nothing Then
                         For Eachtv As Integer = 0 To tvs.Length - 1
@@ -1238,6 +1246,7 @@ Public Module BSD_Acad_Utilities
                 tr.Commit()
             End Using
         End Using
+        Return True
     End Function
 
     ''' <summary>
@@ -1295,7 +1304,7 @@ Public Module BSD_Acad_Utilities
                 Return Nothing
             End If
 
-            Dim resbuf As ResultBuffer = ent.GetXDataForApplication("AD_SHT032404")
+            Dim resbuf As ResultBuffer = ent.GetXDataForApplication(appnamestr)
             If resbuf Is Nothing Then
                 tr.Commit()
                 Return Nothing
@@ -1338,7 +1347,7 @@ Public Module BSD_Acad_Utilities
                         If tvs IsNot Nothing Then
                             Try
                                 all_Xdata.Add(tvs(2).Value.ToString)
-                            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                            Catch ex As System.Exception
 
                             End Try
                         End If
@@ -1390,8 +1399,9 @@ Public Module BSD_Acad_Utilities
         Dim ed As Editor = doc.Editor
         Try
             Dim strFile As String = HostApplicationServices.Current.FindFile(Filename, db, FindFileHint.Default)
-            doc.LockDocument()
+            Using doc.LockDocument()
             db.LoadLineTypeFile("*", strFile)
+            End Using
             Return True
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             If ex.ErrorStatus = Autodesk.AutoCAD.Runtime.ErrorStatus.FilerError Then

@@ -363,7 +363,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             d.Insert("x", Me, True)
             Return d
         End Function
+        Public ReadOnly Property IsDisposed As Boolean
         Public Sub Dispose() Implements IDisposable.Dispose
+            _IsDisposed = True
         End Sub
     End Class
 
