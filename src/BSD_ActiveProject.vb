@@ -53,8 +53,8 @@ Public Class BSD_ActiveProject
         End Get
         Set(ByVal value As Long)
             Me.Projid = value
-            ' The field is cleared directly, so the AlignID setter does not run here.
-            Me.Aid = 0
+            ' This goes through the AlignID setter, which also clears the group.
+            Me.AlignID = 0
         End Set
     End Property
     Public Property AlignID() As Long
