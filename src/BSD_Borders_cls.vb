@@ -341,8 +341,9 @@ Public Class BSD_Borders_cls
 
         ' Layout
         If IsDBNull(rsBorder.Fields("Path").Value) Then
-            ' A missing path only shows a message. BdrPath keeps whatever it held before, and
-            ' loading continues, so the call can still return 1.
+            ' A missing path shows a message and clears BdrPath. Loading continues, so the call
+            ' can still return 1.
+            BdrPath = ""
             MsgBox("Error in Border Path!", MsgBoxStyle.Critical, "The Alignment Database")
         Else
             BdrPath = rsBorder.Fields("Path").Value
@@ -682,7 +683,7 @@ Public Class BSD_Borders_cls
 ERROR_Renamed:
         ' The handler closes the recordset and connection and reports 0. Fields assigned before
         ' the error keep their new values.
-        rsBorder.Close()
+        If rsBorder.State = 1 Then rsBorder.Close()
 
         If conBorder.State = 1 Then conBorder.Close()
 
