@@ -104,6 +104,7 @@ Public Class Bsd_Code
     ''' </summary>
     Public Property SymID() As Long
         Get
+            If _SymID = "" Then Return 0
             Return _SymID
         End Get
         Set(ByVal Value As Long)
@@ -217,6 +218,7 @@ Public Class BSD_CodesAtts
             LoadAllCodes = Nothing
             Exit Function
         End Try
+        Try
         'Open recordset and execute query
         Coderows.Open(CodeString, Me.glbdbs, 1, 3)
         ' RecordCount is reliable here only because the recordset above uses a keyset cursor (1);
@@ -238,7 +240,10 @@ Public Class BSD_CodesAtts
         End If
         ' CodeLoad and GetAttributes leave the connection open; only this close ends it, so a
         ' later call reopens it.
+        Finally
+        If Coderows.State = ObjectStateEnum.adStateOpen Then Coderows.Close()
         If Me.glbdbs.State = ObjectStateEnum.adStateOpen Then Me.glbdbs.Close()
+        End Try
     End Function
     'CodeLoad....Load a single code
     Public Function CodeLoad(ByVal Codestr As String, ByVal DwgDB As String) As Bsd_Code
@@ -290,7 +295,11 @@ Public Class BSD_CodesAtts
             Else
                 Code.Layer = Coderows.Fields("layer").Value
             End If
-            Code.SymID = Coderows.Fields("Symid").Value
+            If IsDBNull(Coderows.Fields("Symid").Value) Then
+                Code.SymID = 0
+            Else
+                Code.SymID = Coderows.Fields("Symid").Value
+            End If
             If IsDBNull(Coderows.Fields("Category").Value) Then
                 Code.Category = ""
             Else
