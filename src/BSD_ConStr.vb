@@ -38,10 +38,11 @@ Public Class BSD_ConStr
     Public Function SaveConnectionToReg(ByVal ConStr As String, ByVal ConName As String) As Boolean
         ' Numbered connections live in Dbcon1, Dbcon2 and so on, each with a matching _Name value.
         ' The default connection has its own unnumbered pair.
-        Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey(ConnectionKey, True)
         Dim NextOpen As Integer = FindNextOpenSpot()
+        Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey(ConnectionKey, True)
         If ConStr = "" Or ConName = "" Then
             MsgBox("Cannot save connection", MsgBoxStyle.Information, "Save")
+            regKey.Close()
             Return False
         Else
             With regKey
@@ -58,6 +59,7 @@ Public Class BSD_ConStr
         Dim regKey As RegistryKey = Registry.CurrentUser.OpenSubKey(ConnectionKey, True)
         If ConStr = "" Or ConName = "" Then
             MsgBox("Cannot save Default connection", MsgBoxStyle.Information, "Save")
+            regKey.Close()
             Return False
         Else
             With regKey
@@ -96,6 +98,7 @@ Public Class BSD_ConStr
                 i += 1
             End If
         End While
+        RegKey.Close()
         Return i
     End Function
     'Read the connection strings
@@ -136,9 +139,11 @@ Public Class BSD_ConStr
         ' is always added, even when DbaseFile is empty.
         ConString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & RegKey.GetValue("DbaseDir", "").ToString & ConName & ";Persist Security Info=False;"
 
-        ' Strips the extension, so "Align.mdb" becomes "Align". DbaseFile must contain a dot,
-        ' because Mid rejects the negative length otherwise.
-        ConName = Mid(ConName, 1, InStrRev(ConName, ".", , CompareMethod.Text) - 1)
+        ' Strips the extension, so "Align.mdb" becomes "Align". A name without a dot is kept
+        ' as it is.
+        If InStrRev(ConName, ".", , CompareMethod.Text) > 0 Then
+            ConName = Mid(ConName, 1, InStrRev(ConName, ".", , CompareMethod.Text) - 1)
+        End If
         dr = dt.NewRow()
         dr.Item("Name") = ConName
         dr.Item("Constr") = ConString
