@@ -110,6 +110,7 @@ Public Class BSD_DRAW
 				curLayout = Mytrans.GetObject(curLayoutId, OpenMode.ForRead)
 			Catch ex As Autodesk.AutoCAD.Runtime.Exception
 				MsgBox(ex.Message)
+				Return Extm
 			End Try
 
 			Me.MyBtr = TryCast(Mytrans.GetObject(curLayout.BlockTableRecordId, OpenMode.ForWrite), BlockTableRecord)
@@ -124,7 +125,6 @@ Public Class BSD_DRAW
 			dimText.VerticalMode = acTxtVertPos
 			dimText.AlignmentPoint = New Point3d(PT(0), PT(1), 0)
 			dimText.Rotation = TextRotation
-			all_oids.Add(dimText.ObjectId)
 
 			Dim doc As Document = Application.DocumentManager.MdiActiveDocument
 			Dim db As Database = doc.Database
@@ -165,7 +165,7 @@ Public Class BSD_DRAW
 			End Using
 
 			Me.Extm = dimText.Bounds
-			MyBtr.AppendEntity(dimText)
+			all_oids.Add(MyBtr.AppendEntity(dimText))
 			Mytrans.AddNewlyCreatedDBObject(dimText, True)
 
 		Finally
@@ -253,6 +253,7 @@ Public Class BSD_DRAW
 				curLayout = Mytrans.GetObject(curLayoutId, OpenMode.ForRead)
 			Catch ex As Autodesk.AutoCAD.Runtime.Exception
 				MsgBox(ex.Message)
+				Return Extm
 			End Try
 
 			Me.MyBt = MyDwg.Database.BlockTableId.GetObject(OpenMode.ForRead)
@@ -273,6 +274,7 @@ Public Class BSD_DRAW
 				' A keyset cursor is used because RecordCount returns -1 on a forward-only cursor,
 				' which would never equal 1.
 				q.Open(cmd, , ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic, -1)
+				Try
 				' The colour is applied only when exactly one row matches. With no row or
 				' duplicate rows, the text keeps its default colour.
 				If q.RecordCount = 1 Then
@@ -280,7 +282,9 @@ Public Class BSD_DRAW
 					' follow later changes to the layer colour.
 					dimText.ColorIndex = q.Fields("LayerColor").Value
 				End If
-				q.Close()
+				Finally
+					q.Close()
+				End Try
 				' Assigning a layer name that is not in the layer table throws, so the layer must
 				' exist before dimText.Layer is set.
 				If BSD_Acad_Utilities.DoesLayerExist(LayerName) = False Then
@@ -293,8 +297,6 @@ Public Class BSD_DRAW
 			dimText.VerticalMode = acTxtVertPos
 			dimText.AlignmentPoint = New Point3d(PT(0), PT(1), 0)
 			dimText.Rotation = TextRotation
-
-			all_oids.Add(dimText.ObjectId)
 
 			Dim doc As Document = Application.DocumentManager.MdiActiveDocument
 			Dim db As Database = doc.Database
@@ -328,7 +330,7 @@ Public Class BSD_DRAW
 			End Using
 
 			Me.Extm = dimText.Bounds
-			Me.MyBtr.AppendEntity(dimText)
+			all_oids.Add(Me.MyBtr.AppendEntity(dimText))
 			Mytrans.AddNewlyCreatedDBObject(dimText, True)
 
 		Finally
@@ -377,6 +379,7 @@ Public Class BSD_DRAW
 				curLayout = Mytrans.GetObject(curLayoutId, OpenMode.ForRead)
 			Catch ex As Autodesk.AutoCAD.Runtime.Exception
 				MsgBox(ex.Message)
+				Return Extm
 			End Try
 
 			Me.MyBtr = TryCast(Mytrans.GetObject(curLayout.BlockTableRecordId, OpenMode.ForWrite), BlockTableRecord)
@@ -400,7 +403,6 @@ Public Class BSD_DRAW
 			dimText.Rotation = TextRotation
 			' DBText.Oblique is stored in radians.
 			dimText.Oblique = BSD_Cmath.D2R(textOblique)
-			all_oids.Add(dimText.ObjectId)
 
 			Dim xdataValue(7) As TypedValue
 			xdataValue(0) = New TypedValue(xdataType(0), xdata(0))
@@ -441,7 +443,7 @@ Public Class BSD_DRAW
 			Catch ex As Autodesk.AutoCAD.Runtime.Exception
 			End Try
 
-			Me.MyBtr.AppendEntity(dimText)
+			all_oids.Add(Me.MyBtr.AppendEntity(dimText))
 			Mytrans.AddNewlyCreatedDBObject(dimText, True)
 
 			' The hyperlink is added after the text is in the database and open for write in
@@ -464,7 +466,7 @@ Public Class BSD_DRAW
 	End Function
 
 	Public Sub SetXdata_NET(ByVal xdataType() As Short, ByVal xdata() As Object, all_oids As ObjectIdCollection)
-		Dim keyName As String = xdataType(0)
+		Dim keyName As String = xdata(0)
 		Dim doc As Document = Application.DocumentManager.MdiActiveDocument
 		Dim db As Database = doc.Database
 
@@ -508,7 +510,7 @@ Public Class BSD_DRAW
 	''' whatever styleId holds at that point.
 	''' </summary>
 	Public Function CreateTextStyle(ByVal name As String, ByVal FontName As String, Optional ByVal FontHeight As Double = 0) As ObjectId
-		Dim db As New Database()
+		Dim db As Database
 		db = HostApplicationServices.WorkingDatabase
 		Using tr As Transaction = db.TransactionManager.StartTransaction()
 			Dim tt As TextStyleTable = CType(tr.GetObject(db.TextStyleTableId, OpenMode.ForRead), TextStyleTable)
@@ -540,7 +542,6 @@ Public Class BSD_DRAW
 			Catch e As System.Runtime.InteropServices.COMException
 				MsgBox("Error Code = " & e.ErrorCode)
 			End Try
-			db.Dispose()
 			Return styleId
 		End Using
 	End Function
@@ -685,7 +686,7 @@ Public Class BSD_DRAW
 
 		Dim acTxtHighPos As AttachmentPoint
 
-		' Every case maps to a bottom-row attachment point. Any alignment not listed falls back to
+		' Every case but Middle maps to a bottom-row attachment point. Any alignment not listed falls back to
 		' BottomLeft.
 		Select Case TextAlignment
 			Case AcAlignment.acAlignmentLeft
@@ -703,7 +704,7 @@ Public Class BSD_DRAW
 			Case AcAlignment.acAlignmentFit
 				acTxtHighPos = AttachmentPoint.BottomFit
 			Case AcAlignment.acAlignmentMiddle
-				acTxtHighPos = AttachmentPoint.BottomRight
+				acTxtHighPos = AttachmentPoint.MiddleCenter
 			Case Else
 				' Default case.
 				acTxtHighPos = AttachmentPoint.BottomLeft
@@ -723,6 +724,7 @@ Public Class BSD_DRAW
 				curLayout = Mytrans.GetObject(curLayoutId, OpenMode.ForRead)
 			Catch ex As Autodesk.AutoCAD.Runtime.Exception
 				MsgBox(ex.Message)
+				Return Extm
 			End Try
 
 			Me.MyBtr = TryCast(Mytrans.GetObject(curLayout.BlockTableRecordId, OpenMode.ForWrite), BlockTableRecord)
@@ -745,7 +747,6 @@ Public Class BSD_DRAW
 			dimMText.TextHeight = TextHeight
 			dimMText.Attachment = acTxtHighPos
 			dimMText.Rotation = TextRotation
-			all_oids.Add(dimMText.ObjectId)
 
 			Dim doc As Document = Application.DocumentManager.MdiActiveDocument
 			Dim db As Database = doc.Database
@@ -779,7 +780,7 @@ Public Class BSD_DRAW
 			End Using
 
 			Me.Extm = dimMText.Bounds
-			Me.MyBtr.AppendEntity(dimMText)
+			all_oids.Add(Me.MyBtr.AppendEntity(dimMText))
 			Mytrans.AddNewlyCreatedDBObject(dimMText, True)
 
 		Finally
@@ -802,6 +803,7 @@ Public Class BSD_DRAW
 				curLayout = Mytrans.GetObject(curLayoutId, OpenMode.ForRead)
 			Catch ex As Autodesk.AutoCAD.Runtime.Exception
 				MsgBox(ex.Message)
+				Return Extm
 			End Try
 
 			Me.MyBtr = TryCast(Mytrans.GetObject(curLayout.BlockTableRecordId, OpenMode.ForWrite), BlockTableRecord)
@@ -814,7 +816,6 @@ Public Class BSD_DRAW
 			' Unlike the text methods, this one never creates the layer, so LayerName must already
 			' exist or the assignment throws.
 			psline.Layer = LayerName
-			all_oids.Add(psline.ObjectId)
 
 			Dim doc As Document = Application.DocumentManager.MdiActiveDocument
 			Dim db As Database = doc.Database
@@ -848,7 +849,7 @@ Public Class BSD_DRAW
 			End Using
 
 			Me.Extm = psline.Bounds
-			Me.MyBtr.AppendEntity(psline)
+			all_oids.Add(Me.MyBtr.AppendEntity(psline))
 			Mytrans.AddNewlyCreatedDBObject(psline, True)
 
 		Finally
