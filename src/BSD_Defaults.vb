@@ -129,11 +129,15 @@ Public Class BSD_Defaults
         End If
 
 
-        ' MoveFirst raises when the user has no categories, which ends the save quietly.
+        ' MoveFirst raises when the user has no categories, which ends the save with a message.
         Try
             JEPH.MoveFirst()
         Catch ex As Exception
             JEPH.Close()
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then
+                globalDbs.Close()
+            End If
+            MsgBox("Error:  No settings found for the current user!", vbCritical, "The Alignment Database")
             Exit Sub
         End Try
         JEPH.MoveFirst()
@@ -156,6 +160,15 @@ Public Class BSD_Defaults
                 IDXC += 1
             End If
         Loop
+
+        If delim = "" Then
+            JEPH.Close()
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then
+                globalDbs.Close()
+            End If
+            MsgBox("Error:  No settings found for the current user!", vbCritical, "The Alignment Database")
+            Exit Sub
+        End If
 
         If ConnectionType = BSD_DataTypes.ConnectionType.SQLServer Then
             sql = sql & ") AND (Defaults.[USER] = '" & Replace(Environment.UserName, "'", "''") & "' AND Defaults.Projid= " & ProjectID & ") order by Defaults.[NAME]"
