@@ -27,6 +27,7 @@ Public Class BSD_DemandLoad
             ' exit if already registered
             If s.Equals(AppName) Then
                 aps.Close()
+                myApps.Close()
                 Exit Sub
             End If
         Next
@@ -42,8 +43,10 @@ Public Class BSD_DemandLoad
             key.SetValue("LOADER", exPath, RegistryValueKind.String)
             ' 1 marks the loader as a managed .NET assembly.
             key.SetValue("MANAGED", 1, RegistryValueKind.DWord)
+            key.Close()
 
             aps.Close()
+            myApps.Close()
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox("Unable to add Registry Entry for Autoload.", MsgBoxStyle.Information, "Autoload")
         End Try
@@ -58,10 +61,11 @@ Public Class BSD_DemandLoad
         Dim myApps As Microsoft.Win32.RegistryKey = Registry.CurrentUser.OpenSubKey(sProdKey)
         Dim aps As Microsoft.Win32.RegistryKey = myApps.OpenSubKey("Applications", True)
         Try
-            aps.DeleteSubKeyTree(AppName)
+            aps.DeleteSubKeyTree(AppName, False)
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox("Unable to remove Registry Entry for Autoload.", MsgBoxStyle.Information, "Autoload")
         End Try
         aps.Close()
+        myApps.Close()
     End Sub
 End Class
