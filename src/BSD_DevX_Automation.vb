@@ -51,7 +51,8 @@ Public Class BSD_DevX_Automation
             Return myPropertitesLU
 
         Catch ex As Exception
-
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
+            Throw
         End Try
     End Function
 
@@ -64,12 +65,16 @@ Public Class BSD_DevX_Automation
             RecSet.Open(SQl, globalDbs, 1, 3)
         Catch ex As Exception
             MsgBox(ex.Message)
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
+            Throw
         End Try
 
         Dim RecordSetAdapter = New System.Data.OleDb.OleDbDataAdapter
         Dim dt As New DataTable
 
         RecordSetAdapter.Fill(dt, RecSet)
+        If RecSet.State = ADODB.ObjectStateEnum.adStateOpen Then RecSet.Close()
+        If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
 
         Try
             Grid.DataSource = dt
@@ -92,6 +97,7 @@ Public Class BSD_DevX_Automation
         Dim MyDa = New System.Data.OleDb.OleDbDataAdapter
 
         If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
+        Try
         Dim rs As ADODB.Recordset = New ADODB.Recordset
         rs.Open(Sql, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Try
@@ -135,8 +141,11 @@ Public Class BSD_DevX_Automation
             LU.Properties.NullValuePromptShowForEmptyValue = True
             LU.Properties.NullText = NotUsedText
         End If
+        rs.Close()
 
-        If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
+        Finally
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
+        End Try
     End Sub
     Public Shared Sub Filter(ByVal Fieldname As String, ByVal EditValue As String, ByVal GridView As GridView)
 
