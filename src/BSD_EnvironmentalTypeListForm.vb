@@ -68,7 +68,7 @@ Public Class BSD_EnvironmentalTypeListForm
         v.BeginUpdate()
         Dim Pos As Integer = 0
         Try
-            Dim col As GridColumn = v.Columns("Description")
+            Dim col As GridColumn = v.Columns("Wet_TypeID")
             While True
                 Pos = v.LocateByValue(Pos, col, SelectedTypeEnvType)
                 grdEnvTypeListsV.FocusedRowHandle = Pos
@@ -112,25 +112,31 @@ Public Class BSD_EnvironmentalTypeListForm
         If thisProjectid < 1 Then thisProjectid = "NULL"
         ' State 0 is adStateClosed, so the shared connection opens only when needed.
         If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
-        ' Quotes are doubled so a name like Men's WC stays one SQL literal: 'Men''s WC'.
-        Dim strSQL = "INSERT INTO Wet_Type ( [Description]) " &
-                            "Select '" & tbTypeNameEnvType.Text.Replace("'", "''") & "'"
+        Dim strSQL = "INSERT INTO Wet_Type ( [ProjId], [Description]) " &
+                            "Select " & thisProjectid & ", "
         grdEnvTypeListsV.RefreshData()
         strSQL = strSQL.Replace(",,", ",NULL,")
         If ConnectionType = ConnectionType.SQLServer Then strSQL = strSQL.Replace("False", 0).Replace("True", 1)
+        ' Quotes are doubled so a name like Men's WC stays one SQL literal: 'Men''s WC'.
+        strSQL &= "'" & tbTypeNameEnvType.Text.Replace("'", "''") & "'"
 
         Try
             Dim RecordsAfffectedByDelete As Integer
             globalDbs.Execute(strSQL, RecordsAfffectedByDelete)
-        Catch ex As autodesk.autocad.runtime.Exception
+        Catch ex As System.Exception
             MsgBox(ex.Message)
+            Exit Sub
         End Try
-        grdEnvTypeListsV.AddNewRow()
-        Dim NewID As DataRow = grdEnvTypeListsV.GetFocusedDataRow
         Dim rs As New RecordsetClass
         ' Newest ID first, so with duplicate descriptions the row just inserted is read. 1 and 3
         ' are keyset and optimistic.
         rs.Open("Select Wet_TypeID from Wet_Type where [Description]= '" & tbTypeNameEnvType.Text.Replace("'", "''") & "' ORDER BY Wet_Type.Wet_TypeID DESC ", globalDbs, 1, 3)
+        If rs.EOF Then
+            rs.Close()
+            Exit Sub
+        End If
+        grdEnvTypeListsV.AddNewRow()
+        Dim NewID As DataRow = grdEnvTypeListsV.GetFocusedDataRow
 
         Try
             NewID.Item("Wet_TypeID") = rs.Fields("Wet_TypeID").Value
