@@ -192,9 +192,10 @@ Public Class BSD_Group
         Dim SurveyGroups As New Collection
         ' A new Connection is always closed, so this always opens DwgDB.
         If Cnn.State = ObjectStateEnum.adStateClosed Then Cnn.Open(DwgDB)
-        Rst.Open("SELECT Group.* " _
-                 & "FROM [Group]" _
-                 & "WHERE group.AID=" & Aid _
+        Try
+        Rst.Open("SELECT [Group].* " _
+                 & "FROM [Group] " _
+                 & "WHERE [Group].AID=" & Aid _
                  , Cnn)
         Do While Not Rst.EOF
             Dim aGroup As New BSD_Group
@@ -215,7 +216,10 @@ Public Class BSD_Group
             SurveyGroups.Add(aGroup, aGroup.GroupID)
             Rst.MoveNext()
         Loop
-        If Cnn.State = ObjectStateEnum.adStateOpen Then Cnn.Close()
+        Finally
+            If Rst.State = ObjectStateEnum.adStateOpen Then Rst.Close()
+            If Cnn.State = ObjectStateEnum.adStateOpen Then Cnn.Close()
+        End Try
         Return SurveyGroups
     End Function
     ''' <summary>
@@ -228,6 +232,7 @@ Public Class BSD_Group
         Dim SurveyGroups As New Collection
         Dim aGroup As New BSD_Group
         If Cnn.State = ObjectStateEnum.adStateClosed Then Cnn.Open(DwgDB)
+        Try
         Rst.Open("SELECT * FROM [Group] WHERE [group].GroupID= " & GroupID, Cnn)
         Do While Not Rst.EOF
             aGroup.GroupID = Rst.Fields("Groupid").Value
@@ -258,8 +263,10 @@ Public Class BSD_Group
             SurveyGroups.Add(aGroup, aGroup.GroupID)
             Rst.MoveNext()
         Loop
-        Rst.Close()
-        If Cnn.State = ObjectStateEnum.adStateOpen Then Cnn.Close()
+        Finally
+            If Rst.State = ObjectStateEnum.adStateOpen Then Rst.Close()
+            If Cnn.State = ObjectStateEnum.adStateOpen Then Cnn.Close()
+        End Try
         Return aGroup
     End Function
 
