@@ -304,10 +304,9 @@ Public Class BSD_Settings : Inherits BSD_DataTypes
 
 
         ' The resolved value is written back through SaveSettings only when it differs from the
-        ' registry copy. The "NA" arguments resolve to the "ALIGNDB" name and the current Windows
-        ' user, whatever Name and User the caller passed. Resume Next keeps a failed save from
-        ' changing the return value.
-        If Vvalstr1.ToString <> Vvalstr.ToString Then On Error Resume Next : Call SaveSettings(appname, section, Key, Vvalstr1, "NA", "NA", "NA", "NA", "NA", False)
+        ' registry copy. It is saved under the resolved Name and User that were read. Resume Next
+        ' keeps a failed save from changing the return value.
+        If Vvalstr1.ToString <> Vvalstr.ToString Then On Error Resume Next : Call SaveSettings(appname, section, Key, Vvalstr1, Name, User, "NA", "NA", "NA", False)
 
         If rs2.State = ObjectStateEnum.adStateOpen Then rs2.Close()
         GetSettings = Vvalstr1
@@ -379,7 +378,7 @@ L1:
                 If DefaultVal = "-1" Then  '' false is used for dockWindwos
                     Vvalstr1 = True
                 Else
-                    If DefaultVal = False Then
+                    If VarType(DefaultVal) = vbBoolean AndAlso DefaultVal = False Then
                         Vvalstr1 = False
                     Else
                         Vvalstr1 = DefaultVal
@@ -481,6 +480,7 @@ L1:
         Catch ex
         End Try
         If rs.RecordCount < 1 Then
+            If rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
             Exit Sub
         End If
         rs.MoveFirst()
@@ -496,6 +496,7 @@ L1:
             End Try
             rs.MoveNext()
         End While
+        rs.Close()
 
         Sstr = "delete from [Defaults] WHERE (([Category]='" & SqlText(section) & "') AND ([Name]='" & SqlText(Name) & "') AND ([User]='" & SqlText(User) & "') and ([SETTING] LIKE 'KeyPlanViewPortLayer%'))"
         If Skyline_Globals.ConnectionType = ConnectionType.SQLServer Then
@@ -725,9 +726,9 @@ salval:
             rs3.Fields("category").Value = section
             rs3.Fields("setting").Value = Key
             rs3.Fields("name").Value = Name
-            ' New rows always take the Windows user name rather than the User argument, and
+            ' New rows take the resolved User argument, and
             ' IsBoolean is not set on this path.
-            rs3.Fields("User").Value = Environment.UserName
+            rs3.Fields("User").Value = User
             rs3.Fields("desc").Value = Description
             rs3.Fields("ctype").Value = CCtype
             rs3.Fields("band").Value = band
@@ -755,7 +756,7 @@ salval:
 
     Shared Sub Form_ResizeEnd(ByVal frm)
         ' Creating the key first makes sure the writable OpenSubKey below does not return Nothing.
-        Registry.CurrentUser.CreateSubKey("Software\VB and VBA Program Settings\AlignmentDB\FormSettings")
+        Registry.CurrentUser.CreateSubKey("Software\VB and VBA Program Settings\AlignmentDB\FormSettings").Close()
         Dim rkAlignmentDbForm As RegistryKey = Registry.CurrentUser.
     OpenSubKey("Software\VB and VBA Program Settings\AlignmentDB\FormSettings", True)
 
@@ -788,6 +789,7 @@ salval:
         If popupWidth > 0 Then
             frm.Width = popupWidth
         End If
+        rk.Close()
     End Sub
 
 End Class
