@@ -79,8 +79,11 @@ Friend NotInheritable Class BSD_ThumbNailReader
                                     BW.Write(fh.bfReserved2)
                                     BW.Write(fh.bfOffBits)
                                     BW.Write(BMP)
-                                    Dim B As New Drawing.Bitmap(MS)
-                                    Return B
+                                    BW.Flush()
+                                    MS.Position = 0
+                                    Using B As New Drawing.Bitmap(MS)
+                                        Return New Drawing.Bitmap(B)
+                                    End Using
                                 End Using
                             End Using
                             'end of  BMP  conversion 
@@ -92,8 +95,10 @@ Friend NotInheritable Class BSD_ThumbNailReader
 
                             Using Mst As New IO.MemoryStream
                                 FS.CopyTo(Mst, PStart)
-                                Dim PNG As Drawing.Image = Drawing.Image.FromStream(Mst)
-                                Return PNG
+                                Mst.Position = 0
+                                Using PNG As Drawing.Image = Drawing.Image.FromStream(Mst)
+                                    Return New Drawing.Bitmap(PNG)
+                                End Using
                             End Using
                             'end of PNG conversion
                         End If
