@@ -11,7 +11,7 @@ Public Class BSD_ado_update
 
         Dim m_SQLtxt As String
 
-        m_SQLtxt = "ALTER TABLE " & txtTableName & " ADD COLUMN " & Txtfieldname & " " & FieldDatatype.ToString
+        m_SQLtxt = "ALTER TABLE " & txtTableName & " ADD COLUMN " & Txtfieldname & " " & SqlTypeName(FieldDatatype)
 
         ' A blank or all-space default adds no DEFAULT clause. Any other value is appended as
         ' written, so text defaults need their own quotes.
@@ -25,6 +25,26 @@ Public Class BSD_ado_update
         Return True
 L0:
         Return False
+    End Function
+
+    Private Function SqlTypeName(ByVal FieldDatatype As DataTypeEnum) As String
+        Select Case FieldDatatype
+            Case DataTypeEnum.adBoolean : Return "BIT"
+            Case DataTypeEnum.adTinyInt, DataTypeEnum.adUnsignedTinyInt : Return "BYTE"
+            Case DataTypeEnum.adSmallInt : Return "SMALLINT"
+            Case DataTypeEnum.adInteger : Return "INTEGER"
+            Case DataTypeEnum.adSingle : Return "REAL"
+            Case DataTypeEnum.adDouble : Return "FLOAT"
+            Case DataTypeEnum.adCurrency : Return "CURRENCY"
+            Case DataTypeEnum.adDecimal, DataTypeEnum.adNumeric : Return "DECIMAL"
+            Case DataTypeEnum.adDate, DataTypeEnum.adDBDate, DataTypeEnum.adDBTimeStamp : Return "DATETIME"
+            Case DataTypeEnum.adGUID : Return "UNIQUEIDENTIFIER"
+            Case DataTypeEnum.adChar, DataTypeEnum.adWChar, DataTypeEnum.adVarChar, DataTypeEnum.adVarWChar, DataTypeEnum.adBSTR : Return "TEXT"
+            Case DataTypeEnum.adLongVarChar, DataTypeEnum.adLongVarWChar : Return "MEMO"
+            Case DataTypeEnum.adBinary, DataTypeEnum.adVarBinary : Return "BINARY"
+            Case DataTypeEnum.adLongVarBinary : Return "LONGBINARY"
+            Case Else : Return FieldDatatype.ToString
+        End Select
     End Function
 
     Public Function addConstraint(ByVal Conn As Connection, ByVal Constraintname As String, _
