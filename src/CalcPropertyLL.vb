@@ -19,7 +19,7 @@ Module CalcPropertyLL
         rsUPD = New Recordset
         On Error GoTo ErrHandler
         Dim objLL As New Bsd_Point
-        ' Until the query is open, any error skips to closing the connection without a message.
+        ' Until the query is open, any error skips to closing the connection, then to the message.
         On Error GoTo bye
         If Entcnn.State = ADODB.ObjectStateEnum.adStateClosed Then
             Entcnn.Open(DwgDB)
@@ -50,7 +50,7 @@ Bye:
         If Entcnn.State = ADODB.ObjectStateEnum.adStateOpen Then
             Entcnn.Close()
         End If
-        Exit Function
+        If Err.Number = 0 Then Exit Function
 ErrHandler:
         MsgBox("Error updateing Sheet Table!", vbCritical Or vbOKOnly, "Adding LL to Sheet table")
         MsgBox(Err.Description)
@@ -95,7 +95,7 @@ Bye:
         If Entcnn.State = ADODB.ObjectStateEnum.adStateOpen Then
             Entcnn.Close()
         End If
-        Exit Function
+        If Err.Number = 0 Then Exit Function
 ErrHandler:
         MsgBox("Error updateing Sheet Table!", vbCritical Or vbOKOnly, "Adding LL to Sheet table")
         MsgBox(Err.Description)
