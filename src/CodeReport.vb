@@ -54,7 +54,7 @@ Public Class CodeReport
 
 
         Catch ex As Exception
-
+            MessageBox.Show("Unable to load codes." & vbCrLf & ex.Message)
         End Try
     End Sub
     Private Sub loadCodesList()
@@ -82,6 +82,7 @@ Public Class CodeReport
             End If
             rs.Close()
         Catch ex As Exception
+            MessageBox.Show("Unable to load the code list." & vbCrLf & ex.Message)
 
         End Try
     End Sub
@@ -99,6 +100,7 @@ Public Class CodeReport
                 glbU.ExportGridToPDF(grdViewCodes, sfd.FileName)
             End If
         Catch ex As Exception
+            MessageBox.Show("Unable to save the report to PDF." & vbCrLf & ex.Message)
 
         End Try
     End Sub
@@ -115,6 +117,7 @@ Public Class CodeReport
                 glbU.ExportGridToExcel(grdViewCodes, sfd.FileName)
             End If
         Catch ex As Exception
+            MessageBox.Show("Unable to save the report to Excel." & vbCrLf & ex.Message)
 
         End Try
     End Sub
@@ -161,7 +164,7 @@ Public Class CodeReport
 
 
         Catch ex As Exception
-
+            MessageBox.Show("Unable to load the selected code." & vbCrLf & ex.Message)
         End Try
     End Sub
 
