@@ -53,10 +53,10 @@ Public Class EditAlignment
                 Else
                     radScanOption.SelectedIndex = 0
                 End If
-                cbDesignator.Text = RsAlign.Fields("Designator").Value
-                cbProductType.Text = RsAlign.Fields("ProductType").Value
-                cbLineType.Text = RsAlign.Fields("LineType").Value
-                cbRouteType.Text = RsAlign.Fields("RouteType").Value
+                cbDesignator.Text = RsAlign.Fields("Designator").Value & ""
+                cbProductType.Text = RsAlign.Fields("ProductType").Value & ""
+                cbLineType.Text = RsAlign.Fields("LineType").Value & ""
+                cbRouteType.Text = RsAlign.Fields("RouteType").Value & ""
                 ' A Parent_AID of zero or less leaves the parent box as it was.
                 If RsAlign.Fields("Parent_AID").Value > 0 Then
                     CboAlignmentsParent.EditValue = RsAlign.Fields("Parent_AID").Value
@@ -65,6 +65,9 @@ Public Class EditAlignment
             End If
             RsAlign.Close()
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
+        Finally
+            If RsAlign.State <> ObjectStateEnum.adStateClosed Then RsAlign.Close()
         End Try
     End Sub
     ''' <summary>
@@ -138,9 +141,8 @@ Public Class EditAlignment
             RsAlign.Close()
             MessageBox.Show("Update Alignment Successfully!")
             Dim sSql1 As String
-            ' This is keyed by alignID, the centerline preselected on load, not by the current
-            ' CboAlignments choice.
-            sSql1 = "Update [Group] SET StaType = " & GroupStaType & " WHERE AID = " & alignID
+            ' This is keyed by the current CboAlignments choice.
+            sSql1 = "Update [Group] SET StaType = " & GroupStaType & " WHERE AID = " & CboAlignments.EditValue
             globalDbs.Execute(sSql1, ModCnt)
             ' ModCnt holds the affected row count; only a negative count is reported, so zero rows
             ' passes silently.
@@ -149,14 +151,22 @@ Public Class EditAlignment
             End If
             GetAlignments()
         Catch ex As Exception
+            MessageBox.Show("Unable to update alignment: " & ex.Message)
+        Finally
+            If RsAlign.State <> ObjectStateEnum.adStateClosed Then
+                If RsAlign.EditMode <> EditModeEnum.adEditNone Then RsAlign.CancelUpdate()
+                RsAlign.Close()
+            End If
         End Try
     End Sub
     Private Sub cbLineType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbLineType.SelectedIndexChanged
         ' Only a Reroute line shows the parent picker.
-        If cbLineType.SelectedText = "Reroute" Then
+        If cbLineType.Text = "Reroute" Then
             lblParent.Visible = True
             CboAlignmentsParent.Visible = True
-            GetAlignments()
+            CboAlignmentsParent.Properties.DataSource = CboAlignments.Properties.DataSource
+            CboAlignmentsParent.Properties.DisplayMember = "Name"
+            CboAlignmentsParent.Properties.ValueMember = "AID"
         Else
             lblParent.Visible = False
             CboAlignmentsParent.Visible = False
