@@ -1,5 +1,6 @@
 Imports ADODB
 Imports System.Data.OleDb
+Imports System.Globalization
 Imports DevExpress.XtraEditors
 
 Public Class EnvironmentalReport
@@ -57,7 +58,8 @@ Public Class EnvironmentalReport
             End If
             rec.Close()
         Catch ex As Exception
-
+            If rec.State = ObjectStateEnum.adStateOpen Then rec.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Environmental Report")
         End Try
     End Sub
     Private Sub loadSheetsNum()
@@ -124,10 +126,10 @@ Public Class EnvironmentalReport
             sfd.AddExtension = True
             ' FilterIndex is 1-based, so 2 selects the PDF entry rather than All Files.
             sfd.FilterIndex = 2
-            sfd.ShowDialog()
+            If sfd.ShowDialog() <> DialogResult.OK Then Exit Sub
             glbU.ExportGridToPDF(grdViewXingEnts, sfd.FileName)
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Environmental Report")
         End Try
     End Sub
 
@@ -140,10 +142,10 @@ Public Class EnvironmentalReport
             sfd.AddExtension = True
             ' Selects the XLS entry as the default filter.
             sfd.FilterIndex = 2
-            sfd.ShowDialog()
+            If sfd.ShowDialog() <> DialogResult.OK Then Exit Sub
             glbU.ExportGridToExcel(grdViewXingEnts, sfd.FileName())
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Environmental Report")
         End Try
     End Sub
 
@@ -153,6 +155,7 @@ Public Class EnvironmentalReport
         Dim dt As DataTable
         Dim qrystr As String
         Dim TotTLF, BegStation, EndStation As Double
+        Dim rec1 As New ADODB.Recordset
         Try
             grdXingEnts.DataSource = Nothing
             If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
@@ -164,7 +167,6 @@ Public Class EnvironmentalReport
                      "From [WetLocation] INNER JOIN [Wetlands] ON [WetLocation].[WETLANDID] = [Wetlands].[WETLANDID] " & _
                      "Where [WetLocation].[AID] = " & alignID & " Order By [WetLocation].[Station1]"
             Else
-                Dim rec1 As New ADODB.Recordset
                 Dim qrystr1 As String = "Select [Beg_Sta], [End_Sta] from [Sheet] Where [GroupID] = " & GroupID & " and [SID] = " & cbSheet.EditValue
                 rec1.Open(qrystr1, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
                 If rec1.RecordCount > 0 Then
@@ -186,9 +188,9 @@ Public Class EnvironmentalReport
                 qrystr = "Select [Wetlands].[Name] as [EnvironmentalName], [Wetlands].[WETLANDID] as [EnvironmentalID], format([WetLocation].[Station1], '0.00') as [EntryStation], " & _
                 "format([WetLocation].[Station2], '0.00') as [ExitStation], format([WetLocation].[Station2] - [WetLocation].[Station1], '0.00') as [TLF] " & _
                 "From [WetLocation] INNER JOIN [Wetlands] ON [WetLocation].[WETLANDID] = [Wetlands].[WETLANDID] " & _
-                "Where [WetLocation].[AID] = " & alignID & " and (([WetLocation].[Station1] >= " & BegStation & " and [WetLocation].[Station2] <= " & EndStation & ") or " & _
-                "([WetLocation].[Station2] >= " & BegStation & " and [WetLocation].[Station2] <= " & EndStation & ") or ([WetLocation].[Station1] >= " & BegStation & " and [WetLocation].[Station1] <= " & EndStation & ") or " & _
-                "([WetLocation].[Station1] <= " & BegStation & " and [WetLocation].[Station2] >= " & EndStation & ")) Order By [WetLocation].[Station1]"
+                "Where [WetLocation].[AID] = " & alignID & " and (([WetLocation].[Station1] >= " & BegStation.ToString(CultureInfo.InvariantCulture) & " and [WetLocation].[Station2] <= " & EndStation.ToString(CultureInfo.InvariantCulture) & ") or " & _
+                "([WetLocation].[Station2] >= " & BegStation.ToString(CultureInfo.InvariantCulture) & " and [WetLocation].[Station2] <= " & EndStation.ToString(CultureInfo.InvariantCulture) & ") or ([WetLocation].[Station1] >= " & BegStation.ToString(CultureInfo.InvariantCulture) & " and [WetLocation].[Station1] <= " & EndStation.ToString(CultureInfo.InvariantCulture) & ") or " & _
+                "([WetLocation].[Station1] <= " & BegStation.ToString(CultureInfo.InvariantCulture) & " and [WetLocation].[Station2] >= " & EndStation.ToString(CultureInfo.InvariantCulture) & ")) Order By [WetLocation].[Station1]"
             End If
             rec.Open(qrystr, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             da = New OleDbDataAdapter
@@ -206,7 +208,9 @@ Public Class EnvironmentalReport
             End If
             rec.Close()
         Catch ex As Exception
-
+            If rec1.State = ObjectStateEnum.adStateOpen Then rec1.Close()
+            If rec.State = ObjectStateEnum.adStateOpen Then rec.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Environmental Report")
         End Try
     End Sub
 
