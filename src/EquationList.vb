@@ -18,7 +18,7 @@ Public Class EquationList
         On Error GoTo ErrorPart
         If cn.State = ADODB.ObjectStateEnum.adStateClosed Then cn.Open(DwgDB)
 
-        strSQL = "SELECT Equation.AID, Equation.StaBehind, Equation.StaAhead, Equation.MPBehind, Equation.MPAhead, Equation.EQType, ([staahead]-[stabehind]) AS BUMP FROM Equation WHERE (((Equation.AID)=" & alignID & ")) AND (Active IS NULL OR Active IN(-1,1) and staBehind < " & EndSta & ") ORDER by stabehind;"
+        strSQL = "SELECT Equation.AID, Equation.StaBehind, Equation.StaAhead, Equation.MPBehind, Equation.MPAhead, Equation.EQType, ([staahead]-[stabehind]) AS BUMP FROM Equation WHERE (((Equation.AID)=" & alignID & ")) AND ((Active IS NULL OR Active IN(-1,1)) and staBehind < " & EndSta & ") ORDER by stabehind;"
 
         rs.Open(strSQL, cn, 1, 3)
 
@@ -38,7 +38,7 @@ Public Class EquationList
             End While
         End If
 ErrorPart:
-        rs.Close()
+        If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
         If cn.State = ADODB.ObjectStateEnum.adStateOpen Then cn.Close()
 
 
