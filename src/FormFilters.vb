@@ -72,12 +72,14 @@ Public Class FormFilters
             Exit Sub
         End If
 
+        ' Held so a grid sorted or filtered on StaDisplay keeps each selected handle on its row.
+        GridView1.BeginDataUpdate()
         For Each i In GridView1.GetSelectedRows
 
             ' The grid's DataTable is not written back, so the cell is set here and the database
             ' below.
-            GridView1.SetRowCellValue(i, "StaDisplay", Val)
             sSQL = "select [StaDisplay] from [Point] where ([AID] =" & alignID & ") and  pid = " & GridView1.GetRowCellValue(i, "PID")
+            GridView1.SetRowCellValue(i, "StaDisplay", Val)
 
             ' Every Point row with this alignment and PID is updated, not just the first.
             rec.Open(sSQL, globalDbs, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
@@ -88,6 +90,7 @@ Public Class FormFilters
             Loop
             rec.Close()
         Next
+        GridView1.EndDataUpdate()
         If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then
             globalDbs.Close()
         End If
@@ -114,7 +117,12 @@ Public Class FormFilters
             ' Both bounds are strict and only TYPE 0 rows pass: with 10 and 2 the grid shows 2 <
             ' DefAngle < 10, and no rows if the first value is not above the second.
             ' InvariantCulture keeps a "." decimal point in the SQL whatever the locale.
-            sSQL = " AND ((Point.DefAngle)< " & CDbl(TeDef1.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " AND (Point.DefAngle)>" & CDbl(TeDef2.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & ") AND ([TYPE] = 0)"
+            Dim d1, d2 As Double
+            If Not Double.TryParse(TeDef1.Text, d1) OrElse Not Double.TryParse(TeDef2.Text, d2) Then
+                MsgBox("Please enter numeric angle values!", vbApplicationModal)
+                Exit Sub
+            End If
+            sSQL = " AND ((Point.DefAngle)< " & d1.ToString(System.Globalization.CultureInfo.InvariantCulture) & " AND (Point.DefAngle)>" & d2.ToString(System.Globalization.CultureInfo.InvariantCulture) & ") AND ([TYPE] = 0)"
 
             PopulateList(sSQL)
             cmdDeffilter.Text = "Remove Filter"

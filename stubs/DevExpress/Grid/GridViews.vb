@@ -83,6 +83,12 @@ Namespace DevExpress.XtraGrid.Views.Base
         Public Overridable Sub EndUpdate()
             If UpdateCount > 0 Then UpdateCount -= 1
         End Sub
+        Public Sub BeginDataUpdate()
+            BeginUpdate()
+        End Sub
+        Public Sub EndDataUpdate()
+            EndUpdate()
+        End Sub
 
         Public Sub BeginInit() Implements ISupportInitialize.BeginInit
         End Sub
