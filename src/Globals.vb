@@ -64,6 +64,10 @@ Partial Public Module Globals
     Public Function acedGrDraw(ByVal fromPoint() As Double, ByVal toPoint() As Double, ByVal color As Integer, ByVal hl As Integer) As Integer
     End Function
 
+    <DllImport("gdi32.dll", EntryPoint:="DeleteObject")>
+    Private Function DeleteObject(ByVal hObject As IntPtr) As Boolean
+    End Function
+
     Public Property Stationprecision As Integer = 2
     Public Property dDataFrameWidth As Double = 0.0
     Public Property dDataFrameHeight As Double = 0.0
@@ -297,8 +301,8 @@ Partial Public Module Globals
                                         False)
                 Else
                     Dim sQuery As String =
-                            "DELETE from {0}[Defaults] WHERE Category = '{1}' and Name = 'SkylinePlat' and setting = 'LayerName'"
-                    clsMain.ExecuteQuery(String.Format(sQuery, Globals.platSchemaName, "AreaMapViewportLayer"), False)
+                            "DELETE from {0}[Defaults] WHERE Category = '{1}' and Name = 'SkylinePlat' and setting = 'LayerName' and [Value] = '{2}'"
+                    clsMain.ExecuteQuery(String.Format(sQuery, Globals.platSchemaName, "AreaMapViewportLayer", SqlTextLiteral(_layersname)), False)
                 End If
             End Set
         End Property
@@ -543,7 +547,7 @@ Partial Public Module Globals
         Dim myconnection As New OleDb.OleDbConnection(ProjectConnectionString)
         Dim strSQL As String
         Dim dtdependencies As New DataTable
-        If ProjectConnectionString.ToUpper.IndexOf(".MDB") Then
+        If ProjectConnectionString.ToUpper.IndexOf(".MDB") >= 0 Or ProjectConnectionString.ToUpper.IndexOf(".ACCDB") >= 0 Then
             strSQL = String.Format("SELECT * FROM {0}[TSYMTable] WHERE ucase(Name) = ?",
                                   platSchemaName)
         Else
@@ -744,9 +748,12 @@ Partial Public Module Globals
     Public Function ConvertToBitmapSource(ByVal gdiPlusBitmap As Bitmap) As System.Windows.Media.Imaging.BitmapSource
 
         Dim imageHandle As IntPtr = gdiPlusBitmap.GetHbitmap()
-
-        Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
-            imageHandle, IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+        Try
+            Return System.Windows.Interop.Imaging.CreateBitmapSourceFromHBitmap(
+                imageHandle, IntPtr.Zero, System.Windows.Int32Rect.Empty, System.Windows.Media.Imaging.BitmapSizeOptions.FromEmptyOptions())
+        Finally
+            DeleteObject(imageHandle)
+        End Try
 
     End Function
 
@@ -756,7 +763,7 @@ Partial Public Module Globals
         Dim ACADDrawing As Autodesk.AutoCAD.ApplicationServices.Document =
                 AcadApplication.DocumentManager.MdiActiveDocument
         'Locking the document to avoid editing during processing
-        ACADDrawing.LockDocument()
+        Dim docLock As Autodesk.AutoCAD.ApplicationServices.DocumentLock = ACADDrawing.LockDocument()
 
         Try
             'Using statement encloses the Transaction object so that it is disposed on
@@ -783,6 +790,7 @@ Partial Public Module Globals
 
         Finally
             ACADDrawing.LockMode(False)
+            docLock.Dispose()
 
         End Try
 
@@ -836,6 +844,7 @@ Partial Public Module Globals
                     Exit For
                 End If
             End If
+            iIndex += 1
         Next
     End Sub
 
@@ -849,6 +858,7 @@ Partial Public Module Globals
                     Exit For
                 End If
             End If
+            iIndex += 1
         Next
 
     End Sub
@@ -889,6 +899,7 @@ Partial Public Module Globals
                     Exit For
                 End If
             End If
+            iIndex += 1
         Next
     End Sub
 
@@ -898,7 +909,7 @@ Partial Public Module Globals
         If grptxt.Length > 0 Then
             For i = 0 To grptxt.Length - 1
                 If Asc(grptxt.Substring(i, 1)) < 48 Then grptxt = Replace(grptxt, grptxt.Substring(i, 1), "_")
-                If Asc(UCase(grptxt.Substring(i, 1))) <= 57 And Asc(UCase(grptxt.Substring(i, 1))) >= 91 Then _
+                If Asc(UCase(grptxt.Substring(i, 1))) > 57 And Asc(UCase(grptxt.Substring(i, 1))) < 65 Then _
                     grptxt = Replace(grptxt, grptxt.Substring(i, 1), "_")
             Next
             grptxt = Replace(grptxt, "___", "_")
@@ -1141,9 +1152,14 @@ Partial Public Module Globals
             g = Graphics.FromImage(New_Bitmap)
             ' Draw the area into the new image.
             g.DrawImage(bmp, rectangleF, Bounds, units)
+            g.Dispose()
+            Orig_Bitmap.Dispose()
+            ms.Dispose()
             ' Store desired file format in ms.
             ms = New System.IO.MemoryStream()
             bmp.Save(ms, Drawing.Imaging.ImageFormat.Jpeg)
+            ms.Dispose()
+            Return New_Bitmap
         End If
 
         Return bmp
@@ -1199,7 +1215,7 @@ Partial Public Module Globals
         Else
             Try
                 FirstRow = vStations(0)
-            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Catch ex As IndexOutOfRangeException
 
             End Try
             If FirstRow Is Nothing Then FirstRow = vFirstRowBeyond(0)
@@ -1400,8 +1416,11 @@ Partial Public Module Globals
     Public Function ProcessQuery(ByVal query As String) As String
         Dim sreturn As String = query
         If Skyline_Globals.ConnectionType = BSD_DataTypes.ConnectionType.SQLServer Then
-            sreturn = sreturn.ToUpper.Replace("TRUE", 1).Replace("FALSE", 0)
-            sreturn = sreturn.ToUpper.Replace("UCASE", "UPPER").Replace("LCASE", "LOWER")
+            Dim parts() As String = sreturn.Split("'"c)
+            For i As Integer = 0 To parts.Length - 1 Step 2
+                parts(i) = parts(i).ToUpper.Replace("TRUE", "1").Replace("FALSE", "0").Replace("UCASE", "UPPER").Replace("LCASE", "LOWER")
+            Next
+            sreturn = String.Join("'", parts)
             If sreturn.EndsWith("*") Then sreturn = sreturn.ToUpper.Replace("*", "%")
         End If
         Return sreturn
@@ -1490,11 +1509,14 @@ Partial Public Module Globals
             End With
             cmd1.ExecuteNonQuery()
 
-            HandleConnection(myconnection)
+            myconnection.Close()
 
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
 
+        Finally
+            cmd1.Dispose()
+            myconnection.Dispose()
         End Try
     End Sub
 
@@ -1519,14 +1541,16 @@ Partial Public Module Globals
         Dim cn As ADODB.Connection = New ADODB.Connection
         Dim rs As New ADODB.Recordset
         Dim sSqlStr As String
-        sSqlStr = String.Format("select * from {0}[Layer] WHERE order by [LID]", platSchemaName)
+        sSqlStr = String.Format("select * from {0}[Layer] order by [LID]", platSchemaName)
         cn.Open(ProjectConnectionString, "", "", -1)
         rs.Open(sSqlStr, cn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic, -1)
         rs.MoveFirst()
         While Not rs.EOF
 
-
+            rs.MoveNext()
         End While
+        rs.Close()
+        cn.Close()
 
     End Sub
 
@@ -1785,6 +1809,7 @@ Partial Public Module Globals
                 tbl.Add(DT.Rows(i)("TABLE_NAME"))
             End If
         Next
+        cnxn.Close()
         tbl.Sort()
         Return tbl
     End Function
@@ -1894,7 +1919,7 @@ Partial Public Module Globals
     End Function
 
     Public Function DeRGB_G(ByVal lngColor As Long)
-        DeRGB_G = Val("&H" & Mid(Hex(lngColor), 3, 2))
+        DeRGB_G = (lngColor >> 8) And &HFF
         If Len(Hex(lngColor)) = 4 Then
             DeRGB_G = Val("&H" & Left(Hex(lngColor), 2))
         End If
@@ -1904,7 +1929,7 @@ Partial Public Module Globals
     End Function
 
     Public Function DeRGB_B(ByVal lngColor As Long)
-        DeRGB_B = Val("&H" & Left(Hex(lngColor), 2))
+        DeRGB_B = (lngColor >> 16) And &HFF
 
         If Len(Hex(lngColor)) < 5 Then
 
