@@ -44,6 +44,7 @@ Public Class Layer_Ctrl
             Dim sql As String = "Select LayerName , Layerdesc as Description, LayerLType as LineType from layer where layertype = 3 and ((((layer.ProjID)=" & CStr(Val(ProjectID)) & " )) OR (((layer.ProjID) Is Null)) OR (((layer.ProjID)=0)))"
             PopDSlayer("layer", sql)
         Catch ex As Exception
+            If DwgDB <> "" Then MsgBox(ex.Message)
             If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
         End Try
     End Sub
