@@ -79,7 +79,7 @@ Public Class MELVOVO_ADODB
     Public Function ValidateAsAlignDB(ByVal ConStr As String) As Boolean
         Dim TableCount = 1
         Dim ValidDB = New ADODB.Connection
-        If ValidDB.State = ObjectStateEnum.adStateClosed Then ValidDB.Open(DwgDB)
+        If ValidDB.State = ObjectStateEnum.adStateClosed Then ValidDB.Open(ConStr)
         Dim TableList As ADODB.Recordset
         Dim SchemaColletion As Collection
         If ValidDB.State = ADODB.ObjectStateEnum.adStateClosed Then
@@ -99,10 +99,11 @@ Public Class MELVOVO_ADODB
                 TableList.MoveNext()
             End While
             TableList.Close()
+            ValidDB.Close()
             Try
                 ' Item throws for a missing key, so a database without an alignment table returns
                 ' False.
-                ValidateAsAlignDB = (SchemaColletion.Item("alignment").ToString = "alignment")
+                ValidateAsAlignDB = (SchemaColletion.Item("alignment") IsNot Nothing)
             Catch ex As Exception
                 ValidateAsAlignDB = False
             End Try
