@@ -203,7 +203,7 @@ Public Class MaterialReport
         Dim rsSheet As New ADODB.Recordset
         Try
             If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
-            strQry = "Select [SID],[SheetNo] from [Sheet] where [AID] = " & alignID & "and [GroupID] = " & GroupID
+            strQry = "Select [SID],[SheetNo] from [Sheet] where [AID] = " & alignID & " and [GroupID] = " & GroupID
             rsSheet.Open(strQry, globalDbs, 1, 3)
             If rsSheet.RecordCount > 0 Then
                 Dim da As New OleDb.OleDbDataAdapter
@@ -391,9 +391,9 @@ Public Class MaterialReport
             ' Branches are tested top to bottom and the first match wins. Sheet value 0 is the
             ' "All Sheets" row added by loadSheetsNum. A specific sheet is filtered by SID alone,
             ' since that list only holds sheets of the current group.
-            If cbSheet.EditValue = 0 And (cbMaterial.EditValue <> "" And Not cbMaterial.EditValue Is Nothing) Then
+            If cbSheet.EditValue = 0 And (cbMaterial.EditValue <> "" And Not cbMaterial.EditValue Is Nothing) And cbMaterial.EditValue <> "All Materials" Then
                 strQry = "Select [Sheet].[SheetNo], " & strQryColumns & " from [MatBySheet] INNER JOIN [Sheet] ON [MatBySheet].SID = [Sheet].[SID] WHERE [Sheet].[GroupID] = " & GroupID & " and [MatBySheet].[MatDesc] = '" & SqlText(cbMaterial.EditValue) & "' ORDER BY [Sheet].[SID]"
-            ElseIf cbSheet.EditValue = 0 And (cbCategory.EditValue <> "" And Not cbCategory.EditValue Is Nothing) Then
+            ElseIf cbSheet.EditValue = 0 And (cbCategory.EditValue <> "" And Not cbCategory.EditValue Is Nothing) And cbCategory.EditValue <> "All Category" Then
                 strQry = "Select [Sheet].[SheetNo], " & strQryColumns & " from [MatBySheet] INNER JOIN [Sheet] ON [MatBySheet].SID = [Sheet].[SID] WHERE [Sheet].[GroupID] = " & GroupID & " and [MatBySheet].[MatCat] = '" & SqlText(cbCategory.EditValue) & "' ORDER BY [Sheet].[SID]"
             ElseIf cbSheet.EditValue = 0 And cbMaterial.EditValue = "" And cbCategory.EditValue = "" Then
                 strQry = "Select [Sheet].[SheetNo], " & strQryColumns & " from [MatBySheet] INNER JOIN [Sheet] ON [MatBySheet].SID = [Sheet].[SID] WHERE [Sheet].[GroupID] = " & GroupID & " ORDER BY [Sheet].[SID]"
@@ -657,6 +657,7 @@ Public Class MaterialReport
             If rsMatView.RecordCount > 0 Then
                 loadMatBySheet(cbAllMatViewSelect.EditValue, cbSheet.SelectedText, cbMaterial.SelectedText)
             End If
+            rsMatView.Close()
         Catch ex As Exception
 
         End Try
@@ -688,7 +689,7 @@ Public Class MaterialReport
             ' FilterIndex is 1-based, so 2 picks the .xls entry and AddExtension appends .xls to a
             ' bare name.
             .FilterIndex = 2
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
         End With
 
         glbU.ExportGridToExcel(grdviewMatbySheet, sfd.FileName)
@@ -704,7 +705,7 @@ Public Class MaterialReport
             .AddExtension = True
             ' FilterIndex 2 picks the .PDF entry, so AddExtension appends .PDF to a bare name.
             .FilterIndex = 2
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
         End With
 
         glbU.ExportGridToPDF(grdviewMatbySheet, sfd.FileName)
@@ -744,8 +745,8 @@ Public Class MaterialReport
                 strSQL = String.Format("CREATE TABLE Report_View (ViewID AUTOINCREMENT PRIMARY KEY, ViewName TEXT(255), ViewColumns Text(255), ViewTitle TEXT(255), [User] Text(50), ProjID LONG)")
                 globalDbs.Execute(strSQL)
             Else
-                strSQL = String.Format("CREATE TABLE [" & cnSchema & "].Report_View (ViewID AUTOINCREMENT PRIMARY KEY, ViewName VARCHAR(255), ViewColumns VARCHAR(255), " &
-                                       " ViewTitle VARCHAR(255), [User] VARCHAR(50), ProjID LONG)")
+                strSQL = String.Format("CREATE TABLE [" & cnSchema & "].Report_View (ViewID INT IDENTITY(1,1) PRIMARY KEY, ViewName VARCHAR(255), ViewColumns VARCHAR(255), " &
+                                       " ViewTitle VARCHAR(255), [User] VARCHAR(50), ProjID INT)")
                 globalDbs.Execute(strSQL)
             End If
         Catch ex As Exception
@@ -890,7 +891,7 @@ Public Class MaterialReport
             loadAllMatViews()
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
     Private Sub tbAllMatViewName_EditValueChanged(sender As Object, e As EventArgs) Handles tbAllMatViewName.EditValueChanged
@@ -946,7 +947,7 @@ Public Class MaterialReport
             .OverwritePrompt = True
             .AddExtension = True
             .FilterIndex = 2
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
         End With
 
         If navMaterial.SelectedPage.Caption = "All Materials" Then
@@ -965,7 +966,7 @@ Public Class MaterialReport
             .OverwritePrompt = True
             .AddExtension = True
             .FilterIndex = 2
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
         End With
 
         If navMaterial.SelectedPage.Caption = "All Materials" Then
@@ -1002,7 +1003,7 @@ Public Class MaterialReport
             globalDbs.Execute(strQry, effectRows)
             loadMatCostGrid()
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -1020,6 +1021,8 @@ Public Class MaterialReport
             End If
         Catch ex As Exception
 
+        Finally
+            If rsMaterials.State = 1 Then rsMaterials.Close()
         End Try
     End Sub
 End Class
