@@ -130,6 +130,7 @@ Public Class Monument_Ctrl
         Catch ex As Exception
 
         End Try
+        If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
 
     End Sub
 
@@ -181,6 +182,7 @@ Public Class Monument_Ctrl
         Catch ex As Exception
 
         End Try
+        If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
 
     End Sub
 
@@ -221,10 +223,11 @@ Public Class Monument_Ctrl
     Private Sub PopTextStyle()
         Dim dbs2 As ADODB.Connection
         dbs2 = New ADODB.Connection
+        Dim rs2 As New ADODB.Recordset
+        Try
         ' This is a connection of its own, separate from globalDbs, and it is closed at the end of
         ' the method.
         If dbs2.State = ADODB.ObjectStateEnum.adStateClosed Then dbs2.Open(DwgDB)
-        Dim rs2 As New ADODB.Recordset
 
         ' Height uses Heightacad unless that is 0. For example, Heightacad 0 with height 2.5 gives
         ' 2.5, and Heightacad 1.8 gives 1.8. ProjId 0 or null, and Class 0 or null, mark shared
@@ -277,9 +280,12 @@ Public Class Monument_Ctrl
 
             Next
         End If
-        rs2.Close()
-
-        If dbs2.State = ConnectionState.Open Then dbs2.Close()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        Finally
+            If rs2.State = ADODB.ObjectStateEnum.adStateOpen Then rs2.Close()
+            If dbs2.State = ConnectionState.Open Then dbs2.Close()
+        End Try
 
     End Sub
 
