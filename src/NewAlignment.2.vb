@@ -21,7 +21,7 @@ Partial Public Class NewAlignment
 
       ' The starting station text is compared as a number here. For a horizontal station type, a
       ' positive value is copied into the slope-station field.
-      If Tbbstation1.Text > 0 Then
+      If IsNumeric(Tbbstation1.Text) AndAlso CDbl(Tbbstation1.Text) > 0 Then
         If obHorizontal.Checked = True Then
           Tbbsstation1.Text = Tbbstation1.Text
         End If
@@ -63,7 +63,8 @@ Partial Public Class NewAlignment
 
       End If
     Catch ex As Exception
-
+      MsgBox("The new alignment could not be processed: " & ex.Message, MsgBoxStyle.Critical, "New Alignment")
+      If Not IsNothing(MainForm) Then MainForm.show()
     End Try
   End Sub
   Private Sub FileNamedSaved()
