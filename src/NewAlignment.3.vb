@@ -108,7 +108,7 @@ Partial Public Class NewAlignment
             LUMatdesc.EditValue = DefaultMatKey
         Catch exp As Autodesk.AutoCAD.Runtime.Exception
         Finally
-            cnnMatDesc.Close()
+            If cnnMatDesc.State = ObjectStateEnum.adStateOpen Then cnnMatDesc.Close()
         End Try
 
     End Sub
@@ -275,7 +275,8 @@ Partial Public Class NewAlignment
                 ' AID is read back after Update and is also copied to the global alignID.
                 NewAlignID = rstAlignment.Fields("AID").Value
                 alignID = NewAlignID
-            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Catch ex As System.Exception
+                If .EditMode <> EditModeEnum.adEditNone Then .CancelUpdate()
                 rstAlignment.Close()
                 MsgBox("Unable to Add new Centerline", MsgBoxStyle.Critical, "Error")
                 Return False
@@ -330,7 +331,8 @@ Partial Public Class NewAlignment
         ' Length is the end station minus the starting station. For example, starting at 1000 and
         ' ending at 5250 gives 4250.
         rstsampleline.Fields("length").Value = endHorSta - Me.BegStaHor
-        rstsampleline.Fields("slopelength").Value = endSlopeSta - Me.BegStaHor
+        ' Only the 3D writer runs the slope stations on from the slope starting station.
+        rstsampleline.Fields("slopelength").Value = endSlopeSta - If(StrComp(ObjAlign.EntityName, "AcDb3dPolyline", CompareMethod.Text) = 0, Me.BegStaSlope, Me.BegStaHor)
         rstsampleline.Update()
         ' Runs only after the points are written. It hides stationing on this centerline's points
         ' whose deflection is strictly between -1 and 1, but never on the BEGIN STA. or END STA.

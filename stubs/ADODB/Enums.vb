@@ -24,6 +24,13 @@ Namespace ADODB
         adStateFetching = 8
     End Enum
 
+    Public Enum EditModeEnum
+        adEditNone = 0
+        adEditInProgress = 1
+        adEditAdd = 2
+        adEditDelete = 4
+    End Enum
+
     Public Enum CommandTypeEnum
         adCmdUnspecified = -1
         adCmdText = 1

@@ -186,6 +186,14 @@ Namespace ADODB
             End Get
         End Property
 
+        ' Whether the current row holds an AddNew or changed fields that Update has not yet written.
+        Public ReadOnly Property EditMode As EditModeEnum
+            Get
+                MustBeOpen()
+                Return If(_adding, EditModeEnum.adEditAdd, If(_edit.Count > 0, EditModeEnum.adEditInProgress, EditModeEnum.adEditNone))
+            End Get
+        End Property
+
         Private Sub MustBeOpen()
             If Not _open Then Throw SqliteBridge.AdoError("Operation is not allowed when the object is closed.")
         End Sub
