@@ -29,6 +29,7 @@ Partial Public Class NewAlignment
         NoOfIndices = (Max - Min) / 3
 
         globalRst.Open(SqlPoint, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
         'TRANSFER THE BEGINNING STATION TO THE FIRST VERTEX
         'ON THE POLYLINE
         globalRst.AddNew()
@@ -37,14 +38,14 @@ Partial Public Class NewAlignment
         globalRst.Fields("y").Value = ppoints(1)
         globalRst.Fields("z").Value = ppoints(2)
         ' Latitude and longitude are written only when a projection is set.
-        If ProjectionParam <> "" Then
+        If ProjectionParam <> "" And ProjectionParam <> "Unknown" Then
             ThisProjPnt = glbU.calc_LL(ppoints(0), ppoints(1), -1.0, -1.0)
             globalRst.Fields("lat").Value = ThisProjPnt.latitude
             globalRst.Fields("long").Value = ThisProjPnt.Longitude
         End If
         globalRst.Fields("aid").Value = NewAlignID
         globalRst.Fields("station").Value = CDbl(Tbbstation1.Text)
-        globalRst.Fields("eqstation").Value = CDbl(Tbbsstation1.Text)
+        globalRst.Fields("eqstation").Value = If(useSlope = True, CDbl(Tbbsstation1.Text), CDbl(Tbbstation1.Text))
         globalRst.Fields("slopestation").Value = CDbl(Tbbsstation1.Text)
         globalRst.Fields("offset").Value = 0.0
         globalRst.Fields("type").Value = 0
@@ -142,10 +143,10 @@ Partial Public Class NewAlignment
                 globalRst.Fields("desc").Value = "P.I. < " + deltastr
             Else
                 Try
-                    globalRst.Fields("Vdefangle").Value = ThisAngV
+                    globalRst.Fields("Vdefangle").Value = 0.0
                 Catch ex As COMException
                 End Try
-                globalRst.Fields("defangle").Value = TORRAVIO_Cmath.R2D(deltaang)
+                globalRst.Fields("defangle").Value = 0.0
                 stastr = Format(nsta, "#0+00.00")
                 globalRst.Fields("desc").Value = "END STA."
                 endHorSta = nsta * UnitSF
@@ -171,7 +172,10 @@ Partial Public Class NewAlignment
             BackPnt(1) = NewPnt(1)
             BackPnt(2) = NewPnt(2)
         Next
-        globalRst.Close()
+        Finally
+            If globalRst.EditMode = ADODB.EditModeEnum.adEditAdd Then globalRst.CancelUpdate()
+            globalRst.Close()
+        End Try
         ThisObj = Nothing
     End Function
 
