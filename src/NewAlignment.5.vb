@@ -42,6 +42,7 @@ Partial Public Class NewAlignment
             ' Cursor type 1 (keyset) and lock type 3 (optimistic) allow AddNew/Update and reading
             ' back the new row.
             globalRst.Open(SqlPoint, globalDbs, 1, 3)
+            Try
             globalRst.AddNew()
 
             ppoints = objalign.Coordinates
@@ -101,8 +102,8 @@ Partial Public Class NewAlignment
 
             For index As Long = 1 To NoOfIndices - 1
                 globalRst.AddNew()
-                ' The last vertex starts no segment, so no bulge is read and its bulge field is
-                ' left unset.
+                ' The last vertex starts no segment, so no bulge is read, it counts as straight,
+                ' and its bulge field is left unset.
                 If index <> NoOfIndices - 1 Then
                     currentBulge = objalign.GetBulge(index)
                     If currentBulge <> 0 Then
@@ -110,6 +111,8 @@ Partial Public Class NewAlignment
                     Else
                         globalRst.Fields("bulge").Value = 0.0
                     End If
+                Else
+                    currentBulge = 0
                 End If
                 globalRst.Fields("x").Value = ppoints(index * 3)
                 globalRst.Fields("y").Value = ppoints(index * 3 + 1)
@@ -149,12 +152,14 @@ Partial Public Class NewAlignment
                     ' The deflection and label computed here are reused below for the P.T.
                     ' description when this vertex ends a curve.
                     LastAng = acadDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
-                    NextPnt(0) = ppoints((index + 1) * 3)
-                    NextPnt(1) = ppoints((index + 1) * 3 + 1)
-                    NextPnt(2) = ppoints((index + 1) * 3 + 2)
+                    If index <> NoOfIndices - 1 Then
+                        NextPnt(0) = ppoints((index + 1) * 3)
+                        NextPnt(1) = ppoints((index + 1) * 3 + 1)
+                        NextPnt(2) = ppoints((index + 1) * 3 + 2)
 
-                    ThisAng = acadDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
-                    deltaang = CalcDelta(LastAng, ThisAng, False)
+                        ThisAng = acadDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
+                        deltaang = CalcDelta(LastAng, ThisAng, False)
+                    End If
                     ' Bulge is tan(angle/4), so the included angle is 4·atan|bulge|. Bulge 1 gives
                     ' π, a semicircle.
                     CurAng = 4 * System.Math.Atan(Math.Abs(LastBulge))
@@ -183,8 +188,8 @@ Partial Public Class NewAlignment
                 End If
 
                 ' Curve after curve labels the vertex P.C.C., curve after straight P.C., and
-                ' straight after curve P.T. Straight after straight gives P.I., or END STA. on the
-                ' last vertex.
+                ' straight after curve P.T. Straight after straight gives P.I. The last vertex
+                ' gets END STA.
                 If currentBulge <> 0 Then
                     If LastBulge <> 0 Then
                         LastAng = acadDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
@@ -229,8 +234,15 @@ Partial Public Class NewAlignment
                 Else
                     If LastBulge <> 0 Then
                         stastr = Format(nsta, "#0+00.00")
-                        globalRst.Fields("defangle").Value = R2D(deltaang)
-                        globalRst.Fields("desc").Value = "P.T. < " & deltastr
+                        If index <> NoOfIndices - 1 Then
+                            globalRst.Fields("defangle").Value = R2D(deltaang)
+                            globalRst.Fields("desc").Value = "P.T. < " & deltastr
+                        Else
+                            globalRst.Fields("defangle").Value = 0.0
+                            globalRst.Fields("desc").Value = "END STA."
+                            endHorSta = nsta * UnitSF
+                            endSlopeSta = nsta * UnitSF
+                        End If
                     Else
                         If index <> NoOfIndices - 1 Then
                             LastAng = acadDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
@@ -253,7 +265,7 @@ Partial Public Class NewAlignment
                             globalRst.Fields("desc").Value = "P.I. < " & deltastr
                         Else
                             stastr = Format(nsta, "#0+00.00")
-                            globalRst.Fields("defangle").Value = R2D(deltaang)
+                            globalRst.Fields("defangle").Value = 0.0
                             globalRst.Fields("desc").Value = "END STA."
                             endHorSta = nsta * UnitSF
                             endSlopeSta = nsta * UnitSF
@@ -276,7 +288,10 @@ Partial Public Class NewAlignment
 
                 LastBulge = currentBulge
             Next index
-            globalRst.Close()
+            Finally
+                If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+                globalRst.Close()
+            End Try
         End With
     End Sub
 
