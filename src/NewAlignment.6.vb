@@ -87,8 +87,7 @@ Partial Public Class NewAlignment
             ' STA. row is written.
             For Ict As Long = 1 To (NoOfIndices - 1)
                 globalRst.AddNew()
-                ' No bulge is read for the final vertex, so currentBulge keeps the previous
-                ' segment's value on that pass.
+                ' No bulge is read for the final vertex, so currentBulge is zero on that pass.
                 If Ict <> (NoOfIndices - 1) Then
                     currentBulge = objalign.GetBulge(Ict)
 
@@ -97,6 +96,8 @@ Partial Public Class NewAlignment
                     Else
                         globalRst.Fields("Bulge").Value = 0.0#
                     End If
+                Else
+                    currentBulge = 0
                 End If
 
                 globalRst.Fields("X").Value = ppoints(Ict * 2)
@@ -131,12 +132,14 @@ Partial Public Class NewAlignment
 
                     nsta = tmp1 + LSta
                 Else
-                    LastAng = AcadDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
-                    NextPnt(0) = ppoints((Ict + 1) * 2)
-                    NextPnt(1) = ppoints((Ict + 1) * 2 + 1)
-                    NextPnt(2) = 0.0#
-                    ThisAng = AcadDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
-                    deltaang = BSD_Cmath.CalcDelta(LastAng, ThisAng, False)
+                    If Ict <> (NoOfIndices - 1) Then
+                        LastAng = AcadDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
+                        NextPnt(0) = ppoints((Ict + 1) * 2)
+                        NextPnt(1) = ppoints((Ict + 1) * 2 + 1)
+                        NextPnt(2) = 0.0#
+                        ThisAng = AcadDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
+                        deltaang = BSD_Cmath.CalcDelta(LastAng, ThisAng, False)
+                    End If
                     ' The included arc angle is 4 * atan(|bulge|). For example, a bulge of 1 gives
                     ' pi, a half circle.
                     CurAng = 4 * Math.Atan(Math.Abs(LastBulge))
@@ -168,7 +171,7 @@ Partial Public Class NewAlignment
 
                 ' The label depends on both adjoining segments. Curve after curve is P.C.C., and
                 ' curve after tangent is P.C. Tangent after curve is P.T., and tangent after
-                ' tangent is P.I. or the end.
+                ' tangent is P.I.; the final vertex is the end.
                 If Not currentBulge = 0 Then
                     If Not LastBulge = 0 Then
 
@@ -215,7 +218,7 @@ Partial Public Class NewAlignment
                     End If
                 Else
 
-                    If Not LastBulge = 0 Then
+                    If Not LastBulge = 0 AndAlso Ict <> (NoOfIndices - 1) Then
 
                         ' deltaang and deltastr come from the curve step earlier in this pass,
                         ' between the incoming chord and the outgoing segment.
@@ -243,7 +246,7 @@ Partial Public Class NewAlignment
                             stastr = Format(nsta, "#0+00.00")
                             globalRst.Fields("Desc").Value = "P.I. < " & deltastr
                         Else
-                            globalRst.Fields("DefAngle").Value = BSD_Cmath.R2D(deltaang)
+                            globalRst.Fields("DefAngle").Value = 0.0#
                             stastr = Format(nsta, "#0+00.00")
                             globalRst.Fields("Desc").Value = "END STA."
                             ' The end stations are kept on the form, scaled the same way as the
@@ -274,6 +277,11 @@ Partial Public Class NewAlignment
             Return True
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Return False
+        Finally
+            If globalRst.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If globalRst.EditMode <> ADODB.EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+                globalRst.Close()
+            End If
         End Try
     End Function
 
