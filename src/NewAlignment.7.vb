@@ -108,6 +108,8 @@ Partial Public Class NewAlignment
                         globalRst.Fields("bulge").Value = 0.0
                     End If
 
+                Else
+                    currentBulge = 0
                 End If
 
                 globalRst.Fields("x").Value = ppoints(I * 2)
@@ -157,19 +159,23 @@ Partial Public Class NewAlignment
                 pt2 = New Point2d(NewPnt(0), NewPnt(1))
 
                 ' The deflection angle is the change of direction from the incoming chord to the
-                ' outgoing chord, so the next vertex must exist.
+                ' outgoing chord; the last vertex has no outgoing chord, so its deflection is zero.
                 LastAng = pt1.GetVectorTo(pt2).Angle
 
-                NextPnt(0) = ppoints((I + 1) * 2)
-                NextPnt(1) = ppoints((I + 1) * 2 + 1)
-                NextPnt(2) = 0
+                If I <> NoOfIndices - 1 Then
+                    NextPnt(0) = ppoints((I + 1) * 2)
+                    NextPnt(1) = ppoints((I + 1) * 2 + 1)
+                    NextPnt(2) = 0
 
-                pt1 = New Point2d(NewPnt(0), NewPnt(1))
-                pt2 = New Point2d(NextPnt(0), NextPnt(1))
+                    pt1 = New Point2d(NewPnt(0), NewPnt(1))
+                    pt2 = New Point2d(NextPnt(0), NextPnt(1))
 
-                ThisAng = pt1.GetVectorTo(pt2).Angle
+                    ThisAng = pt1.GetVectorTo(pt2).Angle
 
-                deltaang = BSD_Cmath.CalcDelta(LastAng, ThisAng, False)
+                    deltaang = BSD_Cmath.CalcDelta(LastAng, ThisAng, False)
+                Else
+                    deltaang = 0
+                End If
 
                 ' A bulge is the tangent of a quarter of the arc's included angle, so the angle is
                 ' 4 * Atan(|bulge|); for example, a bulge of 1 gives 4 * pi/4 = pi, a half circle.
@@ -279,7 +285,7 @@ Partial Public Class NewAlignment
                 End If
             Else
 
-                If Not LastBulge = 0 Then
+                If Not LastBulge = 0 And Not I = NoOfIndices - 1 Then
                     stastr = Format(nsta, "#0+00.00")
                     ' The arc branch of the station step already set deltaang and deltastr for
                     ' this vertex, because LastBulge is nonzero.
@@ -318,7 +324,7 @@ Partial Public Class NewAlignment
                         stastr = Format(nsta, "#0+00.00")
                         globalRst.Fields("desc").Value = "P.I. < " & deltastr
                     Else
-                        globalRst.Fields("defangle").Value = BSD_Cmath.R2D(deltaang)
+                        globalRst.Fields("defangle").Value = 0.0
                         stastr = Format(nsta, "#0+00.00")
                         globalRst.Fields("desc").Value = "END STA."
                         ' The end stations are kept in the same scaled units as the stored
@@ -531,7 +537,7 @@ Partial Public Class NewAlignment
     Private Sub cbLineType_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cbLineType.SelectedIndexChanged
         ' The parent alignment picker is shown only for reroutes, and the alignment list is loaded
         ' before PopulateAid fills it.
-        If cbLineType.SelectedText = "Reroute" Then
+        If cbLineType.SelectedItem IsNot Nothing AndAlso cbLineType.SelectedItem.ToString() = "Reroute" Then
             lblParent.Visible = True
             CboAlignments.Visible = True
             glbU.GetAlignments()
