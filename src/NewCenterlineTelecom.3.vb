@@ -72,9 +72,9 @@ Partial Public Class NewCenterlineTelecom
             'Hide the Material Type Column
             LUMatdesc.Properties.Columns(3).Visible = False
             LUMatdesc.EditValue = DefaultMatKey
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
         Finally
-            tmprs.Close()
+            If tmprs.State <> 0 Then tmprs.Close()
         End Try
     End Sub
 
@@ -209,8 +209,10 @@ Partial Public Class NewCenterlineTelecom
                 ' below key on it.
                 NewAlignID = Alignento.Fields("AID").Value
                 alignID = NewAlignID
-            Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Catch ex As System.Exception
+                If Not (Alignento.BOF Or Alignento.EOF) AndAlso Alignento.EditMode <> ADODB.EditModeEnum.adEditNone Then Alignento.CancelUpdate()
                 Alignento.Close()
+                If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
                 MsgBox("Unable to Add new Alignment", MsgBoxStyle.Critical, "Error")
                 Return False
             End Try
@@ -223,7 +225,7 @@ Partial Public Class NewCenterlineTelecom
             ' The alignment row must already exist here, because the length update and the point
             ' update look it up by NewAlignID.
             If WriteAlignmenttoPoint(Align) = False Then Return False
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             MsgBox("Unable to Add new Alignment", MsgBoxStyle.Critical, "Error")
             Return False
         End Try
@@ -252,7 +254,9 @@ Partial Public Class NewCenterlineTelecom
             PointAlign.Open("select * from [alignment] where aid = " & NewAlignID, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             ' The query filters on the new AID, so this moves to that row.
             PointAlign.MoveLast()
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
+            If PointAlign.State <> 0 Then PointAlign.Close()
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Return False
         End Try
