@@ -32,13 +32,14 @@ Partial Public Class NewCenterlineTelecom
             ' Max 11, and 11/3 = 3.67 rounds to 4 when stored in a Long.
             NoOfIndices = (Max - Min) / 3
             globalRst.Open(SqlPoint, Skyline_Globals.globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
+            Try
             globalRst.AddNew()
             ppoints = objalign.Coordinates
             globalRst.Fields("x").Value = ppoints(0)
             globalRst.Fields("y").Value = ppoints(1)
             globalRst.Fields("z").Value = ppoints(2)
 
-            If ProjectionParam <> "" Then
+            If ProjectionParam <> "" And ProjectionParam <> "Unknown" Then
 
                 LL = glbU.calc_LL(ppoints(0), ppoints(1), -1, -1)
 
@@ -155,12 +156,12 @@ Partial Public Class NewCenterlineTelecom
                     globalRst.Fields("desc").Value = "P.I. < " & deltastr
                 Else
                     Try
-                        globalRst.Fields("Vdefangle").Value = ThisAngV
+                        globalRst.Fields("Vdefangle").Value = CalcVertAngle(BackPnt, NewPnt)
                     Catch ex As System.Runtime.InteropServices.COMException
 
                     End Try
 
-                    globalRst.Fields("defangle").Value = BSD_Cmath.R2D(deltaang)
+                    globalRst.Fields("defangle").Value = 0.0
                     stastr = Format(nsta, "#0+00.00")
                     globalRst.Fields("desc").Value = "END STA."
                     endHorSta = nsta * UnitSF
@@ -188,7 +189,12 @@ Partial Public Class NewCenterlineTelecom
 
             Next
 
-            globalRst.Close()
+            Finally
+                If globalRst.State = ObjectStateEnum.adStateOpen Then
+                    If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+                    globalRst.Close()
+                End If
+            End Try
 
         End With
     End Function
