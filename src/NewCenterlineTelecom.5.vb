@@ -34,6 +34,7 @@ Partial Public Class NewCenterlineTelecom
         'The first elecment of the objAlign.Coordinates array is the first x value
         'The 2nd and 3rd are the y,z values so the next x-value starts at [3]
         globalRst.Open(SqlPoint, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
+        Try
 
         ' The rows below are added to the recordset opened just above from SqlPoint. BackPnt,
         ' insPnt, NewPnt and NextPnt must already be sized for at least three elements before this
@@ -145,12 +146,14 @@ Partial Public Class NewCenterlineTelecom
                 Else
                     LastAng = objDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
 
-                    NextPnt(0) = ppoints((x + 1) * 3)
-                    NextPnt(1) = ppoints((x + 1) * 3 + 1)
-                    NextPnt(2) = ppoints((x + 1) * 3 + 2)
+                    If x <> NoOfIndices - 1 Then
+                        NextPnt(0) = ppoints((x + 1) * 3)
+                        NextPnt(1) = ppoints((x + 1) * 3 + 1)
+                        NextPnt(2) = ppoints((x + 1) * 3 + 2)
 
-                    ThisAng = objDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
-                    deltaang = CalcDelta(LastAng, ThisAng, False)
+                        ThisAng = objDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
+                        deltaang = CalcDelta(LastAng, ThisAng, False)
+                    End If
                     ' The bulge is the tangent of a quarter of the arc's included angle. A bulge
                     ' of 1 gives 4 * atan(1) = pi, a half circle.
                     CurAng = 4 * Math.Atan(Math.Abs(LastBulge))
@@ -182,7 +185,7 @@ Partial Public Class NewCenterlineTelecom
                 ' The point type depends on the bulge before and after the vertex. Arc to arc
                 ' gives P.C.C., tangent to arc gives P.C., arc to tangent gives P.T., and tangent
                 ' to tangent gives P.I. The last vertex gives END STA.
-                If currentBulge <> 0 Then
+                If currentBulge <> 0 AndAlso x <> NoOfIndices - 1 Then
                     If LastBulge <> 0 Then
                         LastAng = objDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
 
@@ -230,7 +233,7 @@ Partial Public Class NewCenterlineTelecom
                     End If        'LastBulge <> 0
 
                 Else  ' currentbulge = 0
-                    If LastBulge <> 0 Then
+                    If LastBulge <> 0 AndAlso x <> NoOfIndices - 1 Then
 
                         ' Reuses deltaang and deltastr from the arc branch above, because
                         ' LastBulge <> 0 always ran that branch on this pass.
@@ -261,7 +264,7 @@ Partial Public Class NewCenterlineTelecom
 
                         Else
                             stastr = Format(nsta, "#0+00.00")
-                            .Fields("defangle").Value = R2D(deltaang)
+                            .Fields("defangle").Value = 0.0
                             .Fields("desc").Value = "END STA."
                             ' The end station is kept scaled by UnitSF. The slope station equals
                             ' the horizontal station because z plays no part in any distance.
@@ -285,9 +288,13 @@ Partial Public Class NewCenterlineTelecom
                 LastBulge = currentBulge
             Next
 
-            .Close()
-
         End With
+        Finally
+            If globalRst.State = ObjectStateEnum.adStateOpen Then
+                If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+                globalRst.Close()
+            End If
+        End Try
     End Sub
 #End Region
     ''' <summary>
