@@ -22,7 +22,7 @@ Partial Public Class NewCenterlineTelecom
 
                 NoOfIndices = ((Max - Min) / 2)
                 ' The recordset stays open for the whole method so each vertex is added to it, and
-                ' it is closed only after the last one.
+                ' it is closed after the last one, or when the write stops on an error.
                 globalRst.Open(SqlPoint, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic, -1)
                 globalRst.AddNew()
                 ppoints = objalign.Coordinates
@@ -77,7 +77,7 @@ Partial Public Class NewCenterlineTelecom
                 For pts As Long = 1 To NoOfIndices - 1
                     globalRst.AddNew()
                     ' For the last vertex the bulge is not read and no Bulge field is written, so
-                    ' currentBulge still holds the previous segment's value.
+                    ' currentBulge is set to zero, as no segment follows it.
                     If pts <> NoOfIndices - 1 Then
                         currentBulge = objalign.GetBulge(pts)
                         If currentBulge <> 0 Then
@@ -85,6 +85,8 @@ Partial Public Class NewCenterlineTelecom
                         Else
                             globalRst.Fields("Bulge").Value = 0.0
                         End If
+                    Else
+                        currentBulge = 0
                     End If
                     globalRst.Fields("X").Value = ppoints(pts * 2)
                     globalRst.Fields("Y").Value = ppoints(pts * 2 + 1)
@@ -116,10 +118,14 @@ Partial Public Class NewCenterlineTelecom
                         nsta = tmp1 + LSta
                     Else
                         LastAng = acDoc.Utility.AngleFromXAxis(BackPnt, NewPnt)
-                        NextPnt(0) = ppoints((pts + 1) * 2)
-                        NextPnt(1) = ppoints((pts + 1) * 2 + 1)
-                        NextPnt(2) = 0.0
-                        ThisAng = acDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
+                        If pts <> NoOfIndices - 1 Then
+                            NextPnt(0) = ppoints((pts + 1) * 2)
+                            NextPnt(1) = ppoints((pts + 1) * 2 + 1)
+                            NextPnt(2) = 0.0
+                            ThisAng = acDoc.Utility.AngleFromXAxis(NewPnt, NextPnt)
+                        Else
+                            ThisAng = LastAng
+                        End If
                         deltaang = BSD_Cmath.CalcDelta(LastAng, ThisAng, False)
                         ' A bulge is the tangent of a quarter of the arc's included angle, so the
                         ' angle is 4 * atan(|bulge|).
@@ -147,7 +153,7 @@ Partial Public Class NewCenterlineTelecom
                     End If
                     ' The label comes from the bulges on both sides of the vertex: arc after arc
                     ' gives P.C.C., straight then arc gives P.C., arc then straight gives P.T.,
-                    ' and straight on both sides gives P.I. or END STA.
+                    ' straight on both sides gives P.I., and the last vertex gives END STA.
                     If currentBulge <> 0 Then
                         If LastBulge <> 0 Then
 
@@ -196,9 +202,9 @@ Partial Public Class NewCenterlineTelecom
                         End If
 
                     Else
-                        If LastBulge = 0 Then
+                        If LastBulge = 0 Or pts = NoOfIndices - 1 Then
                             If pts = NoOfIndices - 1 Then
-                                globalRst.Fields("DefAngle").Value = BSD_Cmath.R2D(deltaang)
+                                globalRst.Fields("DefAngle").Value = 0.0
                                 stastr = Format(nsta, "#0+00.00")
                                 globalRst.Fields("Desc").Value = "END STA."
                                 ' Both end stations are saved in scaled units for use after this
@@ -259,6 +265,11 @@ Partial Public Class NewCenterlineTelecom
             WritePolyLine = True
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             WritePolyLine = False
+        Finally
+            If (globalRst.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                If globalRst.EditMode <> ADODB.EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+                globalRst.Close()
+            End If
         End Try
     End Function
 End Class
