@@ -101,6 +101,8 @@ Partial Public Class NewCenterlineTelecom
                     Else
                         globalRst.Fields("bulge").Value = 0.0#
                     End If
+                Else
+                    currentBulge = 0.0#
                 End If
 
                 'WRITE THIS POINT
@@ -145,13 +147,17 @@ Partial Public Class NewCenterlineTelecom
                     LastAng = pt1.GetVectorTo(pt2).Angle
 
                     ' Reading the next vertex requires i + 1 to be below NoOfIndices.
-                    NextPnt(0) = ppoints((i + 1) * 2)
-                    NextPnt(1) = ppoints((i + 1) * 2 + 1)
-                    NextPnt(2) = 0.0#
+                    If i + 1 < NoOfIndices Then
+                        NextPnt(0) = ppoints((i + 1) * 2)
+                        NextPnt(1) = ppoints((i + 1) * 2 + 1)
+                        NextPnt(2) = 0.0#
 
-                    pt1 = New Point2d(NewPnt(0), NewPnt(1))
-                    pt2 = New Point2d(NextPnt(0), NextPnt(1))
-                    ThisAng = pt1.GetVectorTo(pt2).Angle
+                        pt1 = New Point2d(NewPnt(0), NewPnt(1))
+                        pt2 = New Point2d(NextPnt(0), NextPnt(1))
+                        ThisAng = pt1.GetVectorTo(pt2).Angle
+                    Else
+                        ThisAng = LastAng
+                    End If
 
                     deltaang = BSD_Cmath.CalcDelta(LastAng, ThisAng, False)
 
@@ -188,7 +194,7 @@ Partial Public Class NewCenterlineTelecom
                 ' currentBulge describes the segment leaving this vertex and LastBulge the segment
                 ' arriving at it, and together they pick the label. Arc after arc is P.C.C., arc
                 ' after line is P.C., line after arc is P.T., line after line is P.I., and the
-                ' last vertex after a line is END STA.
+                ' last vertex is END STA.
                 If currentBulge <> 0.0# Then 'currently in arc
                     If LastBulge <> 0.0# Then  'existing arc
                         'REDO THIS ON NEW ANGLE SET <NEW PC> P.I. <NEW PT>
@@ -248,7 +254,7 @@ Partial Public Class NewCenterlineTelecom
                     End If
                 Else
                     'NOT IN AN ARC-WRITE DELTA STATION AT < NEW PT
-                    If LastBulge <> 0.0# Then
+                    If LastBulge <> 0.0# And i <> NoOfIndices - 1 Then
                         ' No new deflection is computed here. deltaang and deltastr come from the
                         ' arc station block above, which always ran because LastBulge is nonzero.
                         stastr = Format(nsta, "#0+00.00")
@@ -283,7 +289,7 @@ Partial Public Class NewCenterlineTelecom
                             globalRst.Fields("desc").Value = "P.I. < " & deltastr
 
                         Else
-                            globalRst.Fields("defangle").Value = BSD_Cmath.R2D(deltaang)
+                            globalRst.Fields("defangle").Value = 0.0#
                             stastr = Format(nsta, "#0+00.00")
                             globalRst.Fields("desc").Value = "END STA."
                             endHorSta = nsta * UnitSF
@@ -453,7 +459,7 @@ Partial Public Class NewCenterlineTelecom
     End Sub
 
     Private Sub cbLineType_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cbLineType.SelectedIndexChanged
-        If cbLineType.SelectedText = "Reroute" Then
+        If cbLineType.Text = "Reroute" Then
             lblParent.Visible = True
             CboAlignments.Visible = True
             ' The alignment list is reloaded each time Reroute is chosen, before the parent picker
