@@ -38,7 +38,7 @@ Partial Public Class NewSmartGroup
             ' A keyset cursor is used because ADO reports -1 for RecordCount on a forward-only
             ' cursor.
             RecordSet.Open(SQLString, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
-            If RecordSet.RecordCount < 0 Then
+            If RecordSet.RecordCount <= 0 Then
                 MsgBox("There is no active border set up for current project!", vbInformation, "Smart Group")
                 Exit Sub
             End If
