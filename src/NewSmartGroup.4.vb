@@ -56,6 +56,7 @@ Partial Public Class NewSmartGroup
         SaveSetting("AlignmentDB", "SheetExtract", "DWGNoIncr", tbDwgNoIncr.Text)
         SaveSetting("AlignmentDB", "SheetExtract", "Overlap", tbOverlap.Text)
         SaveSetting("AlignmentDB", "SheetExtract", "OverlapOption", obOverlap.Checked)
+        SaveSetting("AlignmentDB", "SheetExtract", "ToEdgeOption", cbToEdge.Checked)
 
         padBeg = tbBegDis.Text
         padEnd = tbEndDis.Text
@@ -76,9 +77,9 @@ Partial Public Class NewSmartGroup
         ElseIf DwgNoPrec = 4 Then
             PrecMask = "0###"
         ElseIf DwgNoPrec = 5 Then
-            PrecMask = "0#####"
+            PrecMask = "0####"
         ElseIf DwgNoPrec = 6 Then
-            PrecMask = "0######"
+            PrecMask = "0#####"
         ElseIf DwgNoPrec = 7 Then
             PrecMask = "0######"
         Else
@@ -147,7 +148,7 @@ Partial Public Class NewSmartGroup
             lblBsta.Text = Format(alignSTAs(0), "#0+00.00")
             lblEsta.Text = Format(alignSTAs(yy), "#0+00.00")
             lblTotLF.Text = Format(alignSTAs(yy) - alignSTAs(0), "###0.00")
-            lblTotLFSS.Text = Format(alignSSTAs(yy) - alignSTAs(0), "###0.00")
+            lblTotLFSS.Text = Format(alignSSTAs(yy) - alignSSTAs(0), "###0.00")
 
             If obHorizontal.Checked = True Then
                 totLF = alignSTAs(yy) - alignSTAs(0)
@@ -188,6 +189,11 @@ Partial Public Class NewSmartGroup
             FrmStatus.ProgressBarControl1.EditValue = locSlopeStaEnd - locStaBeg
 
             locStaIncr = CDbl(Tblf.Text)
+            If locStaIncr <= 0 Then
+                FrmStatus.Hide()
+                MsgBox("Sheet length must be greater than zero.", vbInformation, "New Smart Group")
+                Exit Sub
+            End If
             locSlopeStaBeg = locSlopeStaEnd
             locSlopeStaEnd = locSlopeStaEnd + locStaIncr
 
@@ -195,6 +201,10 @@ Partial Public Class NewSmartGroup
             If locSlopeStaEnd >= locStaEnd Then locSlopeStaEnd = locStaEnd
 
             GetLineOnRoute(locSlopeStaBeg, locSlopeStaEnd, locStaIncr, locStaEnd, is2D)
+            If pPolyline Is Nothing Then
+                FrmStatus.Hide()
+                Exit Sub
+            End If
             ' The midpoint and modified values added below are whatever these fields hold after
             ' this call.
             ConstructSmartTemp(pPolyline, locSlopeStaBeg, locSlopeStaEnd, locStaIncr, alStaBeg, locStaEnd, alSheetNo, MidLeftPtX, MidLeftPtY, MidRightPtX, MidRightPtY, bModified, is2D)
@@ -240,7 +250,14 @@ Partial Public Class NewSmartGroup
             ' no sheet rows.
             OrigDwgNo = CInt(tbDWGNo.Text)
         Catch ex As OverflowException
+            pRs.Close()
+            FrmStatus.Hide()
             MsgBox("Start Drawing No. outside bounds of an integer! Please reduce length of value", vbInformation, "New Smart Group")
+            Exit Sub
+        Catch ex As InvalidCastException
+            pRs.Close()
+            FrmStatus.Hide()
+            MsgBox("Start Drawing No. must be a whole number.", vbInformation, "New Smart Group")
             Exit Sub
         End Try
 
@@ -307,6 +324,7 @@ Partial Public Class NewSmartGroup
         Dim objStatus As Boolean
         Dim dValue As Double
 
+        pPolyline = Nothing
         Try
             ' Without an active drawing, no polyline is built for this piece.
             ThisDrawing = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
@@ -359,8 +377,12 @@ Partial Public Class NewSmartGroup
 
                 Call rs.MoveLast()
 
-                ' dValue still holds the first row's station here, because it is not re-read after
-                ' MoveLast.
+                ' dValue is re-read here, so it holds the last row's station.
+                If is2D = True Then
+                    dValue = rs("Station").value
+                Else
+                    dValue = rs("SlopeStation").value
+                End If
                 If (dValue < dCurrent) Then
                     If is2D = False Then
                         Call glbU.calc_ptFromSSta(dCurrent, 10)
@@ -447,6 +469,11 @@ Partial Public Class NewSmartGroup
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             MsgBox(ex.Message)
+            If pPolyline IsNot Nothing Then pPolyline.Delete()
+            pPolyline = Nothing
+        Finally
+            If rs.State <> 0 Then rs.Close()
+            If conn.State <> 0 Then conn.Close()
         End Try
 
     End Sub
