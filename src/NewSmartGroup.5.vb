@@ -206,13 +206,13 @@ Partial Public Class NewSmartGroup
 
                     ElseIf rem_ln > dLastDistLeft Then 'if we have passed the 25% point, we want to see if we have passed more or less than half of the distance traveled between the point just prior and just after
                         ' This is the station halfway between the previous vertex and this one. If
-                        ' it falls short of the quarter point, the previous vertex is used;
+                        ' it lies past the quarter point, the previous vertex is used;
                         ' otherwise this vertex is used.
                         rem_ln2 = ((rem_ln - lastNum) / 2) + lastNum
 
-                        If rem_ln2 < dLastDistLeft Then 'We've gone too far, use previous two points for xline
+                        If rem_ln2 > dLastDistLeft Then 'We've gone too far, use previous two points for xline
                             leftPTs(0) = Skyline_Globals.plinepts(i1 - 2) : leftPTs(1) = Skyline_Globals.plinepts(i1 - 1)
-                        Else 'We are before half way, so use these points
+                        Else 'We are past half way, so use these points
                             leftPTs(0) = Skyline_Globals.plinepts(i1) : leftPTs(1) = Skyline_Globals.plinepts(i1 + 1)
                         End If
 
@@ -230,7 +230,7 @@ Partial Public Class NewSmartGroup
                     rem_ln = (sta.hStation - sta1.hStation)
 
                     If rem_ln = dLastDistRight Then 'check to see if we match exactly
-                        leftPTs(2) = Skyline_Globals.plinepts(i1 - 2) : leftPTs(3) = Skyline_Globals.plinepts(i1 - 3)
+                        leftPTs(2) = Skyline_Globals.plinepts(i1 - 1) : leftPTs(3) = Skyline_Globals.plinepts(i1)
                         Exit For
 
                     ElseIf rem_ln < dLastDistRight Then 'if we are less than the 75% point, we want to see if we have passed more or less than half of the distance traveled between the point just prior and just after
@@ -273,7 +273,7 @@ Partial Public Class NewSmartGroup
                     int_pt(0) = tempMidPT2(0) : int_pt(1) = tempMidPT2(1)
                 Else
                     'Explicit check for MidLine 4/12/2017
-                    If MidLineCoords(3) <> MidLineCoords(1) And MidLineCoords(2) <> MidLineCoords(0) Then
+                    If MidLineCoords(2) <> MidLineCoords(0) Then
 
                         rt3Ang = (MidLineCoords(3) - MidLineCoords(1)) / (MidLineCoords(2) - MidLineCoords(0))
 
@@ -286,6 +286,8 @@ Partial Public Class NewSmartGroup
                             int_pt(1) = ((-1 / rt3Ang) * (int_pt(0) - tempMidPT2(0))) + tempMidPT2(1)
                         End If
 
+                    Else
+                        int_pt(0) = tempMidPT(0) : int_pt(1) = tempMidPT2(1)
                     End If
 
 
@@ -297,7 +299,7 @@ Partial Public Class NewSmartGroup
                     ElseIf int_pt(0) = tempMidPT(0) Then
 
                         ptOFFSET(0) = 0
-                        ptOFFSET(1) = CDbl(int_pt(1) = tempMidPT(1))
+                        ptOFFSET(1) = int_pt(1) - tempMidPT(1)
 
                     ElseIf int_pt(1) = tempMidPT(1) Then
                         ptOFFSET(0) = int_pt(0) - tempMidPT(0)
