@@ -30,7 +30,11 @@ Partial Public Class NewSmartGroup
         RecordSet.Open(strSQL, connection, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
         ' If no border has this name, the method returns here and the output arrays keep whatever
         ' they held before.
-        If RecordSet.RecordCount = 0 Then Return 'no match found
+        If RecordSet.RecordCount = 0 Then
+            RecordSet.Close()
+            If connection.State = ObjectStateEnum.adStateOpen Then connection.Close()
+            Return 'no match found
+        End If
         BorderProps.BdrDrwH = RecordSet.Fields("HgtDrawArea").Value
         RecordSet.Close()
         If connection.State = ObjectStateEnum.adStateOpen Then connection.Close()
@@ -188,6 +192,7 @@ Partial Public Class NewSmartGroup
 
             End Using
         End If
+        oRecordset.Close()
 
     End Sub
 
