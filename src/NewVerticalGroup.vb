@@ -31,9 +31,17 @@ Public Class NewVerticalGroup
             Dim dispUnit As String = US.GetSettings("AlignmentDB", "SheetExtract", "Border", "", "<DEFAULT>", "<NA>")
             Getborders()
             BindBorders()
+            For r As Integer = 0 To BorderBS.Count - 1
+                If CStr(CType(BorderBS(r), DataRowView)("bid")) = dispUnit Then
+                    BorderBS.Position = r
+                    Exit For
+                End If
+            Next
             LoadCenterlines()
 
             tbScale.Text = US.GetSettings("AlignmentDB", "SheetExtract", "Scale", CStr(US.Default_Sheet_Scale), "<DEFAULT>", "<NA>")
+            tbName.Text = AlignDesc & "-" & tbScale.Text
+            tbDesc.Text = AlignDesc & " - " & tbScale.Text
             tbinches.Text = lengthPerSheet.ToString
             tbVinches.Text = heightPerSheet.ToString
 
@@ -76,8 +84,7 @@ Public Class NewVerticalGroup
                 End If
             End If
         Catch ex As Exception
-            ' tbName and tbDesc are filled only when a step above throws. A normal load leaves
-            ' them at their designer values.
+            ' tbName and tbDesc are filled again here when a step above throws.
             tbName.Text = AlignDesc & "-" & tbScale.Text
             tbDesc.Text = AlignDesc & " - " & tbScale.Text
             tbName.Focus()
@@ -95,7 +102,7 @@ Public Class NewVerticalGroup
             ' any order, since Getborders closes the connection when it finishes.
             If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
             rsBrdr.Open(BorderSQL, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
-            If rsBrdr.RecordCount < 0 Then
+            If rsBrdr.RecordCount = 0 Then
                 MsgBox("There is no active border set up for current project!", vbInformation, "New Vertical Group")
                 Exit Sub
             Else
@@ -221,9 +228,9 @@ End Sub
 
 Private Sub cmdCancel_Click(sender As Object, e As EventArgs) Handles cmdCancel.Click
     Try
+        Me.Close()
         If Not IsNothing(Mainform) Then
             If Mainform.name = "SkylineMain" Then
-                Me.Close()
                 Mainform.LoadGroup(GroupID)
             Else
                 Mainform.show()
@@ -357,6 +364,7 @@ End Sub
             SaveSetting("AlignmentDB", "SheetExtract", "DWGNoIncr", CStr(tbDwgNoIncr.Text))
             SaveSetting("AlignmentDB", "SheetExtract", "Overlap", CStr(tbOverlap.Text))
             SaveSetting("AlignmentDB", "SheetExtract", "OverlapOption", CStr(obOverlap.Checked))
+            SaveSetting("AlignmentDB", "SheetExtract", "ToEdgeOption", CStr(cbToEdge.Checked))
 
             If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
 
@@ -422,7 +430,7 @@ End Sub
                 .Fields.Item("date_created").Value = FormatDateTime(Now, DateFormat.ShortDate)
                 .Fields.Item("SelectedAIDs").Value = CStr(selectedAID)
                 ' The group row is committed before any sheet rows. An exception later in this
-                ' method is swallowed by the outer Catch and leaves this group with only the
+                ' method is reported by the outer Catch and leaves this group with only the
                 ' sheets written so far.
                 .Update()
                 .MoveLast()
@@ -438,7 +446,7 @@ End Sub
 
             Try
                 ' Only OverflowException is handled here. Non-numeric text raises
-                ' InvalidCastException, which the outer Catch ends silently. In both cases the
+                ' InvalidCastException, which the outer Catch reports. In both cases the
                 ' group row above has already been written.
                 tempDwgNo = CInt(tbDWGNo.Text)
             Catch ex As OverflowException
@@ -575,9 +583,9 @@ End Sub
 
                 Next
                 ' Whenever the loop ran, tSta equals endStaSlope here, because its last pass
-                ' always overshoots and clamps. With incre = 0 the loop is skipped, this block
-                ' does not run, and secondPT and the end column are left unset.
-                If tSta = endStaSlope Then
+                ' always overshoots and clamps. With incre = 0 the loop is skipped and tSta is
+                ' already past the end, so this block still sets secondPT and the end column.
+                If tSta >= endStaSlope Then
                     If obHorizontal.Checked Then
                         ptResult = glbU.calc_ptFromHSta(AlignESTA, 10)
                     Else
@@ -611,7 +619,7 @@ End Sub
                     If sTA >= endStaSlope Or Int(100 * sTA) / 100 >= Int(100 * endStaSlope) / 100 Or Math.Abs(sTA - endStaSlope) < 2 Or index1 = UBound(tempAlignPTs, 2) Then
                         Exit While
                     Else
-                        FrmStatus.ProgressBarControl1.EditValue = tempDwgNo
+                        FrmStatus.ProgressBarControl1.EditValue = CInt(sTA - begStaSlope)
 
                         'Use active alignment
                         dTA = sTA
@@ -809,6 +817,7 @@ End Sub
             Me.Close()
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information, "New Vertical Group")
         End Try
     End Sub
 
