@@ -115,7 +115,7 @@ Public Class OwnershipEnvirDataRow_Ctrl
 
     ''' <summary>
     ''' This runs on Load and on every VisibleChanged, so the lists and row values are reloaded each
-    ''' time the row is shown or hidden. Errors are swallowed.
+    ''' time the row is shown or hidden. Errors are shown in a message box.
     ''' </summary>
     Private Sub TORRAVIO_OwnerShipdataRow_Ctrl_HandleCreated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load, Me.VisibleChanged
         If Me.DesignMode Then Exit Sub
@@ -135,7 +135,7 @@ Public Class OwnershipEnvirDataRow_Ctrl
             PopTextStyle() 'Populate the TextStyle
             CbCircleLayer.LoadLayers()
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -194,6 +194,7 @@ Public Class OwnershipEnvirDataRow_Ctrl
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+        If dbs.State = ADODB.ObjectStateEnum.adStateOpen Then dbs.Close()
 
     End Sub
 
@@ -203,6 +204,7 @@ Public Class OwnershipEnvirDataRow_Ctrl
         Dim dbs As Connection = New ConnectionClass
         If dbs.State = ADODB.ObjectStateEnum.adStateClosed Then dbs.Open(DwgDB)
         Dim rstField As Recordset = New RecordsetClass
+        Try
 
         ' This query takes styles for this project plus shared ones (ProjId 0 or Null), class 0 or
         ' Null only. Height falls back to height when Heightacad is 0: Heightacad 0 and height 0.1
@@ -241,10 +243,12 @@ Public Class OwnershipEnvirDataRow_Ctrl
                 End Select
             Next
         End If
-        rstField.Close()
+        Finally
+            If rstField.State = ADODB.ObjectStateEnum.adStateOpen Then rstField.Close()
 
-        ' This method opens its own connection on each call and closes it here.
-        If dbs.State = ADODB.ObjectStateEnum.adStateOpen Then dbs.Close()
+            ' This method opens its own connection on each call and closes it here.
+            If dbs.State = ADODB.ObjectStateEnum.adStateOpen Then dbs.Close()
+        End Try
     End Sub
 
     Private Sub btnRefresh_Click(sender As Object, e As EventArgs) Handles btnRefresh.Click
