@@ -67,6 +67,8 @@ Public Class PropertyReport
             End If
             rst.Close()
         Catch ex As Exception
+            If rst.State = adStateOpen Then rst.Close()
+            MsgBox(ex.Message, vbExclamation, "Property Report")
         End Try
     End Sub
 
@@ -77,7 +79,7 @@ Public Class PropertyReport
         Try
             If GLOBALDBs.State = adStateClosed Then GLOBALDBs.Open(DwgDB)
 
-            SQL = "Select [SID],[SheetNo] from [Sheet] where [AID] = " & alignID & "and [GroupID] = " & GroupID
+            SQL = "Select [SID],[SheetNo] from [Sheet] where [AID] = " & alignID & " and [GroupID] = " & GroupID
 
             rst.Open(SQL, GLOBALDBs, adOpenKeyset, adLockOptimistic)
 
@@ -101,6 +103,8 @@ Public Class PropertyReport
             rst.Close()
 
         Catch ex As Exception
+            If rst.State = adStateOpen Then rst.Close()
+            MsgBox(ex.Message, vbExclamation, "Property Report")
         End Try
     End Sub
 
@@ -134,6 +138,7 @@ Public Class PropertyReport
             rst.Close()
 
         Catch ex As Exception
+            If rst.State = adStateOpen Then rst.Close()
         End Try
     End Sub
 
@@ -161,6 +166,7 @@ Public Class PropertyReport
 
             rst.Close()
         Catch ex As Exception
+            If rst.State = adStateOpen Then rst.Close()
         End Try
     End Sub
 
@@ -238,10 +244,10 @@ Public Class PropertyReport
                         "format([PropLocation].[Station1], '0.00') as [EntryStation], format([PropLocation].[Station2], '0.00') as [ExitStation], " &
                         "format([PropLocation].[Station2] - [PropLocation].[Station1], '0.00') as [TLF], format([PropLocation].[Roddage], '0.00') as [Roddage] " &
                                 "From [PropLocation] INNER JOIN [Property] ON [PropLocation].[PARCEL_ID] = [Property].[PARCEL_ID] " &
-                                "Where [PropLocation].[AID] = " & alignID & " and (([PropLocation].[Station1] >= " & dSheetStartSTA & " and [PropLocation].[Station2] <= " & dSheetEndSTA & ") " &
-                                "or ([PropLocation].[Station2] >= " & dSheetStartSTA & " and [PropLocation].[Station2] <= " & dSheetEndSTA & ") " &
-                                "or ([PropLocation].[Station1] >= " & dSheetStartSTA & " and [PropLocation].[Station1] <= " & dSheetEndSTA & ") " &
-                                "or ([PropLocation].[Station1] <= " & dSheetStartSTA & " and [PropLocation].[Station2] >= " & dSheetEndSTA & ")) " &
+                                "Where [PropLocation].[AID] = " & alignID & " and (([PropLocation].[Station1] >= " & dSheetStartSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and [PropLocation].[Station2] <= " & dSheetEndSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & ") " &
+                                "or ([PropLocation].[Station2] >= " & dSheetStartSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and [PropLocation].[Station2] <= " & dSheetEndSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & ") " &
+                                "or ([PropLocation].[Station1] >= " & dSheetStartSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and [PropLocation].[Station1] <= " & dSheetEndSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & ") " &
+                                "or ([PropLocation].[Station1] <= " & dSheetStartSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & " and [PropLocation].[Station2] >= " & dSheetEndSTA.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")) " &
                                 "Order By [PropLocation].[Station1]"
 
             End If
@@ -268,6 +274,8 @@ Public Class PropertyReport
             End If
             rst.Close()
         Catch ex As Exception
+            If rst.State = adStateOpen Then rst.Close()
+            MsgBox(ex.Message, vbExclamation, "Property Report")
         End Try
     End Sub
 
@@ -317,6 +325,7 @@ Public Class PropertyReport
             End If
             rst.Close()
         Catch ex As Exception
+            If rst.State = adStateOpen Then rst.Close()
         End Try
     End Sub
 
