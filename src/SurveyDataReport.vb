@@ -157,11 +157,11 @@ Public Class SurveyDataReport
             sfd.OverwritePrompt = True ' enables user confirmation to overwrite file if the file already exists in the dirctory
             sfd.AddExtension = True
             sfd.FilterIndex = 2
-            sfd.ShowDialog()
+            If sfd.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             glbU.ExportGridToPDF(grdViewSurveyData, sfd.FileName)
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Survey Data Report")
         End Try
 
     End Sub
@@ -175,11 +175,11 @@ Public Class SurveyDataReport
             sfd.OverwritePrompt = True ' enables user confirmation to overwrite file if the file already exists in the dirctory
             sfd.AddExtension = True
             sfd.FilterIndex = 2
-            sfd.ShowDialog()
+            If sfd.ShowDialog() <> DialogResult.OK Then Exit Sub
 
             glbU.ExportGridToExcel(grdViewSurveyData, sfd.FileName)
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Survey Data Report")
         End Try
     End Sub
 
@@ -399,6 +399,7 @@ Public Class SurveyDataReport
                 If cbCriteria.EditValue = "Is Between" Then
                     lblTo.Visible = True
                     tbCriteria2.Visible = True
+                    tbCriteria2.Enabled = True
                 Else
                     lblTo.Visible = False
                     tbCriteria2.Visible = False
@@ -411,8 +412,8 @@ Public Class SurveyDataReport
     End Sub
 
     ''' <summary>
-    ''' This runs on every edit of tbCriteria1. tbCriteria2 has no handler, so an "Is Between" range
-    ''' is re-queried only when the first box changes. The grid is cleared first, so an empty or
+    ''' This runs on every edit of tbCriteria1, and on edits of tbCriteria2 while the "Is Between"
+    ''' range is shown and the first box has a value. The grid is cleared first, so an empty or
     ''' non-numeric value for a numeric criterion shows the CDbl error and leaves the grid empty.
     ''' </summary>
     Private Sub tbCriteria_EditValueChanged(sender As Object, e As EventArgs) Handles tbCriteria1.EditValueChanged
@@ -422,6 +423,8 @@ Public Class SurveyDataReport
         Dim scTable As String
 
         Try
+            If cbCriteria.EditValue = "Is Populated" Or cbCriteria.EditValue = "Is Null" Then Exit Sub
+            If cbCriteria.EditValue = "Is Between" AndAlso tbCriteria2.Text = "" Then Exit Sub
             scTable = cbSCTable.EditValue.ToString
             grdViewSurveyData.Columns.Clear()
             grdSurveyData.DataSource = Nothing
@@ -471,12 +474,20 @@ Public Class SurveyDataReport
         End Try
     End Sub
 
+    Private Sub tbCriteria2_EditValueChanged(sender As Object, e As EventArgs) Handles tbCriteria2.EditValueChanged
+        If tbCriteria2.Visible AndAlso tbCriteria1.Text <> "" Then
+            tbCriteria_EditValueChanged(sender, e)
+        End If
+    End Sub
+
     Private Sub cbToStation_EditValueChanged(sender As Object, e As EventArgs) Handles cbToStation.EditValueChanged
         Dim RecordSset As ADODB.Recordset, strSQL As String
         RecordSset = New ADODB.Recordset
         Try
+            If Not IsNumeric(cbToStation.EditValue) Then Exit Sub
             ' -1 is the designer's default for the From station, meaning none has been chosen.
-            If cbFromStation.EditValue < 0 Then
+            ' An empty value means the same.
+            If Not IsNumeric(cbFromStation.EditValue) OrElse cbFromStation.EditValue < 0 Then
                 MsgBox("Please Select From Station first.", MsgBoxStyle.Information, "Survey Data Report")
                 Exit Sub
             End If
@@ -488,7 +499,7 @@ Public Class SurveyDataReport
             Dim sctable As String = cbSCTable.EditValue.ToString
             ' The station range includes both ends and is sorted by station, the same order as the
             ' lookups.
-            strSQL = "Select [Point].[EQStation] as [Station], " & sctable & ".* from (Point INNER JOIN defpoints ON Point.PID = defpoints.PID) INNER Join " & sctable & " ON defpoints.[PNT] = " & sctable & ".[Point_No] Where " & sctable & ".[Projid] = " & ProjectID & " and [Point].[AID] = " & alignID & " and ([Point].[EQStation] >= " & CDbl(cbFromStation.Text) & " and [Point].[EQStation] <= " & CDbl(cbToStation.Text) & ") Order by [Point].[EQStation]"
+            strSQL = "Select [Point].[EQStation] as [Station], " & sctable & ".* from (Point INNER JOIN defpoints ON Point.PID = defpoints.PID) INNER Join " & sctable & " ON defpoints.[PNT] = " & sctable & ".[Point_No] Where " & sctable & ".[Projid] = " & ProjectID & " and [Point].[AID] = " & alignID & " and ([Point].[EQStation] >= " & CDbl(cbFromStation.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " and [Point].[EQStation] <= " & CDbl(cbToStation.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & ") Order by [Point].[EQStation]"
 
             RecordSset.Open(strSQL, globalDbs, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockOptimistic)
 
