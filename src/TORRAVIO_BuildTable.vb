@@ -82,9 +82,12 @@ Public Function DoBuildSubCodeTable(ByVal code As String, Optional ByVal CheckIf
             Next
         Loop
     Catch ex As Exception
-
+        Dim ut As New glbUtils
+        ut.Write_Error_Log(ex.Message, 0, 0)
+        Exit Function
+    Finally
+        If globalRst.State <> 0 Then globalRst.Close()
     End Try
-    globalRst.Close()
 
     Dim TblSqlAccess As String = ""
     If FTType = "FT_LINE" Then
