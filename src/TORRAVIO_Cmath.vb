@@ -33,7 +33,7 @@ Public Class TORRAVIO_Cmath
         If IsDegree = True Then
             Return R2D(CalcDelta(D2R(Ang1), D2R(Ang2), False))
         Else
-            Dim Delta As Double = FixAngle(Ang1, Two_PI) - FixAngle(Ang2, Two_PI)
+            Dim Delta As Double = FixAngle(FixAngle(Ang1, Two_PI) - FixAngle(Ang2, Two_PI), Two_PI)
             Return Delta - IIf(Math.Abs(Delta) > PI, Math.Sign(Delta) * Two_PI, 0.0)
         End If
 
@@ -43,7 +43,7 @@ Public Class TORRAVIO_Cmath
     ''' <summary>
     ''' Y is Y1 - Y2, so it is positive when the second point has the smaller Y. Results lie in
     ''' (-PI/2, PI/2) for Y &gt; 0 and in (PI/2, 3PI/2) for Y &lt; 0. (0,0) to (1,-1) gives Atan(1)
-    ''' = PI/4. When Y1 = Y2 neither branch runs and the result is 0.
+    ''' = PI/4. When Y1 = Y2 the result is PI/2 for X &gt; 0, 3PI/2 for X &lt; 0 and 0 when the points coincide.
     ''' </summary>
     Public Shared Function FindAngle(ByVal intX1 As Double, ByVal intY1 As Double, ByVal intX2 As Double, ByVal intY2 As Double) As Double
         Dim X As Double = intX2 - intX1
@@ -55,6 +55,10 @@ Public Class TORRAVIO_Cmath
 
         If Y < 0 Then
             FindAngle = Math.Atan(X / Y) + PI
+        End If
+
+        If Y = 0 AndAlso X <> 0 Then
+            FindAngle = If(X > 0, Half_PI, 3.0 * Half_PI)
         End If
     End Function
 
