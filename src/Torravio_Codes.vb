@@ -57,9 +57,8 @@ Public Class Torravio_Codes
     End Property
     Public Property SymID() As Long
         Get
-            ' Reading before any set passes the empty string to CLng, which throws
-            ' InvalidCastException.
-            SymID = CLng(_SymID)
+            ' Reading before any set returns 0 instead of passing the empty string to CLng.
+            If _SymID = "" Then SymID = 0 Else SymID = CLng(_SymID)
         End Get
         Set(ByVal vnewSymID As Long)
             _SymID = CStr(vnewSymID)
@@ -67,8 +66,8 @@ Public Class Torravio_Codes
     End Property
     Public Property TSymID() As Long
         Get
-            ' The same applies to TSymID: read it only after it has been set.
-            TSymID = CLng(_TSymID)
+            ' The same applies to TSymID: reading it before any set returns 0.
+            If _TSymID = "" Then TSymID = 0 Else TSymID = CLng(_TSymID)
         End Get
         Set(ByVal v_newtSymID As Long)
             _TSymID = CStr(v_newtSymID)
