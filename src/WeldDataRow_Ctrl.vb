@@ -112,6 +112,7 @@ Public Class WeldDataRow_Ctrl
         Dim DBc As New Connection
         If DBc.State = ADODB.ObjectStateEnum.adStateClosed Then DBc.Open(DwgDB)
         Dim RSt = New Recordset
+        Try
         ' Access needs IIF and SQL Server needs CASE. Both use height when Heightacad is 0. Styles
         ' with ProjId 0 or Null are listed for every project.
         Dim SSQL As String = "SELECT TSYMID, Name , IIF([Heightacad] = 0,[height],[heightacad]) As Height, Angle FROM Tsymtable WHERE ((Tsymtable.[ProjId]= " & ProjectID & " Or Tsymtable.[ProjId]=0 OR Tsymtable.[ProjId] Is Null) And (Tsymtable.Class = 0 or Tsymtable.Class is Null)) ORDER BY Tsymtable.[Name]"
@@ -147,8 +148,10 @@ Public Class WeldDataRow_Ctrl
                 End Select
             Next
         End If
-        RSt.Close()
-        If DBc.State = ADODB.ObjectStateEnum.adStateOpen Then DBc.Close()
+        Finally
+            If RSt.State = ADODB.ObjectStateEnum.adStateOpen Then RSt.Close()
+            If DBc.State = ADODB.ObjectStateEnum.adStateOpen Then DBc.Close()
+        End Try
     End Sub
 
     ''' <summary>
