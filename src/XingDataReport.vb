@@ -133,12 +133,12 @@ Public Class XingDataReport
                 ' FilterIndex is 1-based, so 2 selects the PDF entry. AddExtension then appends
                 ' that extension when none is typed.
                 sfd.FilterIndex = 2
-                sfd.ShowDialog()
+                If sfd.ShowDialog() <> DialogResult.OK Then Exit Sub
             End With
 
             glbU.ExportGridToPDF(grdViewXingData, sfd.FileName)
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbExclamation, "Survey Data Report")
         End Try
     End Sub
     Private Sub cmdExportExcelCodes_Click(sender As Object, e As EventArgs) Handles cmdExportExcelCodes.Click
@@ -151,12 +151,12 @@ Public Class XingDataReport
                 sfd.AddExtension = True
                 ' Here 2 selects the XLS entry, so a name typed without an extension gets .xls.
                 sfd.FilterIndex = 2
-                sfd.ShowDialog()
+                If sfd.ShowDialog() <> DialogResult.OK Then Exit Sub
             End With
 
             glbU.ExportGridToExcel(grdViewXingData, sfd.FileName)
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbExclamation, "Survey Data Report")
         End Try
     End Sub
     Private Sub cbLayer_EditValueChanged(sender As Object, e As EventArgs) Handles cbLayer.EditValueChanged
@@ -171,7 +171,7 @@ Public Class XingDataReport
             grdXingData.DataSource = Nothing
             If globalDbs.State = adStateClosed Then globalDbs.Open(Skyline_Globals.DwgDB)
 
-            If cbLayer.EditValue = "All Xing Layers" Then
+            If IsNothing(cbLayer.EditValue) OrElse IsDBNull(cbLayer.EditValue) OrElse cbLayer.EditValue = "All Xing Layers" Then
                 sqlStr = "Select [X], [Y], [Z], [Station], [Offset], [Desc], [Type], [EQStation], [SlopeStation], [Code] as [Layer], [Lat], [Long] from [Point] where " & _
                             "([Type] = 1 or [Type] = 2 or [Type] = 3) and [AID] = " & alignID & " Order by Station"
             Else
@@ -191,7 +191,8 @@ Public Class XingDataReport
 
             ' The station range is offered only while a layer is selected. Clearing the layer
             ' disables both combos and resets them to -1.
-            If Not IsDBNull(cbLayer.EditValue) Then
+            bFormload = True
+            If Not IsNothing(cbLayer.EditValue) AndAlso Not IsDBNull(cbLayer.EditValue) Then
                 LoadXingStations()
                 cbFromStation.Enabled = True
                 cbToStation.Enabled = True
@@ -204,7 +205,7 @@ Public Class XingDataReport
                 cbToStation.EditValue = -1
             End If
 
-            ' This flag is cleared only after the first layer change. Until then the To Station
+            ' This flag is cleared at the end of each layer change. Until then the To Station
             ' handler returns at once.
             bFormload = False
 
@@ -276,13 +277,13 @@ Public Class XingDataReport
             End If
             If cbLayer.EditValue = "All Xing Layers" Then
                 sqlStr = "Select [X], [Y], [Z], [Station], [Offset], [Desc], [Type], [EQStation], [SlopeStation], [Code] as [Layer], [Lat], [Long] from [Point] where " & _
-                            "([Type] = 1 or [Type] = 2 or [Type] = 3) and [AID] = " & alignID & " and ([EQStation] >= " & CDbl(cbFromStation.Text) & _
-                            " and [EQStation] <= " & CDbl(cbToStation.Text) & ") Order by EQStation"
+                            "([Type] = 1 or [Type] = 2 or [Type] = 3) and [AID] = " & alignID & " and ([EQStation] >= " & CDbl(cbFromStation.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                            " and [EQStation] <= " & CDbl(cbToStation.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & ") Order by EQStation"
             Else
                 xlayer = cbLayer.EditValue.ToString.Replace("'", "''")
                 sqlStr = "Select [X], [Y], [Z], [Station], [Offset], [Desc], [Type], [EQStation], [SlopeStation], [Code] as [Layer], [Lat], [Long] from [Point] where " & _
-                            "[AID] = " & alignID & " and ([EQStation] >= " & CDbl(cbFromStation.Text) & _
-                            " and [EQStation] <= " & CDbl(cbToStation.Text) & ") and [Code] = '" & xlayer & "' Order by EQStation"
+                            "[AID] = " & alignID & " and ([EQStation] >= " & CDbl(cbFromStation.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & _
+                            " and [EQStation] <= " & CDbl(cbToStation.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & ") and [Code] = '" & xlayer & "' Order by EQStation"
             End If
             rs.Open(sqlStr, globalDbs, adOpenKeyset, adLockOptimistic)
 
