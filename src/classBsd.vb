@@ -34,7 +34,7 @@ Public Class Bsd_Surface
 End Class
 
 Public Class BSD_Surfaces
-  Public Surface As List(Of BSD_Surfaces)
+  Public Surface As List(Of Bsd_Surface)
 End Class
 Public Class BSD_Surface_Def
   Public Property SDID As Integer
