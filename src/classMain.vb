@@ -225,6 +225,8 @@ Public Class classMain
             If err.Message.Contains("Provider cannot be found. It may not be properly installed") Then
                 MsgBox(err.Message & " Error:  Access Database Engine cannot be found. Please check Cirrus website for support", MsgBoxStyle.ApplicationModal)
             End If
+        Finally
+            Dlg.Dispose()
         End Try
         Return result
     End Function
