@@ -17,7 +17,7 @@ Class clsDataBaseDefaultsUpdate
             If dt.Rows.Count > 0 Then
                 ' Only the first matching row is read; with no match the result stays an empty
                 ' string.
-                sDefault = dt.Rows(0).Item("Value")
+                sDefault = dt.Rows(0).Item("Value").ToString()
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
         End Try
@@ -57,12 +57,14 @@ Class clsDataBaseDefaultsUpdate
         Dim dt As New DataTable
         ' Only rows for the current project count.
         Dim sSQL As String = String.Format("Select * FROM {0}[Defaults] WHERE [NAME] = 'SkylinePlat' and projid = {1}", Skyline_Globals.SchemaName, Globals.ProjID)
-        Dim cn As New OleDbConnection(ConnString)
-        Dim da As New OleDbDataAdapter(sSQL, cn)
+        Using cn As New OleDbConnection(ConnString)
+            Using da As New OleDbDataAdapter(sSQL, cn)
 
-        cn.Open()
-        da.Fill(dt)
-        cn.Close()
+                cn.Open()
+                da.Fill(dt)
+                cn.Close()
+            End Using
+        End Using
 
         If dt.Rows.Count > 0 Then
             Return True
