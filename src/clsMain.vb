@@ -41,8 +41,11 @@ Public Class clsMain
     Private Shared Function ProcessQuery(query As String) As String
         Dim str As String = query
         If Skyline_Globals.ConnectionType = BSD_DataTypes.ConnectionType.SQLServer Then
-            str = str.ToUpper.Replace("TRUE", 1).Replace("FALSE", 0)
-            str = str.ToUpper.Replace("UCASE", "UPPER").Replace("LCASE", "LOWER")
+            Dim parts() As String = str.Split("'"c)
+            For i As Integer = 0 To parts.Length - 1 Step 2
+                parts(i) = parts(i).ToUpper.Replace("TRUE", "1").Replace("FALSE", "0").Replace("UCASE", "UPPER").Replace("LCASE", "LOWER")
+            Next
+            str = String.Join("'", parts)
         End If
         Return str
     End Function
