@@ -3,7 +3,7 @@ Imports DevExpress.XtraEditors
 Public Class frmAddLegalDescription
     Public MainForm As Object
     ''' <summary>
-    ''' Fills the parcel lookup from Property. Any error is swallowed, which leaves the list empty.
+    ''' Fills the parcel lookup from Property. Any error is reported to the user and leaves the list empty.
     ''' </summary>
     Private Sub frmAddLegalDescription_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'define local variables
@@ -47,7 +47,7 @@ Public Class frmAddLegalDescription
                 cmdUpdateLegalDesc.Enabled = False
             End If
         Catch ex As Exception
-
+            MsgBox("Unable to load the parcel list: " & ex.Message, MsgBoxStyle.Exclamation, "Add Legal Description")
         End Try
     End Sub
     ''' <summary>
@@ -86,7 +86,7 @@ Public Class frmAddLegalDescription
                 MsgBox("There is no description. Please add description first.", MsgBoxStyle.Information, "Add Legal Descritiption")
             End If
         Catch ex As Exception
-
+            MsgBox("Unable to add the legal description: " & ex.Message, MsgBoxStyle.Exclamation, "Add Legal Description")
         End Try
     End Sub
     Private Sub cmdUpdateLegalDesc_Click(sender As Object, e As EventArgs) Handles cmdUpdateLegalDesc.Click
@@ -112,7 +112,7 @@ Public Class frmAddLegalDescription
                 MsgBox("There is no description. Please add description first.", MsgBoxStyle.Information, "Update Legal Descritiption")
             End If
         Catch ex As Exception
-
+            MsgBox("Unable to update the legal description: " & ex.Message, MsgBoxStyle.Exclamation, "Update Legal Description")
         End Try
     End Sub
     ''' <summary>
@@ -138,7 +138,7 @@ Public Class frmAddLegalDescription
                 sSQL = "Select LegalDescription from Property where PARCEL_ID = " & cboProperties.EditValue
                 RS.Open(sSQL, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
                 If RS.RecordCount > 0 Then
-                    MemoLegalDesc.Text = RS.Fields(0).Value
+                    MemoLegalDesc.Text = RS.Fields(0).Value.ToString()
                 Else
                     MemoLegalDesc.Text = ""
                 End If
@@ -148,7 +148,9 @@ Public Class frmAddLegalDescription
                 cmdAddLegalDesc.Enabled = False
             End If
         Catch ex As Exception
-
+            MsgBox("Unable to load the legal description: " & ex.Message, MsgBoxStyle.Exclamation, "Legal Description")
+        Finally
+            If RS.State = ADODB.ObjectStateEnum.adStateOpen Then RS.Close()
         End Try
     End Sub
 End Class
