@@ -95,8 +95,8 @@ Public Class frmBOMOrder
 
     Private Sub btnMoveDown_Click(sender As Object, e As EventArgs) Handles btnMoveDown.Click
 
-        ' This also exits on an empty grid, where both sides are -1.
-        If gvMatDesc.FocusedRowHandle >= gvMatDesc.DataRowCount - 1 Then Exit Sub
+        ' This also exits on an empty grid, where no data row has focus.
+        If gvMatDesc.FocusedRowHandle < 0 OrElse gvMatDesc.FocusedRowHandle >= gvMatDesc.DataRowCount - 1 Then Exit Sub
 
         ' Datarows to switch
         Dim row0 As DataRow = gvMatDesc.GetDataRow(gvMatDesc.FocusedRowHandle)
