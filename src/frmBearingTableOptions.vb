@@ -125,10 +125,14 @@ Public Class frmBearingTableOptions
 
                 Select Case True
                     Case My.Computer.FileSystem.FileExists(BdrTemplate)
+                        Dim prevDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
                         openTemplate(BdrTemplate)
                         Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document
 
                         acDoc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
+                        If acDoc Is Nothing OrElse acDoc Is prevDoc Then
+                            Exit Sub
+                        End If
                         Dim ptResult As Autodesk.AutoCAD.EditorInput.PromptPointResult
                         Dim pt As New Autodesk.AutoCAD.EditorInput.PromptPointOptions("")
                         ' Hides the dialog so the user can pick in the drawing. Both the cancel
@@ -147,8 +151,8 @@ Public Class frmBearingTableOptions
                         End If
                         ' Setting these texts fires the X/Y change handlers, so a picked point is
                         ' saved to the defaults at once.
-                        btlocx.Text = FormatNumber(borderpt.X, precision.Length - 1)
-                        btlocy.Text = FormatNumber(borderpt.Y, precision.Length - 1)
+                        btlocx.Text = FormatNumber(borderpt.X, Convert.ToInt32(precision))
+                        btlocy.Text = FormatNumber(borderpt.Y, Convert.ToInt32(precision))
                         msg = acDoc.Name
                         BdrTemplate = msg
                         Me.Show()
@@ -172,8 +176,8 @@ Public Class frmBearingTableOptions
     End Sub
 
     ''' <summary>
-    ''' Any failure to open the drawing is swallowed here. The point pick then runs in whatever
-    ''' document is active.
+    ''' Any failure to open the drawing is swallowed here. The caller checks that a new document
+    ''' became active before picking a point.
     ''' </summary>
     Function openTemplate(ByVal blockloc As String)
         Try

@@ -373,8 +373,8 @@ Public Class GroupTests
         HostSession.QueueAnswers("120.4,30.2")
         Ctl(Of Button)(bt, "cmdsetbtloc").PerformClick()
         Assert.Contains(HostSession.History, Function(l) l.Contains("Select location for Bearing Table"))
-        Assert.Equal("120", PlatOption("SegmentTableLocationX"))
-        Assert.Equal("30", PlatOption("SegmentTableLocationY"))
+        Assert.Equal("120.40", PlatOption("SegmentTableLocationX"))
+        Assert.Equal("30.20", PlatOption("SegmentTableLocationY"))
         Assert.Equal(before, docs.Count)
         Assert.True(bt.Visible)
         Ctl(Of Button)(bt, "cmdClose").PerformClick()
@@ -383,7 +383,7 @@ Public Class GroupTests
         Dim again = Opened(Of Skyline.frmBearingTableOptions)()
         Assert.True(Ctl(Of RadioButton)(again, "radmaxlines").Checked)
         Assert.Equal(12D, Ctl(Of NumericUpDown)(again, "nummaxlines").Value)
-        Assert.Equal("120", Ctl(Of Control)(again, "btlocx").Text)
+        Assert.Equal("120.40", Ctl(Of Control)(again, "btlocx").Text)
         Assert.Equal(2, CInt(Ctl(Of LookUpEdit)(again, "cboitemstyle").EditValue))
     End Sub
 
