@@ -46,7 +46,7 @@ Public Class frmDatums
             Sql = "SELECT DISTINCT GVTable.Name,Sheet.DWGName, Sheet.AID, Datum.RefTable_ID  FROM (Sheet INNER JOIN Datum ON Sheet.SID = Datum.SID) INNER JOIN GVTable ON Datum.RefTable_ID = GVTable.GVID WHERE (((Sheet.DWGName)='" & Replace(cbSheets.Text, "'", "''") & "'));"
 
         Else
-            Sql = "SELECT DISTINCT GVTable.Name FROM (Sheet INNER JOIN Datum ON Sheet.SID = Datum.SID) INNER JOIN GVTable ON Datum.RefTable_ID = GVTable.GVID "
+            Sql = "SELECT DISTINCT GVTable.Name FROM (Sheet INNER JOIN Datum ON Sheet.SID = Datum.SID) INNER JOIN GVTable ON Datum.RefTable_ID = GVTable.GVID WHERE (((Sheet.AID)=" & alignID & "));"
 
         End If
         If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
@@ -80,15 +80,19 @@ Public Class frmDatums
         End If
         If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
         RS.Open(Sql, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
-        With RS
-            .MoveFirst()
-            Do While Not .EOF
-                .Fields("datum").Value = tbDatum.Text
-                .Update()
-                .MoveNext()
-            Loop
-        End With
-        RS.Close()
+        Try
+            With RS
+                If Not .EOF Then .MoveFirst()
+                Do While Not .EOF
+                    .Fields("datum").Value = tbDatum.Text
+                    .Update()
+                    .MoveNext()
+                Loop
+            End With
+        Finally
+            If RS.EditMode <> EditModeEnum.adEditNone Then RS.CancelUpdate()
+            RS.Close()
+        End Try
         ' The new value is shown as current without rereading the database.
         tbcurrentdatum.Text = tbDatum.Text
 
