@@ -69,7 +69,7 @@ Partial Public Class frmGraphView
         Call popFeature()
         Dim x As Integer = 0
         Call formActivate(x)
-        cboYAxis.SelectedIndex = 0
+        If cboYAxis.SelectedIndex < 0 Then cboYAxis.SelectedIndex = 0
     End Sub
     Private Sub popFeature()
         Dim rst As New ADODB.Recordset
@@ -161,6 +161,8 @@ Partial Public Class frmGraphView
             ' A fresh reload matches the database, so there are no pending edits.
             Dirty = False
         Catch ex As Exception
+            If rst.State <> 0 Then rst.Close()
+            MsgBox(ex.Message)
             If IsNothing(globalRst) Then Exit Sub
         End Try
     End Sub
