@@ -194,6 +194,11 @@ Partial Public Class frmGraphView
 
             formActivate(lstGView.FocusedRowHandle)
         Catch ex As Exception
+            If globalRst.State = 1 Then
+                If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+                globalRst.Close()
+            End If
+            If globalDbs.State = 1 Then globalDbs.Close()
         End Try
     End Sub
 
@@ -255,9 +260,13 @@ L0:
             ' "Not Selected" entry.
             If cboFilter.EditValue <> "" And IsDBNull(cboValues.EditValue) = False And cboFilter.EditValue <> "Not Selected" And CStr(cboValues.EditValue) <> "Not Selected" Then
 
-                ' Numeric values go in unquoted. Text is quoted with each single quote doubled so
-                ' it stays one literal.
-                If IsNumeric(cboValues.EditValue) = True Then
+                ' Numeric values for a non-text column go in unquoted. Text is quoted with each
+                ' single quote doubled so it stays one literal.
+                rstH.Open("select [" & cboFilter.EditValue & "] from [" & cboFeature.EditValue & "] where 1 = 0", globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
+                Dim colType As DataTypeEnum = rstH.Fields(0).Type
+                rstH.Close()
+                If IsNumeric(cboValues.EditValue) = True And colType <> DataTypeEnum.adVarWChar And colType <> DataTypeEnum.adWChar And colType <> DataTypeEnum.adLongVarWChar _
+                    And colType <> DataTypeEnum.adVarChar And colType <> DataTypeEnum.adChar And colType <> DataTypeEnum.adLongVarChar Then
                     strSel = " Where [" & cboFilter.EditValue & "] = " & cboValues.EditValue
                 Else
                     strSel = " Where [" & cboFilter.EditValue & "] = '" & Replace(CStr(cboValues.EditValue), "'", "''") & "'"
@@ -270,7 +279,7 @@ L0:
 
             rstH.Open(strSql, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
 
-            If rstH.EOF = False Then
+            If rstH.EOF = False AndAlso IsDBNull(rstH.Fields("maxval").Value) = False Then
                 ' Four decimals and no thousands separator, so 1234.56789 shows as "1234.5679" and
                 ' 12.3 as "12.3000".
                 tbActualMax.Text = Format(CDbl(rstH.Fields("maxval").Value), "###0.0000")
@@ -282,7 +291,7 @@ L0:
             strSql = "select MIN([" & cboData.EditValue & "]) as MINVAL from [" & cboFeature.EditValue & "]" & strSel
             rstH.Open(strSql, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
 
-            If rstH.EOF = False Then
+            If rstH.EOF = False AndAlso IsDBNull(rstH.Fields("minval").Value) = False Then
                 tbActualMin.Text = Format(CDbl(rstH.Fields("minval").Value), "###0.0000")
             Else
                 tbActualMin.Text = "0.0000"
