@@ -15,7 +15,7 @@ Partial Public Class frmGraphView
     Inherits XtraForm
 
     Private Sub cmdAdd_Click(sender As Object, e As EventArgs) Handles cmdAdd.Click
-        ' Any runtime error jumps to err, which ends the sub without a message.
+        ' Any runtime error jumps to err, which shows the error and ends the sub.
         On Error GoTo err
         ' Every required text box is checked before the connection is opened, so a rejected entry
         ' never touches the database.
@@ -174,6 +174,12 @@ Partial Public Class frmGraphView
 
         Exit Sub
 err:
+        MsgBox(Err.Description)
+        If globalRst.State = ObjectStateEnum.adStateOpen Then
+            If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+            globalRst.Close()
+        End If
+        If globalDbs.State = ObjectStateEnum.adStateOpen Then globalDbs.Close()
     End Sub
 
     Private Sub cboFilter_EditValueChanged(sender As Object, e As EventArgs) Handles cboFilter.EditValueChanged
