@@ -39,7 +39,7 @@ Partial Public Class frmGraphView
             MaxY = CDbl(tbActualMax.Text)
         End If
 
-        If CDbl(tbActualMin.Text) < CDbl(tbMin.Text) Then
+        If CDbl(tbActualMin.Text) > CDbl(tbMin.Text) Then
             MinY = CDbl(tbMin.Text)
         Else
             MinY = CDbl(tbActualMin.Text)
