@@ -61,6 +61,7 @@ Public Class frmLayersFromDWG
             RemoveDupXingLayers()
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
@@ -130,7 +131,7 @@ Public Class frmLayersFromDWG
                 Next
             Next
 
-            btnAdd.Enabled = lstXingLayers.Items.Count > 1
+            btnAdd.Enabled = lstXingLayers.Items.Count > 0
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -224,6 +225,10 @@ Public Class frmLayersFromDWG
 
         Catch ex As Exception
             MsgBox(ex.Message)
+            If adoRs_r.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                If adoRs_r.EditMode <> ADODB.EditModeEnum.adEditNone Then adoRs_r.CancelUpdate()
+                adoRs_r.Close()
+            End If
             Return False
         End Try
 
