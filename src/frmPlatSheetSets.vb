@@ -89,7 +89,7 @@ Public Class frmPlatSheetSets
 
             ' A non-zero match count is appended as "(n)" to the default name and description.
             ' Apostrophes in AlignDesc are doubled so they stay inside the SQL literal.
-            dt = CreateDatatable($"select * from {platSchemaName}[Group] where GR_Name = '{(AlignDesc + "-" + tbScale.Text).Replace("'", "''")}' and GR_Name like '*(Plat)'", False, Nothing)
+            dt = CreateDatatable($"select * from {platSchemaName}[Group] where GR_Name like '{(AlignDesc + "-" + tbScale.Text).Replace("'", "''")} (Plat)%'", False, Nothing)
             If dt.Rows.Count > 0 Then
                 tbName.Text = AlignDesc & "-" & tbScale.Text & " (Plat)" & "(" & dt.Rows.Count & ")"
                 tbDesc.Text = AlignDesc & " - " & tbScale.Text & " (Plat)" & "(" & dt.Rows.Count & ")"
@@ -306,7 +306,7 @@ Public Class frmPlatSheetSets
                 Dim zone As Integer
                 Dim scale1 As Integer
 
-                ' A non-numeric increment throws here; the outer Catch swallows it and no group is
+                ' A non-numeric increment throws here; the error is reported and no group is
                 ' written.
                 Dim DrawingNoIncr As Integer = Convert.ToInt32(tbDwgNoIncr.Text)
                 If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
@@ -328,9 +328,9 @@ Public Class frmPlatSheetSets
                 ElseIf dwgLength = 4 Then
                     LenSheets = "0###"
                 ElseIf dwgLength = 5 Then
-                    LenSheets = "0#####"
+                    LenSheets = "0####"
                 ElseIf dwgLength = 6 Then
-                    LenSheets = "0######"
+                    LenSheets = "0#####"
                 ElseIf dwgLength = 7 Then
                     LenSheets = "0######"
                 Else
@@ -339,7 +339,7 @@ Public Class frmPlatSheetSets
 
                 Dim i As Integer = 0
                 Dim ub As Integer = UBound(alignSTAs)
-                Dim scaling As Double = tbScale.Text
+                Dim scaling As Double = Val(tbScale.Text)
                 Dim stationsFormat As String = "##000.00"
                 Dim selectedBorder As Object = (DdBorder.GetSelectedDataRow)
 
@@ -486,6 +486,8 @@ Public Class frmPlatSheetSets
                                 Else
 
                                     scale1 = Convert.ToInt32(tbScale.Text)
+                                    rightRailCenter = New Point2d(centroidX.X + borderLength * scale1 / 2, centroidX.Y)
+                                    leftRailCenter = New Point2d(centroidX.X - borderLength * scale1 / 2, centroidX.Y)
 
 
                                     ' The group row is already saved, so this only changes what
@@ -584,6 +586,8 @@ Public Class frmPlatSheetSets
                 MessageBox.Show(atArgs.Count & " Tiles created for this Plat Group", "Tiles Created")
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
+            Catch ex As System.Exception
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Create Plat Sheets")
             End Try
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
@@ -604,6 +608,7 @@ Public Class frmPlatSheetSets
                 Skyline.Globals.SaveDefaultSetting("SheetGroup", "ScaleType", "Auto", "SkylinePlat", Nothing)
             Else
                 tbScale.Enabled = True
+                Skyline.Globals.SaveDefaultSetting("SheetGroup", "ScaleType", "Fixed", "SkylinePlat", Nothing)
                 tbScale.Text = "10"
                 tbName.Text = AlignDesc & "-" & tbScale.Text & " (Plat)"
                 tbDesc.Text = AlignDesc & " - " & tbScale.Text & " (Plat)"
@@ -620,11 +625,11 @@ Public Class frmPlatSheetSets
     End Sub
 
     Private Sub chkMetricUnits_CheckedChanged(sender As Object, e As EventArgs) Handles chkMetricUnits.CheckedChanged
-        Skyline.Globals.SaveDefaultSetting("SheetGroup", "Units", "Metric", "SkylinePlat", Nothing)
+        If chkMetricUnits.Checked Then Skyline.Globals.SaveDefaultSetting("SheetGroup", "Units", "Metric", "SkylinePlat", Nothing)
     End Sub
 
     Private Sub chkUSUnits_CheckedChanged(sender As Object, e As EventArgs) Handles chkUSUnits.CheckedChanged
-        Skyline.Globals.SaveDefaultSetting("SheetGroup", "Units", "US", "SkylinePlat", Nothing)
+        If chkUSUnits.Checked Then Skyline.Globals.SaveDefaultSetting("SheetGroup", "Units", "US", "SkylinePlat", Nothing)
     End Sub
 
     Private Sub tbPrefix_EditValueChanged(sender As Object, e As EventArgs) Handles tbPrefix.EditValueChanged
