@@ -1,6 +1,7 @@
 Public Class frmPopUpMove
 
     Private Sub numadj_ValueChanged(sender As Object, e As EventArgs) Handles numadj.ValueChanged
+        If Not Me.IsHandleCreated Then Exit Sub
         ' The old row is deleted first so each change leaves a single Adjustment setting.
         Dim sSQL As String = "DELETE from {0}[Defaults] WHERE Category = '{1}' and Setting = '{2}' and Name = 'SkylinePlat'"
         clsMain.ExecuteQuery((String.Format(sSQL, platSchemaName, "Sheets", "Adjustment")), False)
