@@ -59,7 +59,7 @@ Partial Public Class glbDraw
 
         ' When the lookup yields "NONE", the text settings below come from the shared
         ' MaterialStations section.
-        If US.GetSettings("AlignmentDB", align_ub_notes, "Font", "NONE", "<DEFAULT>", "<NA>") = "NONE" Then
+        If US.GetSettings("AlignmentDB", "UserBandMaterialStations", "Font", "NONE", "<DEFAULT>", "<NA>") = "NONE" Then
             align_ub_notes = "MaterialStations"
         Else
             align_ub_notes = "UserBandMaterialStations"
@@ -148,7 +148,7 @@ Partial Public Class glbDraw
                     End If
                 End Try
 
-                ' The active text style is changed here and stays so after return. The station
+                ' The active text style is changed here and restored before a normal return. The station
                 ' labels below set no StyleName, so they use it.
                 ThisDrawing.ActiveTextStyle = NewTextStyle
 
@@ -393,7 +393,7 @@ Partial Public Class glbDraw
 
             Next
 
-            measurestyle = ThisDrawing.GetVariable("textstyle")
+            ThisDrawing.SetVariable("textstyle", measurestyle)
 
             Return ArrayCount
 
