@@ -27,6 +27,9 @@ Partial Public Class glbDraw
 			Skyline_Globals.ThisDrawing = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
 		Catch etd As System.Exception
 			MsgBox("No Active .dwg Open. Please Open a .dwg file.", MsgBoxStyle.Information, Title:="Information")
+			If Skyline_Globals.globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then
+				Skyline_Globals.globalDbs.Close()
+			End If
 			Exit Function
 		End Try
 
@@ -151,6 +154,8 @@ Partial Public Class glbDraw
 						MsgBoxStyle.OkOnly, Title:="PI")
 					Exit Function
 				End Try
+			Else
+				pitextStyleName = CStr(currText)
 			End If
 
 		Else
@@ -466,13 +471,12 @@ Partial Public Class glbDraw
 							End If
 						End If
 					End If
-					' The first "d" or "D" anywhere in the label, including inside words, becomes
-					' "%%d", the AutoCAD degree symbol. For example, 45d30' becomes 45%%d30'.
-					If InStr(1, bnStext, "d", CompareMethod.Text) > 0 Then
+					' The first "d" or "D" that directly follows a digit becomes "%%d", the
+					' AutoCAD degree symbol. For example, 45d30' becomes 45%%d30'.
+					If System.Text.RegularExpressions.Regex.IsMatch(CStr(bnStext), "[0-9][dD]") Then
 						Dim sCalc As Object = bnStext
 
-						bnStext = Mid(CType(sCalc, String), 1, InStr(1, bnStext, "d", CompareMethod.Text) - 1) & "%%d" &
-								  Mid(CType(sCalc, String), InStr(1, bnStext, "d", CompareMethod.Text) + 1)
+						bnStext = New System.Text.RegularExpressions.Regex("(?<=[0-9])[dD]").Replace(CType(sCalc, String), "%%d", 1)
 					End If
 					If bIncludeDEFCOL = False Then
 						If InStr(1, bnStext, "STA", CompareMethod.Text) = 0 Then
@@ -611,6 +615,7 @@ Partial Public Class glbDraw
 						If hgt > 0 Then
 							oText = Skyline_Globals.ThisDrawing.PaperSpace.AddText(stUnderline & bnStext, apt, hgt * SF)
 							oText.Alignment = textalignment
+							oText.TextAlignmentPoint = apt
 							oText.Rotation = BSD_Cmath.D2R(pitextRotation)
 							oText.Layer = Trim(pitextlayer)
 							oText.StyleName = pitextStyleName
