@@ -131,7 +131,7 @@ Partial Public Class glbDraw
 
         ' ull(0) becomes the text's horizontal midpoint, e.g. 10 and 14 give 12.
         ull(0) = ull(0) - (ull(0) - lrr(0)) / 2
-        lrr(0) = lrr(0) + (lrr(0) - ull(0)) / 2
+        lrr(0) = ull(0)
 
 
         ' True when the padded text bottom lies below the station. The leader then runs down to
@@ -148,7 +148,7 @@ Partial Public Class glbDraw
 
             If llinecnt = "3" Then
                 clr(6) = lrr(0)
-                clr(7) = ull(1) + (oo(1) - ull(1)) * (clbcpt / 100)
+                clr(7) = lrr(1) + (oo(1) - lrr(1)) * (clbcpt / 100)
                 clr(8) = 0.0#
                 clr(9) = lrr(0)
                 clr(10) = lrr(1)
