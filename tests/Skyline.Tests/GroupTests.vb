@@ -328,6 +328,7 @@ Public Class GroupTests
         Dim tile = HostSession.History.Last(Function(l) l.StartsWith("LWPOLYLINE"))
         Assert.Contains("(-50,-100)", tile)
         Assert.Contains(HostSession.History, Function(l) l = "ERASED " & tile.Split(" "c)(1))
+        Assert.Equal(Autodesk.AutoCAD.ApplicationServices.DocumentLockMode.NotLocked, Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.LockMode())
 
         Dim grp = Rows("SELECT * FROM [Group]")
         Assert.Equal(2L, CLng(grp.Rows(0)("GR_Type")))
