@@ -139,6 +139,8 @@ Public Class SheetsTests
         Assert.Single(HostSession.History, Function(l) l.Contains("1+50ROAD"))
         ' Switched off: no PI band.
         Assert.Empty(Drawn("TEXT_PI"))
+        ' The station band looks up its text layer for each label; every lookup lets go of the drawing again.
+        Assert.Equal(Autodesk.AutoCAD.ApplicationServices.DocumentLockMode.NotLocked, Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.LockMode())
     End Sub
 
     <Fact>
