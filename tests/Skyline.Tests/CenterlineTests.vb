@@ -286,6 +286,8 @@ Public Class CenterlineTests
         Assert.StartsWith("P.C. <", CStr(pts(1)(1)))
         Assert.StartsWith("P.T. <", CStr(pts(2)(1)))
         Assert.Equal("END STA.", CStr(pts(3)(1)))
+        ' The END STA. turns no more: it keeps no deflection of the P.T. before it.
+        Assert.Equal(0.0, CDbl(Rows("SELECT DefAngle FROM [Point] WHERE Desc = 'END STA.'").Single()(0)))
         Assert.Single(Rows("SELECT IDRange FROM [TriggerEvents] WHERE EventName = 'Write Alignment'"))
         ' The switchboard took the new centerline as the current one.
         Assert.Equal(CLng(al(0)(0)), CLng(G("alignID")))
@@ -672,5 +674,36 @@ Public Class CenterlineTests
         ' The 0.29-degree bend loses its station label; the 45-degree bend and both ends keep theirs.
         Dim shown = Rows("SELECT StaDisplay FROM [Point] ORDER BY Station").Select(Function(r) CInt(r(0))).ToArray()
         Assert.Equal({1, 0, 1, 1}, shown)
+    End Sub
+
+    ' A polyline ending on the quarter arc: its last vertex is the END STA. at the arc's end.
+    <Fact>
+    Public Sub NewCenterline_EndingOnAnArcGetsItsEndStation()
+        Dim sm = BehindTheGate()
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+        pl.AddVertexAt(1, New Point2d(100, 0), Math.Tan(Math.PI / 8), 0, 0)
+        pl.AddVertexAt(2, New Point2d(150, 50), 0, 0, 0)
+        NewCenterline(sm, AddEntity(pl))
+        Dim last = Rows("SELECT Station, Desc FROM [Point] ORDER BY Station").Last()
+        Assert.Equal("END STA.", CStr(last(1)))
+        Assert.Equal(ArcEnd, CDbl(last(0)), 6)
+        Assert.Equal(ArcEnd, CDbl(Rows("SELECT Length FROM [Alignment]")(0)(0)), 6)
+    End Sub
+
+    ' The station type goes to the group of the centerline chosen on the form, not of the one preselected.
+    <Fact>
+    Public Sub EditCenterline_ChosenCenterlinesGroupGetsTheStationType()
+        Dim sm = Seeded()
+        Exec("INSERT INTO [Alignment] (AID, ProjID, Name, Active) VALUES (2, 1, 'CL-2', -1)",
+             "INSERT INTO [Group] (GroupID, AID, Gr_name, scale, BorderID, statype, Overlap, Perp2Line) VALUES (2, 2, 'G-2', '50', 0, 0, 0, 0)")
+        Click(sm, "Edit Centerline")
+        Dim ea = Application.OpenForms.OfType(Of Skyline.EditAlignment)().Last()
+        Ctl(Of LookUpEdit)(ea, "CboAlignments").EditValue = 2L
+        Ctl(Of RadioGroup)(ea, "radScanOption").SelectedIndex = 1
+        Using closer As New MessageBoxCloser()
+            Ctl(Of SimpleButton)(ea, "CmdUpdateAlign").PerformClick()
+        End Using
+        Assert.Equal({0, 1}, Rows("SELECT StaType FROM [Group] ORDER BY GroupID").Select(Function(r) CInt(r(0))).ToArray())
     End Sub
 End Class
