@@ -488,6 +488,17 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub MaterialReport_AllMaterialsOnAllSheetsListsEveryRow()
+        Dim sm = Switchboard()
+        Dim rep = Open(Of Skyline.MaterialReport)(sm, "Material Report")
+        Ctl(Of LookUpEdit)(rep, "cbSheet").EditValue = "2"
+        Ctl(Of LookUpEdit)(rep, "cbMaterial").EditValue = "All Materials"
+        Ctl(Of LookUpEdit)(rep, "cbSheet").EditValue = "0"
+        Assert.Equal({"1", "2", "2"}, Col(Rows(rep, "grdMatbySheet"), "SheetNo"))
+        CloseBack(rep, sm)
+    End Sub
+
+    <Fact>
     Public Sub MaterialReport_RefusesADuplicateViewName()
         Dim sm = Switchboard()
         Dim rep = Open(Of Skyline.MaterialReport)(sm, "Material Report")

@@ -234,6 +234,18 @@ Public Class SheetSettingsTests
         Assert.Equal(0, CType(G("globalDbs"), ADODB.Connection).State)
     End Sub
 
+    <Fact>
+    Public Sub BOMOrder_MoveDownOnAnEmptyListDoesNothing()
+        Dim sheets = OpenSheets()
+        ShowBand(sheets, "CbEventFeaturesDraw", "pageEventFeatures")
+        Click(sheets, "btnSetBOMOrder")
+        Dim f = Opened(Of Skyline.frmBOMOrder)()
+        Dim gv = M(Of DevExpress.XtraGrid.Views.Grid.GridView)(f, "gvMatDesc")
+        Assert.Equal(0, gv.DataRowCount)
+        Click(f, "btnMoveDown")
+        Assert.Equal(0, gv.DataRowCount)
+    End Sub
+
     ' A depth-of-cover feature table with its attributes, as a graph view reads it.
     Private Sub SeedDepthFeature()
         Exec("INSERT INTO [MatCategory] (MatCategory, MATEvent, MATCode) VALUES ('Depth of Cover', 2, 'FT_DOC'), ('Pipe', 1, 'PIPE')",
@@ -472,6 +484,16 @@ Public Class SheetSettingsTests
         Assert.False(f.Visible)
         Dim types = CType(C(Of LookUpEdit)(sm, "cboWetType").Properties.DataSource, DataTable)
         Assert.Equal({"Fen"}, types.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Description"))))
+    End Sub
+
+    <Fact>
+    Public Sub WetTypes_AnAddedTypeBelongsToTheProject()
+        Dim sm = Switchboard()
+        SwitchboardButton(sm, "Wet Types")
+        Dim f = Opened(Of Skyline.BSD_EnvironmentalTypeListForm)()
+        C(Of TextEdit)(f, "tbTypeNameEnvType").Text = "Bog"
+        Click(f, "CmdAddEnvType")
+        Assert.Equal(1L, CLng(Scalar("SELECT ProjID FROM Wet_Type WHERE Description = 'Bog'")))
     End Sub
 
     <Fact>
