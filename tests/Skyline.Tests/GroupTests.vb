@@ -402,6 +402,35 @@ Public Class GroupTests
     End Sub
 
     <Fact>
+    Public Sub MovementAdjustment_OpeningKeepsTheSavedAdjustment()
+        Exec("INSERT INTO [Defaults] (Category, Setting, [Value], Name, [User]) VALUES ('Sheets', 'Adjustment', '7', 'SkylinePlat', 'tester')")
+        Dim sm = Switchboard()
+        Click(sm, "Movement Adjustment")
+        Assert.NotNull(Opened(Of Skyline.frmPopUpMove)())
+        Dim r = Rows("SELECT [Value] FROM [Defaults] WHERE Category = 'Sheets' AND Setting = 'Adjustment' AND Name = 'SkylinePlat'")
+        Assert.Equal({"7"}, r.Rows.Cast(Of DataRow).Select(Function(x) CStr(x(0))))
+    End Sub
+
+    <Fact>
+    Public Sub PlatGroup_FixedScale_StoresTheTilesRailCenters()
+        Dim parcel = AddParcel(100, -50, 400, 50)
+        Exec("INSERT INTO [PropLocation] (PARCEL_ID, AID, Station1, Station2, EQStation1, EQStation2) VALUES (7, 1, 100, 400, 100, 400)",
+             "INSERT INTO [Event_Crossing] (REFTABLE, RefTable_ID, Handle, AID) VALUES ('Property', 7, '" & parcel & "', 1)")
+        Dim sm = Switchboard()
+        Click(sm, "Plat Group")
+        Dim pg = Opened(Of Skyline.frmPlatSheetSets)()
+        Ctl(Of TextEdit)(pg, "tbScale").Text = "20"
+        Using boxes As New Boxes()
+            Ctl(Of SimpleButton)(pg, "cmdOK").PerformClick()
+            Application.DoEvents()
+            Assert.Contains("1 Tiles created", Assert.Single(boxes.Texts))
+        End Using
+        ' Half the 30 long draw area at scale 20 either side of the parcel's centroid (250, 0).
+        Dim plat = Rows("SELECT * FROM [Plat]").Rows(0)
+        Assert.Equal({-50.0, 550.0}, {CDbl(plat("MidLeftPtX")), CDbl(plat("MidRightPtX"))})
+    End Sub
+
+    <Fact>
     Public Sub PlatPage_MonumentRowIsSavedOnLeaveAndReadBack_BorderPicksWriteTheChosenBorder()
         Dim sm = Switchboard()
         Dim mon = Ctl(Of Skyline.Monument_Ctrl)(sm, "monRow1")

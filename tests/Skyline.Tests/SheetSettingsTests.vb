@@ -312,6 +312,18 @@ Public Class SheetSettingsTests
     End Sub
 
     <Fact>
+    Public Sub Datums_SaveWithNoGraphViewChosen_ChangesNothing()
+        Exec("INSERT INTO [GVTable] (GVID, Name) VALUES (7, 'DOC')", "INSERT INTO [Datum] (SID, REFTABLE, RefTable_ID, Datum) VALUES (1, 'GVTable', 7, 10)")
+        Dim f As New Skyline.frmDatums
+        f.Show()
+        Application.DoEvents()
+        Assert.Equal(-1, C(Of ListBoxControl)(f, "lbgv").SelectedIndex)
+        C(Of TextEdit)(f, "tbDatum").Text = "15"
+        Click(f, "cmdsave")
+        Assert.Equal(10.0, CDbl(Scalar("SELECT Datum FROM Datum")))
+    End Sub
+
+    <Fact>
     Public Sub Datums_SetForOneSheetOrAllSheets()
         Exec("INSERT INTO [GVTable] (GVID, Name, GVType, Feature, StationCol, DataCol, RangeMin, RangeMax, ObjSize, ObjLayer, ObjType, MLSize, VScale, DrawGrid, MNGridLnsNo, StationFont, " &
              "StationLayer, StationSize, StationAngle, GridVertSpcMJ, GridHorSpcMN, GridLayerMJ, GridLayerMN, showstations, TogUserDatum, inverty, UserDatum, YAxis) VALUES " &
