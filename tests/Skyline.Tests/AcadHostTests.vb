@@ -133,5 +133,7 @@ Public Class AcadHostTests
         Using k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(appsPath & "\Skyline")
             Assert.Null(k)
         End Using
+        ' With nothing registered, unregistering again ends without an error.
+        Assert.True(HostSession.RunCommand("UnAutoLoadSkyline"))
     End Sub
 End Class

@@ -906,4 +906,18 @@ Public Class SwitchboardTests
         End Using
         Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM Defaults")))
     End Sub
+    ' Project Defaults: a save when the user's only category is the skipped AlignDBDefaults tells so and saves nothing.
+    <Fact>
+    Public Sub ProjectDefaults_SaveWithOnlyAlignDBDefaultsSavesNothing()
+        Exec("INSERT INTO [Defaults] (Category, Setting, Value, Name, [User]) VALUES ('AlignDBDefaults', 'DefaultProjNo', '32617', 'ALIGNDB', '" & Environment.UserName & "')")
+        Dim sm = BehindTheGate()
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Project Defaults"))
+            Dim pd = Opened(Of Skyline.BSD_Defaults)()
+            Ctl(Of TextEdit)(pd, "tbName").Text = "Set B"
+            Click(Ctl(Of Control)(pd, "cmdSave"))
+            Assert.Equal({"Error:  No settings found for the current user!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        End Using
+        Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM Defaults")))
+    End Sub
 End Class
