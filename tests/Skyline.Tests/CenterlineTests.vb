@@ -361,6 +361,25 @@ Public Class CenterlineTests
         Assert.Equal(CLng(al(0)(0)), CLng(G("alignID")))
     End Sub
 
+    ' A polyline whose last segment is the quarter arc: the centerline ends at the arc's end, as long as the arc.
+    <Fact>
+    Public Sub NewCenterlineTelecom_PolylineEndingOnAnArcEndsAtTheArcsEnd()
+        G("licenseType") = CShort(4)
+        Dim sm = BehindTheGate()
+        Dim pl As New Polyline()
+        pl.AddVertexAt(0, New Point2d(0, 0), 0, 0, 0)
+        pl.AddVertexAt(1, New Point2d(100, 0), Math.Tan(Math.PI / 8), 0, 0)
+        pl.AddVertexAt(2, New Point2d(150, 50), 0, 0, 0)
+        Using closer As New MessageBoxCloser()
+            NewCenterline(sm, AddEntity(pl), "New Centerline (Telecom)")
+            Assert.Empty(closer.Messages)
+        End Using
+        Assert.Equal(ArcEnd, CDbl(Rows("SELECT Length FROM [Alignment]")(0)(0)), 4)
+        Dim last = Rows("SELECT Desc, Station FROM [Point] ORDER BY Station").Last()
+        Assert.Equal("END STA.", CStr(last(0)))
+        Assert.Equal(ArcEnd, CDbl(last(1)), 4)
+    End Sub
+
     <Fact>
     Public Sub EditCenterline_UpdatesTheAttributesAndTheGroupStationType()
         Dim sm = Seeded()

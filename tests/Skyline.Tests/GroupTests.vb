@@ -264,6 +264,27 @@ Public Class GroupTests
         Assert.True(sm.Visible)
     End Sub
 
+    ' A five-digit start number gives five-digit sheet names and numbers.
+    <Fact>
+    Public Sub NewSmartGroup_FiveDigitStartNumberKeepsFiveDigits()
+        Dim sm = Switchboard()
+        Click(sm, "New Smart Group")
+        Dim sg = Opened(Of Skyline.NewSmartGroup)()
+        Ctl(Of TextEdit)(sg, "tbScale").Text = "20"
+        Ctl(Of TextEdit)(sg, "tbDWGNo").Text = "00001"
+        Try
+            Using boxes As New Boxes()
+                Ctl(Of SimpleButton)(sg, "cmdGenerateTemp").PerformClick()
+                Application.DoEvents()
+                Assert.Contains("Create new smart group done!", Assert.Single(boxes.Texts))
+            End Using
+        Finally
+            SaveSetting("AlignmentDB", "SheetExtract", "DWGNo", "001")
+        End Try
+        Dim sheets = Rows("SELECT DWGName, dwgno FROM [Sheet] ORDER BY Beg_Sta")
+        Assert.Equal({"SHT00001", "P1-00003"}, {CStr(sheets.Rows(0)("DWGName")), CStr(sheets.Rows(2)("dwgno"))})
+    End Sub
+
     <Fact>
     Public Sub NewVerticalGroup_WritesOneGroupWithSheetsOnEachChosenCenterline()
         Dim sm = Switchboard()
