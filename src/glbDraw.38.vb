@@ -21,7 +21,7 @@ Partial Public Class glbDraw
         acCurDb = acDoc.Database
         ' Database writes from outside a command context, such as a Windows Forms handler, need
         ' the document locked first.
-        acDoc.LockDocument()
+        Dim docLock As DocumentLock = acDoc.LockDocument()
         Dim acXrefId As ObjectId
         Using acTrans As Transaction = acCurDb.TransactionManager.StartTransaction
             Dim FileFullPath As String = modelfile
@@ -60,7 +60,7 @@ Partial Public Class glbDraw
         ' This runs after the transaction is disposed, so the inserted reference is already
         ' committed when BindAllXref opens its own transactions.
         BindAllXref(name, insertBasePt)
-        acDoc.LockMode(False)
+        docLock.Dispose()
 
         Return acXrefId
     End Function
