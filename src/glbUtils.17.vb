@@ -30,9 +30,9 @@ Partial Public Class glbUtils
             ' Fields 0 and 1 are read by position as start and end station, so both queries
             ' must keep these two columns first. ShowPlanView values 2 and 3 are excluded from
             ' the table.
-            strsql = "select [PropLocation].[Station1], [PropLocation].[Station2], [PropLocation].[EQStation1], [PropLocation].[EQStation2], [PropLocation].[Roddage], [Property].* from [PropLocation], [Property] where [PropLocation].[PARCEL_ID] = [Property].[PARCEL_ID] and [PropLocation].[AID] =" & alignID & "and ([Property].[ShowPlanView] <> 2) and ([Property].[ShowPlanView] <> 3) order by [PropLocation].[Station1]"
+            strsql = "select [PropLocation].[Station1], [PropLocation].[Station2], [PropLocation].[EQStation1], [PropLocation].[EQStation2], [PropLocation].[Roddage], [Property].* from [PropLocation], [Property] where [PropLocation].[PARCEL_ID] = [Property].[PARCEL_ID] and [PropLocation].[AID] =" & alignID & " and ([Property].[ShowPlanView] <> 2) and ([Property].[ShowPlanView] <> 3) order by [PropLocation].[Station1]"
         Else
-            strsql = "select [PropLocation].[SlopeStation1], [PropLocation].[SlopeStation2], [PropLocation].[EQStation1], [PropLocation].[EQStation2], [PropLocation].[SlopeRoddage], [Property].* from [PropLocation], [Property] where [PropLocation].[PARCEL_ID] = [Property].[PARCEL_ID] and [PropLocation].[AID] =" & alignID & "and ([Property].[ShowPlanView] <> 2) and ([Property].[ShowPlanView] <> 3) order by [PropLocation].[SlopeStation1]"
+            strsql = "select [PropLocation].[SlopeStation1], [PropLocation].[SlopeStation2], [PropLocation].[EQStation1], [PropLocation].[EQStation2], [PropLocation].[SlopeRoddage], [Property].* from [PropLocation], [Property] where [PropLocation].[PARCEL_ID] = [Property].[PARCEL_ID] and [PropLocation].[AID] =" & alignID & " and ([Property].[ShowPlanView] <> 2) and ([Property].[ShowPlanView] <> 3) order by [PropLocation].[SlopeStation1]"
         End If
 
         If cn.State = ObjectStateEnum.adStateClosed Then
