@@ -198,6 +198,12 @@ Public Class NewGroup
 
         Getborders()
         BindBorders()
+        For r As Integer = 0 To BorderBS.Count - 1
+            If CStr(CType(BorderBS(r), DataRowView)("bid")) = tmpBorder Then
+                BorderBS.Position = r
+                Exit For
+            End If
+        Next
 
         tbScale.Text = US.GetSettings("AlignmentDB", "SheetExtract", "Scale", US.Default_Sheet_Scale, "<DEFAULT>", "<NA>")
         tbinches.Text = linearPerSheet.ToString
@@ -301,6 +307,7 @@ L0:
             SaveSetting("AlignmentDB", "SheetExtract", "DWGNoIncr", tbDwgNoIncr.Text)
             SaveSetting("AlignmentDB", "SheetExtract", "Overlap", tbOverlap.Text)
             SaveSetting("AlignmentDB", "SheetExtract", "OverlapOption", CStr(obOverlap.Checked))
+            SaveSetting("AlignmentDB", "SheetExtract", "ToEdgeOption", CStr(cbToEdge.Checked))
 
             padBeg = CDbl(tbBegDis.Text)
             padEnd = CDbl(tbEndDis.Text)
