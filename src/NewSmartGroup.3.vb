@@ -116,6 +116,12 @@ Partial Public Class NewSmartGroup
 
         Getborders()
         BindBorders()
+        For r As Integer = 0 To BorderBS.Count - 1
+            If CStr(CType(BorderBS(r), DataRowView)("bid")) = Stemp Then
+                BorderBS.Position = r
+                Exit For
+            End If
+        Next
 
         tbScale.Text = US.GetSettings("AlignmentDB", "SheetExtract", "Scale", US.Default_Sheet_Scale, "<DEFAULT>", "<NA>")
         tbinches.Text = linearPerSheet.ToString
