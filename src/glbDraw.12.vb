@@ -249,8 +249,13 @@ Partial Public Class glbDraw
 
                 End If
             End If
-            TextStyleAcad.fontFile = FontFile
-            ThisDrawing.ActiveTextStyle = TextStyleAcad
+            Try
+                TextStyleAcad.fontFile = FontFile
+                ThisDrawing.ActiveTextStyle = TextStyleAcad
+            Catch ex As COMException
+                MsgBox(ex.Message & "! Please check Font of Text Style " & "'" & TextStyleName & "'", MsgBoxStyle.Information, "Profile Stationing")
+                Exit Function
+            End Try
 
         End If
 
@@ -356,10 +361,10 @@ Partial Public Class glbDraw
         Dim allStaDict As New SortedList
 
         interval = StaSelect
-        ' The quotient is stored in a Long, so it is rounded. Example: 100 to 1000 at 50 gives 18,
+        ' The quotient is rounded down and stored in a Long. Example: 100 to 1000 at 50 gives 18,
         ' and the loop adds 19 keys, 100 through 1000. A zero interval gives an infinite quotient,
         ' and the conversion to Long throws.
-        rowCount = (endSta - stSta) / interval
+        rowCount = Math.Floor((endSta - stSta) / interval + 0.00001)
         NumOfAllSta = rowCount
 
         For i = 0 To rowCount 'step = interval
@@ -383,8 +388,10 @@ Partial Public Class glbDraw
             'data includes Description, Text, Station all keys coming
             returnValues = glbu1.readAllStas(alignID, CDbl(EQVmaxOff), CDbl(EqVmaxOffR), 0, staprecision, True, stSta, endSta)  '0 for crossings
             NumOFSta = UBound(AllEQStas, 1)
+            ' An empty read leaves one blank slot, with no description.
+            If IsNothing(AllDesc(0)) Then NumOFSta = -1
 
-            If NumOFSta > 0 Then
+            If NumOFSta >= 0 Then
                 sCount = rowCount + 1
                 For oCount = 0 To allStaDict.Keys.Count - 1
                     For i = 0 To NumOFSta
@@ -392,18 +399,18 @@ Partial Public Class glbDraw
                         'matches a station already in the list
                         If allStaDict.GetKeyList()(oCount).ToString = AllEQStas(i) Then
                             'delete from all EQstas
-                            AllEQStas = AllEQStas.Where(Function(t) AllEQStas(i)).ToArray
+                            AllEQStas = AllEQStas.Where(Function(t, idx) idx <> i).ToArray
                             'delete from all desc
-                            AllDesc = AllDesc.Where(Function(t) AllDesc(i)).ToArray
+                            AllDesc = AllDesc.Where(Function(t, idx) idx <> i).ToArray
                             'resize by deleting the last entry
                             NumOFSta = NumOFSta - 1
-                            If NumOFSta < 0 Then NumOFSta = 0
+                            If NumOFSta < -1 Then NumOFSta = -1
                             Exit For
                         End If
                     Next
                 Next
 
-                If NumOFSta > 0 Then  'if stations are in the beginning-end
+                If NumOFSta >= 0 Then  'if stations are in the beginning-end
                     For i = 0 To NumOFSta
                         allStaDict.Add(AllEQStas(i), AllDesc(i))
                         sCount = sCount + 1
@@ -411,7 +418,7 @@ Partial Public Class glbDraw
                 End If
             End If
 
-            AllStaCount = AllStaCount + NumOFSta
+            AllStaCount = AllStaCount + NumOFSta + 1
         End If
 
 
@@ -421,8 +428,9 @@ Partial Public Class glbDraw
             returnValues = glbu1.readAllStas(alignID, CDbl(EQVmaxOff), CDbl(EqVmaxOffR), 3, staprecision, True, stSta, endSta)
 
             NumOfPISta = UBound(AllEQStas, 1)
+            If IsNothing(AllDesc(0)) Then NumOfPISta = -1
 
-            If NumOfPISta > 0 Then
+            If NumOfPISta >= 0 Then
                 sCount = AllStaCount
                 For oCount = 0 To allStaDict.Keys.Count - 1
                     For i = 0 To NumOfPISta
@@ -430,18 +438,18 @@ Partial Public Class glbDraw
                         'matches a station already in the list
                         If allStaDict.GetKeyList()(oCount).ToString = AllEQStas(i) Then
                             'delete from all EQstas
-                            AllEQStas = AllEQStas.Where(Function(t) AllEQStas(i)).ToArray
+                            AllEQStas = AllEQStas.Where(Function(t, idx) idx <> i).ToArray
                             'delete from all desc
-                            AllDesc = AllDesc.Where(Function(t) AllDesc(i)).ToArray
+                            AllDesc = AllDesc.Where(Function(t, idx) idx <> i).ToArray
                             'resize by deleting the last entry
                             NumOfPISta = NumOfPISta - 1
-                            If NumOfPISta < 0 Then NumOfPISta = 0
+                            If NumOfPISta < -1 Then NumOfPISta = -1
                             Exit For
                         End If
                     Next
                 Next
                 'now add all stations to the list
-                If NumOfPISta > 0 Then  'if stations are in the beginning-end
+                If NumOfPISta >= 0 Then  'if stations are in the beginning-end
                     For i = 0 To NumOfPISta
                         allStaDict.Add(AllEQStas(i), AllDesc(i))
                         sCount = sCount + 1
@@ -449,7 +457,7 @@ Partial Public Class glbDraw
                 End If
             End If
 
-            AllStaCount = AllStaCount + NumOfPISta
+            AllStaCount = AllStaCount + NumOfPISta + 1
         End If
         'Material Stationing
         If MatEq Then
@@ -462,29 +470,15 @@ Partial Public Class glbDraw
                 MatCounter = UBound(MatEqStasLst, 2)
 
                 'match against Equality stations already there from EQV and CRO to delete
-                If MatCounter > 0 Then
+                If MatCounter >= 0 Then
                     sCount = AllStaCount
-                    For oCount = 0 To allStaDict.Keys.Count - 1
-                        For i = 0 To MatCounter
-                            If allStaDict.GetKeyList()(oCount).ToString = AllEQStas(i) Then
-                                'delete from all EQstas
-                                AllEQStas = AllEQStas.Where(Function(t) MatEqStasLst(0, i)).ToArray
-                                'delete from all desc
-                                AllDesc = AllDesc.Where(Function(t) MatEqStasLst(1, i)).ToArray
-                                'resize by deleting the last entry
-                                MatCounter = MatCounter - 1
-                                If MatCounter < 0 Then MatCounter = 0
-                                Exit For
-                            End If
-                        Next
-                    Next
-                    'now add all stations to the list
-                    If MatCounter > 0 Then  'If stations are in the beginning-end
-                        For i = 0 To MatCounter
+                    'now add all stations to the list, but for those already there
+                    For i = 0 To MatCounter
+                        If Not allStaDict.ContainsKey(MatEqStasLst(0, i)) Then
                             allStaDict.Add(MatEqStasLst(0, i), MatStasLst(3, i))
                             sCount = sCount + 1
-                        Next
-                    End If
+                        End If
+                    Next
                 End If
             End If
 
@@ -532,9 +526,9 @@ Partial Public Class glbDraw
         End If
 
 
-        For i = 0 To AllStaCount
+        For i = 0 To allStaDict.Count - 1
 
-            tempStation = allStaDict.Keys(i)
+            tempStation = allStaDict.GetKey(i)
             ' A station whose text equals the previously drawn station is skipped. The first entry
             ' is always drawn.
             If i > 0 And tempStation = WorkWithSta Then
@@ -680,9 +674,9 @@ Partial Public Class glbDraw
             'Put the station plus the description in the string
             If DescSta Then
                 ' Grid stations carry an empty description, so their text ends in a single space.
-                StrText = Format(allStaDict.Keys(i), StaFormat) & " " & allStaDict.Values(i).ToString
+                StrText = Format(allStaDict.GetKey(i), StaFormat) & " " & allStaDict.GetByIndex(i).ToString
             Else
-                StrText = Format(allStaDict.Keys(i), StaFormat)
+                StrText = Format(allStaDict.GetKey(i), StaFormat)
             End If
 
             OutExtents = DWGDR.DrawStationText(ThisDrawing.ActiveLayout.Name, PointExtrusion, TextStyleName, StrText, sTextHeight * TextScale, TORRAVIO_Cmath.D2R(sTextAngle), sWidth, sLayerName, _
