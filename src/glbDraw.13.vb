@@ -115,8 +115,8 @@ Partial Public Class glbDraw
             TextStyleID = TstStlId
             TextStyleData = GetTextStyle(TextStyleID)
             TstStlId = TextStyleID
-            TextStyle = TextStyleData
-            If Not IsNothing(TextStyle) Then
+            If Not IsNothing(TextStyleData) Then TextStyle = TextStyleData
+            If Not IsNothing(TextStyleData) Then
                 TextStyleName = TextStyle.Name
                 TopOfPipeDetLayer = TextStyle.Layer
                 textcolor = TextStyle.Color
@@ -151,6 +151,7 @@ Partial Public Class glbDraw
                 Catch ex As COMException
                     MsgBox(ex.Message & "! Please check Font of Text Style '" & TextStyleName & "'",
                            vbInformation, "Surface Features")
+                    TopofPipeDraw.Dispose()
                     Exit Function
                 End Try
                 AcadLayer = ThisDrawing.Layers.Add(Trim(TopOfPipeDetLayer))
@@ -213,7 +214,6 @@ Partial Public Class glbDraw
         Else
             inspt2 = BSD_Acad_Utilities.PolarPoint(inspt2, BSD_Cmath.D2R(90), ActiveBorder.BdrProfTOPYD * ViScale)
         End If
-        inspt2 = BSD_Acad_Utilities.PolarPoint(inspt2, BSD_Cmath.D2R(90), ActiveBorder.BdrProfTOPYD * ViScale)
         ' Reference point a hair to the right of the band start. Snap distances are measured from
         ' it.
         StationPoint2 = BSD_Acad_Utilities.PolarPoint(inspt2, 0, 0.00001)
