@@ -182,6 +182,7 @@ Partial Public Class glbDraw
                     ThisDrawing.ActiveTextStyle = myTs
                 Catch ex As COMException
                     MsgBox(ex.Message & "! Please check Font of Text Style '" & NgStyle & "'", MsgBoxStyle.Information, "Surface Features")
+                    NgDrw.Dispose()
                     Exit Function
                 End Try
 
@@ -189,6 +190,8 @@ Partial Public Class glbDraw
                 Dim nglayr As AcadLayer
                 nglayr = ThisDrawing.Layers.Add(Trim(NGLayer))
                 SetTextStyleColor(nglayr, NGCol)
+            Else
+                tStyle = New BSD_TextStyle
             End If
 
         Else 'not reading text-style from table
@@ -211,7 +214,13 @@ Partial Public Class glbDraw
                 End If
             End If
 
-            myTs.FontFile = NGfont
+            Try
+                myTs.FontFile = NGfont
+            Catch ex As COMException
+                MsgBox("Font not found!", MsgBoxStyle.Information, "Natural Ground Band")
+                NgDrw.Dispose()
+                Exit Function
+            End Try
             ThisDrawing.ActiveTextStyle = myTs
 
         End If
@@ -254,7 +263,6 @@ Partial Public Class glbDraw
             NgorigElevC = BSD_Acad_Utilities.PolarPoint(NgorigElevC, BSD_Cmath.D2R(90), ActiveBorder.BdrProfNGYD * NGSF)
         End If
 
-        NgorigElevC = BSD_Acad_Utilities.PolarPoint(NgorigElevC, BSD_Cmath.D2R(90), ActiveBorder.BdrProfNGYD * NGSF)
         ' Spacing reference point, a hair along X from the origin. Label offsets below are
         ' measured from it.
         NgLdrST = BSD_Acad_Utilities.PolarPoint(NgorigElevC, 0, 0.00001)
@@ -309,7 +317,7 @@ Partial Public Class glbDraw
                 Return 0
             End If
 
-            If ProfStas(i) >= stSta And ProfStas(i) <= endSta Then
+            If ProfStas(i) >= stSta And ProfStas(i) <= endSta + 0.00001 Then
                 numTX += 1
                 If etTot = CDate("1/1/2000") Then
                     etTot = Now
