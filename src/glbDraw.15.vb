@@ -150,6 +150,7 @@ Partial Public Class glbDraw
                 Catch ex As COMException
                     MsgBox(ex.Message & "! Please check Font of Text Style '" & txtStyle & "'", MsgBoxStyle.Information, "Surface Features")
                     ' A font the drawing rejects aborts the whole band.
+                    bd.Dispose()
                     Exit Function
                 End Try
 
@@ -175,8 +176,14 @@ Partial Public Class glbDraw
                     End If
                 End If
 
-                AcadTxtStyle.fontFile = font
-                Skyline_Globals.ThisDrawing.ActiveTextStyle = AcadTxtStyle
+                Try
+                    AcadTxtStyle.fontFile = font
+                    Skyline_Globals.ThisDrawing.ActiveTextStyle = AcadTxtStyle
+                Catch ex As Exception
+                    MsgBox(ex.Message & "! Please check Font '" & font & "'", MsgBoxStyle.Information, "Depth of Cover Band")
+                    bd.Dispose()
+                    Exit Function
+                End Try
 
             End If
 
