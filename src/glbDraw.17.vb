@@ -484,7 +484,9 @@ Partial Public Class glbDraw
                 oAcadText2.TextAlignmentPoint = profBkGridPt
             Else
                 oAcadText.Alignment = GetAcadTextAlignment(textstyle.Just, AcAlignment.acAlignmentLeft)
+                oAcadText.TextAlignmentPoint = profAhGridPt
                 oAcadText2.Alignment = GetAcadTextAlignment(textstyle.Just, AcAlignment.acAlignmentLeft)
+                oAcadText2.TextAlignmentPoint = profBkGridPt
             End If
 
             oAcadText.Layer = textstyle.Layer
@@ -568,7 +570,7 @@ Partial Public Class glbDraw
             numStaGrids = Fix(profLength / ProfHspace)
         Else
             profLength = (shtEndSta - shtBegSta) / CDbl(sht("Scale"))
-            numStaGrids = Fix(profLength / ProfHspace / CDbl(sht("Scale")))
+            numStaGrids = Fix(profLength / (ProfHspace / CDbl(sht("Scale"))))
         End If
 
         profHeight = ActiveBorder.BdrProfH * SF
@@ -616,6 +618,7 @@ Partial Public Class glbDraw
             elevTextRightPt = BSD_Acad_Utilities.PolarPoint(elevLinePt2, D2R(0), SF * CDbl(textstyle.Height) * 1.65)
             oAcadText = ThisDrawing.PaperSpace.AddText(AcadStaApp & elevText & AcadElevApp, elevTextRightPt, CDbl(textstyle.Height) * SF)
             oAcadText.Alignment = GetAcadTextAlignment(textstyle.Just, AcAlignment.acAlignmentLeft)
+            oAcadText.TextAlignmentPoint = elevTextRightPt
             oAcadText.Layer = textstyle.Layer
             oAcadText.StyleName = textstyle.Name
             oAcadText.SetXData(tyint1, tyvar1)
@@ -677,6 +680,7 @@ Partial Public Class glbDraw
                     elevTextRightPt = BSD_Acad_Utilities.PolarPoint(elevLinePt2, D2R(0), SF * CDbl(textstyle.Height) * 1.65)
                     oAcadText = ThisDrawing.PaperSpace.AddText(AcadStaApp & elevText & AcadElevApp, elevTextRightPt, CDbl(textstyle.Height) * SF)
                     oAcadText.Alignment = GetAcadTextAlignment(textstyle.Just, AcAlignment.acAlignmentLeft)
+                    oAcadText.TextAlignmentPoint = elevTextRightPt
                     oAcadText.Layer = textstyle.Layer
                     oAcadText.StyleName = textstyle.Name
                     oAcadText.SetXData(tyint1, tyvar1)
@@ -686,12 +690,12 @@ Partial Public Class glbDraw
 
             ' Fill the remaining space at the top with minor grid lines
             If bViewportScale = True Then
-                If numElevGrids * ProfVspace < profHeight Then
+                If numElevGrids * ProfVspace * ShtPScale < profHeight Then
                     minorSpace = ProfVspace / (lMajorGridLines + 1)
-                    ' Example: band height 500, two major spaces and VSpace 100 give Fix(300 / (10
-                    ' * 2)) = 15 candidate lines, more than fit. The top-edge check below stops
-                    ' the extra ones.
-                    numRemain = Fix((profHeight - numElevGrids * ProfVspace) / (minorSpace * ShtPScale))
+                    ' Example: band height 500, two major spaces, VSpace 100 and ShtPScale 2 give
+                    ' Fix(100 / (10 * 2)) = 5 candidate lines. The top-edge check below stops
+                    ' any that would rise past the top.
+                    numRemain = Fix((profHeight - numElevGrids * ProfVspace * ShtPScale) / (minorSpace * ShtPScale))
                     If numRemain > 0 Then
                         minorLinePt1 = BSD_Acad_Utilities.PolarPoint(elevLinePt1, D2R(90), ProfVspace * ShtPScale * (1 / (lMajorGridLines + 1)))
                         minorLinePt2 = BSD_Acad_Utilities.PolarPoint(elevLinePt2, D2R(90), ProfVspace * ShtPScale * (1 / (lMajorGridLines + 1)))
@@ -708,7 +712,8 @@ Partial Public Class glbDraw
                             minorLinePt2 = BSD_Acad_Utilities.PolarPoint(minorLinePt2, D2R(90), ProfVspace * ShtPScale * (1 / (lMajorGridLines + 1)))
                         Next
                     End If
-                Else
+                End If
+            Else
                     If numElevGrids * ProfVspace / CDbl(sht("Scale")) < profHeight Then
                         minorSpace = ProfVspace / CDbl(sht("Scale")) / (lMajorGridLines + 1)
                         numRemain = Fix((profHeight - numElevGrids * ProfVspace / CDbl(sht("Scale"))) / (minorSpace * ShtPScale))
@@ -728,7 +733,6 @@ Partial Public Class glbDraw
                             Next
                         End If
                     End If
-                End If
             End If
         End If
 
@@ -743,7 +747,7 @@ Partial Public Class glbDraw
                     firstStaDist = (1 - (begSta / ProfHspace - Fix(begSta / ProfHspace))) * ProfHspace
                     ' The scaled value only places the line; CurSta below still uses the unscaled
                     ' firstStaDist.
-                    If Not bViewportScale Then firstStaDistScaled = (1 - (begSta / ProfHspace / CDbl(sht("Scale")) - Fix(begSta / ProfHspace / CDbl(sht("Scale"))))) * ProfHspace / CDbl(sht("Scale"))
+                    If Not bViewportScale Then firstStaDistScaled = (1 - (begSta / ProfHspace - Fix(begSta / ProfHspace))) * ProfHspace / CDbl(sht("Scale"))
 
                     If bViewportScale Then
                         ' The first line is measured from the left edge when stationing increases
@@ -797,6 +801,7 @@ Partial Public Class glbDraw
                             oAcadText.TextAlignmentPoint = staTextPt
                         Else
                             oAcadText.Alignment = GetAcadTextAlignment(textstyle.Just, AcAlignment.acAlignmentLeft)
+                            oAcadText.TextAlignmentPoint = staTextPt
                         End If
                         oAcadText.Layer = textstyle.Layer
                         oAcadText.StyleName = textstyle.Name
@@ -827,7 +832,7 @@ Partial Public Class glbDraw
                                 profLL = Nothing
                             End If
                         Else
-                            If firstStaDistScaled > ProfHspace / SF * 0.5 Then
+                            If firstStaDistScaled > ProfHspace / CDbl(sht("Scale")) * 0.5 Then
                                 microPt1 = BSD_Acad_Utilities.PolarPoint(staLinePt1, staDir + D2R(180), ProfHspace / sht("Scale") * 0.5)
                                 microPt2 = BSD_Acad_Utilities.PolarPoint(staLinePt2, staDir + D2R(180), ProfHspace / sht("Scale") * 0.5)
                                 profLL = Nothing
@@ -876,7 +881,7 @@ Partial Public Class glbDraw
                         End If
                         profTextString = Replace(profTextString, "NULL", "")
                         oAcadText = ThisDrawing.PaperSpace.AddText(profTextString, staTextPt, CDbl(textstyle.Height) * SF)
-                        If CDbl(textstyle.Angle) > 65 Then
+                        If CDbl(textstyle.Angle) >= 65 Then
                             oAcadText.Alignment = AcAlignment.acAlignmentBottomRight
                             oAcadText.TextAlignmentPoint = staTextPt
                         ElseIf CDbl(textstyle.Angle) < 0.01 Then
@@ -884,6 +889,7 @@ Partial Public Class glbDraw
                             oAcadText.TextAlignmentPoint = staTextPt
                         Else
                             oAcadText.Alignment = GetAcadTextAlignment(textstyle.Just, AcAlignment.acAlignmentLeft)
+                            oAcadText.TextAlignmentPoint = staTextPt
                         End If
                         oAcadText.Layer = textstyle.Layer
                         oAcadText.StyleName = textstyle.Name
@@ -1005,11 +1011,12 @@ Partial Public Class glbDraw
                 If EquRecs(iEq).StaBehind < begStaEq - 0.0000001 Then Continue For
 
                 If Not bFirstEq Then
-                    ' eqLinePt moves step by step, first from the sheet start and then from the
+                    ' eqLinePt moves step by step, first from this band's start and then from the
                     ' previous equation. Example: begStaEq 1000 with equations at 1200 and 1500
                     ' moves 200, then 300. Records skipped above all come before the first kept
                     ' one, so iEq - 1 here is always an equation that was drawn.
                     eqDist = EquRecs(iEq).StaBehind - begStaEq
+                    If grid = 2 Then eqDist = eqDist - (begSta - CDbl(sht("Beg_Sta")))
                     bFirstEq = True
                 Else
                     eqDist = EquRecs(iEq).StaBehind - EquRecs(iEq - 1).StaBehind
