@@ -250,6 +250,12 @@ Partial Public Class glbDraw
             ' TextHeight 2 put the feature 100 units above the profile start point.
             pt2(1) = shtProfStPt(1) + ((SurfFeatureLst(1, SurfFeatureNo) - MinEl) * TextHeight)
             pt2(2) = 0
+            ' The first feature is the spacing reference even when it is drawn as a symbol.
+            If SurfFeatureNo = 0 Then
+                lastSFPt(0) = pt2(0)
+                lastSFPt(1) = pt2(1)
+                lastSFPt(2) = pt2(2)
+            End If
             ' A symbol number of 1 or more is looked up. The result must split on "|" into a
             ' drawing name without extension and a second name. A successful insert skips the text
             ' label entirely.
