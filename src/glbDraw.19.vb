@@ -833,8 +833,8 @@ Partial Public Class glbDraw
                             ' station: each goes prevDlb × (i − currNo) from the anchor. When
                             ' dlDist is off, each type 0 row after the first raises currNo, so it
                             ' takes the same slot as the row before it. Example: prevDlb 0.1 and i
-                            ' = 5 with one such row give 0.4. Both directions step toward +X here,
-                            ' because the 180° branch uses a negative distance.
+                            ' = 5 with one such row give 0.4. The reverse direction steps toward
+                            ' −X, as in the station branch.
                             If bNotUseWhiteSpace Then
                                 If AllTypes(i) = 0 And Not dlDist And i > 0 Then currNo = currNo + 1
                                 lenSta = i - currNo
@@ -849,7 +849,7 @@ Partial Public Class glbDraw
                                     If i = 0 And AllEQStas(i) = AlignBegSta Then
                                         newVectorEnd = BSD_Acad_Utilities.PolarPoint(newptBuff, BSD_Cmath.D2R(180), 0.0)
                                     Else
-                                        newVectorEnd = BSD_Acad_Utilities.PolarPoint(newptBuff, BSD_Cmath.D2R(180), -newStaLength)
+                                        newVectorEnd = BSD_Acad_Utilities.PolarPoint(newptBuff, BSD_Cmath.D2R(180), newStaLength)
                                     End If
 
                                 End If
@@ -1182,6 +1182,7 @@ Partial Public Class glbDraw
 
                         'Check for wrapped text
                         '-------------------------------------------------
+                        numChars = 0
                         If bWrappedTxt And maxchars > 1 Then
 
                             ' WrapString fills WrappedDesc and returns the line count. A nonzero
@@ -1564,6 +1565,7 @@ Partial Public Class glbDraw
                                                 CurrentTextXY = BegXY
                                             End If
                                             oText = Nothing
+                                            rsGS.Close()
                                         End If
                                     Else
                                         If numChars Then
@@ -1636,7 +1638,7 @@ Partial Public Class glbDraw
                                                     intOff = 0
                                                 End If
                                                 If linecnt > 0 Then
-                                                    If actextAngle < 80.0 Then
+                                                    If PIAngle < 80.0 Then
                                                         NxtXY = BSD_Acad_Utilities.PolarPoint(BegXY, BSD_Cmath.D2R(PIAngle), lineoffset)
                                                     Else
                                                         If Direction Then
@@ -1761,6 +1763,7 @@ Partial Public Class glbDraw
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.ApplicationModal, Nothing)
+            oDraw.Dispose()
         End Try
 
         Return iRet
