@@ -339,6 +339,7 @@ Partial Public Class glbDraw
                 Else
                     MsgBox("There is no defined Surface to calculate DOC!", vbInformation, "Weld")
                 End If
+                rstProg.Close()
             End If
             ' LineNo is reset only when DOC values are appended.
             LineNo = 0
@@ -620,19 +621,19 @@ Partial Public Class glbDraw
             l = BSD_Acad_Utilities.PolarPoint(Pt, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF)
             If LeftDir Then
                 l = BSD_Acad_Utilities.PolarPoint(l, BSD_Cmath.D2R(180), dist * 0.5)
-                If i = 0 Then
+                If CInt(xdataValue(3)) = 0 Then
                     '=== Group beginning text
                     l = BSD_Acad_Utilities.PolarPoint(l, 0.0, GroupBeg * 0.5)
-                ElseIf i = UBound(shtStas, 2) Then
+                ElseIf CInt(xdataValue(3)) = UBound(shtStas, 2) Then
                     '=== Group End text
                     l = BSD_Acad_Utilities.PolarPoint(l, BSD_Cmath.D2R(180), GroupEnd * 0.5)
                 End If
             Else
                 l = BSD_Acad_Utilities.PolarPoint(l, 0.0, dist * 0.5)
-                If i = 0 Then
+                If CInt(xdataValue(3)) = 0 Then
                     '=== Group beginning text
                     l = BSD_Acad_Utilities.PolarPoint(l, BSD_Cmath.D2R(180), GroupBeg * 0.5)
-                ElseIf i = UBound(shtStas, 2) Then
+                ElseIf CInt(xdataValue(3)) = UBound(shtStas, 2) Then
                     '=== Group End text
                     l = BSD_Acad_Utilities.PolarPoint(l, 0.0, GroupEnd * 0.5)
                 End If
@@ -776,7 +777,7 @@ Partial Public Class glbDraw
                     End If
                     HypTxt = WeldHyperlinkData(i)
                     TxtExt = DrawText.DrawStationText(Skyline_Globals.ThisDrawing.ActiveLayout.Name, n2, Skyline_Globals.ThisDrawing.ActiveTextStyle.Name, _
-                                                      gText, wH * SF, BSD_Cmath.D2R(wA), wW, wLayer, xdataType, xdataValue, pc, TrueJust, Weld1Style.Oblique, HypTxt)
+                                                      gText, wH * SF, BSD_Cmath.D2R(wA), wW, wLayer, xdataType, xdataValue, pc, TrueJust, If(Weld1Style, StaStyle).Oblique, HypTxt)
                     LastPt = n2
                     '=== Store the last point to this last point array =====================================================
                     sec1(0) = sec2(0)
@@ -827,19 +828,19 @@ Partial Public Class glbDraw
                 n = BSD_Acad_Utilities.PolarPoint(Pt, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF)
                 If LeftDir Then
                     n = BSD_Acad_Utilities.PolarPoint(n, BSD_Cmath.D2R(180), dist * 0.5)
-                    If i = 0 Then
+                    If CInt(xdataValue(3)) = 0 Then
                         '=== Group beginning text
                         n = BSD_Acad_Utilities.PolarPoint(n, 0.0, GroupBeg * 0.5)
-                    ElseIf i = UBound(shtStas, 2) Then
+                    ElseIf CInt(xdataValue(3)) = UBound(shtStas, 2) Then
                         '=== Group End text
                         n = BSD_Acad_Utilities.PolarPoint(n, BSD_Cmath.D2R(180), GroupEnd * 0.5)
                     End If
                 Else
                     n = BSD_Acad_Utilities.PolarPoint(n, 0.0, dist * 0.5)
-                    If i = 0 Then
+                    If CInt(xdataValue(3)) = 0 Then
                         '=== Group beginning text
                         n = BSD_Acad_Utilities.PolarPoint(n, BSD_Cmath.D2R(180), GroupBeg * 0.5)
-                    ElseIf i = UBound(shtStas, 2) Then
+                    ElseIf CInt(xdataValue(3)) = UBound(shtStas, 2) Then
                         '=== Group End text
                         n = BSD_Acad_Utilities.PolarPoint(n, 0.0, GroupEnd * 0.5)
                     End If
@@ -902,6 +903,7 @@ Partial Public Class glbDraw
                         retParam = glbu1.readWeldData(SCTable, QBand3Col, HLinkQ3, HypCol3, CDbl(shtrow("Beg_sta")), CDbl(shtrow("End_sta")), CDbl(shtrow("Beg_staEQ")), CDbl(shtrow("End_staEQ")))
                         If retParam = 0 Then
                             MsgBox("There is not enough data in " & QBand3Col & " in table " & SCTable & ". Please check selections!", vbInformation, "Weld Band")
+                            DrawText.Dispose()
                             Exit Function
                         End If
                     End If
@@ -1030,7 +1032,7 @@ Partial Public Class glbDraw
                             JointTxt = Prefix2 & JointTxt & Suffix2
                             HypTxt = WeldHyperlinkData(i)
                             TxtExt = DrawText.DrawStationText(Skyline_Globals.ThisDrawing.ActiveLayout.Name, n3, Skyline_Globals.ThisDrawing.ActiveTextStyle.Name, _
-                                                              JointTxt, wH * SF, BSD_Cmath.D2R(wA), bW, wLayer, xdataType, xdataValue, pc, TrueJust, Weld2Style.Oblique, HypTxt)
+                                                              JointTxt, wH * SF, BSD_Cmath.D2R(wA), bW, wLayer, xdataType, xdataValue, pc, TrueJust, If(Weld2Style, If(Weld1Style, StaStyle)).Oblique, HypTxt)
                         End If
                         LastPt = n3
                         '=== Store the last point to this last point array =====================================================
@@ -1081,19 +1083,19 @@ Partial Public Class glbDraw
                         o = BSD_Acad_Utilities.PolarPoint(Pt, 0, (ActiveBorder.BdrDrwL * 0.5 + ActiveBorder.BdrDrwXD) * SF)
                         If LeftDir Then
                             o = BSD_Acad_Utilities.PolarPoint(o, BSD_Cmath.D2R(180), dist * 0.5)
-                            If i = 0 Then
+                            If CInt(xdataValue(3)) = 0 Then
                                 '=== Group beginning text
                                 o = BSD_Acad_Utilities.PolarPoint(o, 0.0, GroupBeg * 0.5)
-                            ElseIf i = UBound(shtStas, 2) Then
+                            ElseIf CInt(xdataValue(3)) = UBound(shtStas, 2) Then
                                 '=== Group End text
                                 o = BSD_Acad_Utilities.PolarPoint(o, BSD_Cmath.D2R(180), GroupEnd * 0.5)
                             End If
                         Else
                             o = BSD_Acad_Utilities.PolarPoint(o, 0.0, dist * 0.5)
-                            If i = 0 Then
+                            If CInt(xdataValue(3)) = 0 Then
                                 '=== Group beginning text
                                 o = BSD_Acad_Utilities.PolarPoint(o, BSD_Cmath.D2R(180), GroupBeg * 0.5)
-                            ElseIf i = UBound(shtStas, 2) Then
+                            ElseIf CInt(xdataValue(3)) = UBound(shtStas, 2) Then
                                 '=== Group End text
                                 o = BSD_Acad_Utilities.PolarPoint(o, 0.0, GroupEnd * 0.5)
                             End If
@@ -1139,6 +1141,7 @@ Partial Public Class glbDraw
                         retParam = glbu1.readWeldData(SCTable, QBand3Col, HLinkQ3, HypCol3, CDbl(shtrow("Beg_sta")), CDbl(shtrow("End_sta")), CDbl(shtrow("Beg_staEQ")), CDbl(shtrow("End_staEQ")))
                         If retParam = 0 Then
                             MsgBox("There is not enough data in " & QBand3Col & " in table " & SCTable & ". Please check the selections!", vbInformation, "Weld Band")
+                            DrawText.Dispose()
                             Exit Function
                         End If
 
@@ -1244,7 +1247,7 @@ Partial Public Class glbDraw
                             If Not IsNothing(DescTxt) Then
                                 DescTxt = Prefix3 & DescTxt & Suffix3
                                 TxtExt = DrawText.DrawStationText(Skyline_Globals.ThisDrawing.ActiveLayout.Name, n4, Skyline_Globals.ThisDrawing.ActiveTextStyle.Name, _
-                                                                  DescTxt, wH * SF, BSD_Cmath.D2R(wA), bW, wLayer, xdataType, xdataValue, pc, TrueJust, Weld3Style.Oblique, HypTxt)
+                                                                  DescTxt, wH * SF, BSD_Cmath.D2R(wA), bW, wLayer, xdataType, xdataValue, pc, TrueJust, If(Weld3Style, If(Weld2Style, If(Weld1Style, StaStyle))).Oblique, HypTxt)
                             End If
 
                             LastPt = n4
@@ -1257,9 +1260,9 @@ Partial Public Class glbDraw
                         Next i
                     End If
 
-                    DrawText.Dispose()
                 End If
             End If
         End If
+        DrawText.Dispose()
     End Function
 End Class
