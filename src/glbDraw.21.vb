@@ -557,14 +557,13 @@ Partial Public Class glbDraw
             '*********************************************************
             WeldField = ""
             If numcols > 0 Then
-                For row As Integer = 0 To numcols - 1
+                For row As Integer = 0 To 0
                     For fld As Integer = 0 To Weldfields.Count - 1
 
                         ' WeldTblData is indexed by field first and weld row second, with rows
-                        ' running from 1 to NumWeldRows. Columns 1 to 3 are matched whenever
-                        ' numcols is above zero; columns 4 to 6 only when numcols reaches them and
-                        ' their title is not empty. A title that matches no field leaves its cell
-                        ' blank.
+                        ' running from 1 to NumWeldRows. Each column is matched only when numcols
+                        ' reaches it; columns 4 to 6 also need a title that is not empty. A title
+                        ' that matches no field leaves its cell blank.
                         If Title1 = Weldfields(fld) Then
                             WeldField = WeldTblData(fld, jj)
                             ' StyleName is not set on data text, so it takes the drawing's active
@@ -581,7 +580,7 @@ Partial Public Class glbDraw
                             aText.Update()
                             aText = Nothing
                         End If
-                        If Title2 = Weldfields(fld) Then
+                        If numcols > 1 And Title2 = Weldfields(fld) Then
                             WeldField = WeldTblData(fld, jj)
                             aText = ThisDrawing.PaperSpace.AddText(WeldField, X2, textstyleheight * SF)
                             aText.Alignment = AcAlignment.acAlignmentMiddleCenter
@@ -594,7 +593,7 @@ Partial Public Class glbDraw
                             aText.Update()
                             aText = Nothing
                         End If
-                        If Title3 = Weldfields(fld) Then
+                        If numcols > 2 And Title3 = Weldfields(fld) Then
                             WeldField = WeldTblData(fld, jj)
                             aText = ThisDrawing.PaperSpace.AddText(WeldField, X3, textstyleheight * SF)
                             aText.Alignment = AcAlignment.acAlignmentMiddleCenter
@@ -833,10 +832,14 @@ Partial Public Class glbDraw
             Else
                 'The table is full, start a new set of columns beside it
                 YTotal = 0
-                ' A full block starts a new one to the right, offset by the first three column
-                ' widths only, whatever numcols is. With XDis 1, widths 0.5, 2.0 and 0.5, and SF
+                ' A full block starts a new one to the right, offset by the widths of the used
+                ' columns, and at least the first three. With XDis 1, widths 0.5, 2.0 and 0.5, and SF
                 ' 1, the blocks start at x = 1, 4 and 7.
-                p0 = TORRAVIO_Acad_Utilities.PolarPoint(p, 0, (ColWeld1 + ColWeld2 + ColWeld3 + XTotal) * SF)
+                Dim BlockW As Double = ColWeld1 + ColWeld2 + ColWeld3
+                If numcols > 3 Then BlockW += ColWeld4
+                If numcols > 4 Then BlockW += ColWeld5
+                If numcols > 5 Then BlockW += ColWeld6
+                p0 = TORRAVIO_Acad_Utilities.PolarPoint(p, 0, (BlockW + XTotal) * SF)
                 ' Each new block starts back at the border Y offset, level with the top of the
                 ' first block.
                 p0 = TORRAVIO_Acad_Utilities.PolarPoint(p0, TORRAVIO_Cmath.D2R(90), ActiveBorder.BdrWeldTableYDis * SF)
@@ -858,7 +861,7 @@ Partial Public Class glbDraw
 
                 ' XTotal stays unscaled because it is multiplied by SF when the next block origin
                 ' is built. Adding scaled widths here would apply SF twice.
-                XTotal = XTotal + ColWeld1 + ColWeld2 + ColWeld3
+                XTotal = XTotal + BlockW
 
                 X1 = TORRAVIO_Acad_Utilities.PolarPoint(p0, 0, ColWeld1 * 0.5 * SF)
                 X1 = TORRAVIO_Acad_Utilities.PolarPoint(X1, TORRAVIO_Cmath.D2R(270), RowHT * 0.5 * SF)
