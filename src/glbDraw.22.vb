@@ -683,7 +683,7 @@ Partial Public Class glbDraw
                 End If
                 labeltext.StyleName = EnvTextStyle1Name
                 labeltext.ScaleFactor = EnvTextStyle1Width
-                labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer1.Oblique)
+                If Not IsNothing(envlayer1) Then labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer1.Oblique)
                 labeltext.SetXData(lerdx, lerdy)
                 labeltext.Update()
 
@@ -775,7 +775,7 @@ Partial Public Class glbDraw
 
                     If pntr = 0 Then
                         If EnvStasLst(0, 0) > CDbl(shtrow.Item("beg_sta")) Then
-                            pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta")))
+                            pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, (EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta"))) / If(bViewportScale = True, 1, CDbl(shtrow.Item("Scale"))))
                         End If
                     End If
 
@@ -864,7 +864,7 @@ Partial Public Class glbDraw
                     End If
                     labeltext.StyleName = EnvTextStyle2Name
                     labeltext.ScaleFactor = EnvTextStyle2Width
-                    labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer2.Oblique)
+                    If Not IsNothing(envlayer2) Then labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer2.Oblique)
 
                     labeltext.SetXData(lerdx, lerdy)
                     labeltext.Update()
@@ -923,7 +923,7 @@ Partial Public Class glbDraw
 
                         If pntr = 0 Then
                             If EnvStasLst(0, 0) >= CDbl(shtrow.Item("beg_sta")) Then
-                                pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta")))
+                                pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, (EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta"))) / If(bViewportScale = True, 1, CDbl(shtrow.Item("Scale"))))
                             End If
                         End If
 
@@ -1006,7 +1006,7 @@ Partial Public Class glbDraw
                         End If
                         labeltext.StyleName = EnvTextStyle3Name
                         labeltext.ScaleFactor = EnvTextStyle3Width
-                        labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer3.Oblique)
+                        If Not IsNothing(envlayer3) Then labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer3.Oblique)
 
                         labeltext.SetXData(lerdx, lerdy)
                         labeltext.Update()
@@ -1063,7 +1063,7 @@ Partial Public Class glbDraw
 
                             If pntr = 0 Then
                                 If EnvStasLst(0, 0) > CDbl(shtrow.Item("beg_sta")) Then
-                                    pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta")))
+                                    pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, (EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta"))) / If(bViewportScale = True, 1, CDbl(shtrow.Item("Scale"))))
                                 End If
                             End If
 
@@ -1145,7 +1145,7 @@ Partial Public Class glbDraw
                             End If
                             labeltext.StyleName = EnvTextStyle4Name
                             labeltext.ScaleFactor = EnvTextStyle4Width
-                            labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer4.Oblique)
+                            If Not IsNothing(envlayer4) Then labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer4.Oblique)
 
                             labeltext.SetXData(lerdx, lerdy)
                             labeltext.Update()
@@ -1202,7 +1202,7 @@ Partial Public Class glbDraw
 
                                 If pntr = 0 Then
                                     If EnvStasLst(0, 0) > CDbl(shtrow.Item("beg_sta")) Then
-                                        pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta")))
+                                        pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, (EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta"))) / If(bViewportScale = True, 1, CDbl(shtrow.Item("Scale"))))
                                     End If
                                 End If
 
@@ -1242,7 +1242,7 @@ Partial Public Class glbDraw
 
                                 If Math.Abs(EnvStasLst(0, pntr) - linedist) > 0.5 Or pntr = 0 Then
 
-                                    arrIdx = EnvStasLst(0, pntr) - linedist
+                                    arrIdx = (EnvStasLst(0, pntr) - linedist) / If(bViewportScale = True, 1, CDbl(shtrow("Scale")))
 
                                     pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, arrIdx)
 
@@ -1277,7 +1277,7 @@ Partial Public Class glbDraw
                                 End If
                                 labeltext.StyleName = EnvTextStyle5Name
                                 labeltext.ScaleFactor = EnvTextStyle5Width
-                                labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer5.Oblique)
+                                If Not IsNothing(envlayer5) Then labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer5.Oblique)
 
                                 labeltext.SetXData(lerdx, lerdy)
                                 labeltext.Update()
@@ -1335,7 +1335,7 @@ Partial Public Class glbDraw
 
                                     If pntr = 0 Then
                                         If EnvStasLst(0, 0) > CDbl(shtrow.Item("beg_sta")) Then
-                                            pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta")))
+                                            pnt3 = TORRAVIO_Acad_Utilities.PolarPoint(pnt3, 0 + LineLn, (EnvStasLst(0, 0) - CDbl(shtrow.Item("beg_sta"))) / If(bViewportScale = True, 1, CDbl(shtrow.Item("Scale"))))
                                         End If
                                     End If
 
@@ -1417,7 +1417,7 @@ Partial Public Class glbDraw
                                     End If
                                     labeltext.StyleName = EnvTextStyle6Name
                                     labeltext.ScaleFactor = EnvTextStyle6Width
-                                    labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer6.Oblique)
+                                    If Not IsNothing(envlayer6) Then labeltext.ObliqueAngle = TORRAVIO_Cmath.D2R(envlayer6.Oblique)
 
                                     labeltext.SetXData(lerdx, lerdy)
                                     labeltext.Update()
