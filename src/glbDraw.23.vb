@@ -249,7 +249,7 @@ Partial Public Class glbDraw
 
             ' Set the properties of the new text style to use
             ' throughout your application.
-            newFontFile = tBaseFont
+            newFontFile = FontName
             stl.fontFile = newFontFile
             ThisDrawing.ActiveTextStyle = stl
         Else
@@ -365,11 +365,21 @@ Partial Public Class glbDraw
             End If
             ' The start is moved back so the shrunk row of labels sits about the band centre.
             If ((ActiveBorder.BdrDrwL * 0.5) > LengthDiff) Then
-                arrObj(0) += dist * 0.5
-                arrObj = BSD_Acad_Utilities.PolarPoint(arrObj, BSD_Cmath.D2R(180), ((ActiveBorder.BdrDrwL - LengthDiff) * 0.5) * SF)
+                If gRadSymReverse Then
+                    arrObj(0) += dist * 0.5
+                    arrObj = BSD_Acad_Utilities.PolarPoint(arrObj, BSD_Cmath.D2R(180), ((ActiveBorder.BdrDrwL - LengthDiff) * 0.5) * SF)
+                Else
+                    arrObj(0) -= dist * 0.5
+                    arrObj = BSD_Acad_Utilities.PolarPoint(arrObj, 0, ((ActiveBorder.BdrDrwL - LengthDiff) * 0.5) * SF)
+                End If
             Else
-                arrObj(0) += dist * 0.5
-                arrObj = BSD_Acad_Utilities.PolarPoint(arrObj, BSD_Cmath.D2R(180), ((ActiveBorder.BdrDrwL) * 0.5) * SF)
+                If gRadSymReverse Then
+                    arrObj(0) += dist * 0.5
+                    arrObj = BSD_Acad_Utilities.PolarPoint(arrObj, BSD_Cmath.D2R(180), ((ActiveBorder.BdrDrwL) * 0.5) * SF)
+                Else
+                    arrObj(0) -= dist * 0.5
+                    arrObj = BSD_Acad_Utilities.PolarPoint(arrObj, 0, ((ActiveBorder.BdrDrwL) * 0.5) * SF)
+                End If
             End If
         End If
         For i = 0 To LastDefAngle
