@@ -129,8 +129,10 @@ Partial Public Class glbDraw
         oPt(2) = 0
         Dim ppt1(2) As Double
 
-        ' A list with only one point has an upper bound of 0 and draws nothing.
-        If PtScaleY > 0 Then
+        ' A list with only one point has an upper bound of 0 and draws that single point. A sheet
+        ' without points keeps one blank slot, and its minimum elevation stays at the sentinel.
+        If PtScaleY = 0 And shtMinEl = 1000000.0# Then PtScaleY = -1
+        If PtScaleY >= 0 Then
             'begin draw all file circle points/cir - plan ms
             pSta = shtProfPts(0, 0)
 
@@ -197,11 +199,12 @@ Partial Public Class glbDraw
                     On Error Resume Next
                     ' If the "_Value" layer cannot be assigned, the label falls back to the plain
                     ' layer name.
-                    oText.Layer = gVala & "_Value"
+                    oText.Layer = Trim(gVala) & "_Value"
                     If Err.Number <> 0 Then
                         ThisDrawing.Layers.Add(Trim(gVala))
                         oText.Layer = Trim(gVala)
                     End If
+                    On Error GoTo 0
                     oText.SetXData(xdatatype, xdatavalue)
                 End If
 
