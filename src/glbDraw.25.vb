@@ -423,8 +423,8 @@ Partial Public Class glbDraw
             LineOb = Skyline_Globals.ThisDrawing.PaperSpace.AddLine(ptL, ptR)
             LineOb.layer = Trim(txt2sid)
             LineOb.SetXData(xDataType, xDataValue)
-            ptL = TORRAVIO_Acad_Utilities.PolarPoint(ptL, TORRAVIO_Cmath.D2R(90), slp * GrTiScale * (1 / (GrTitArBs + 1)))
-            ptR = TORRAVIO_Acad_Utilities.PolarPoint(ptR, TORRAVIO_Cmath.D2R(90), slp * GrTiScale * (1 / (GrTitArBs + 1)))
+            ptL = TORRAVIO_Acad_Utilities.PolarPoint(ptL, TORRAVIO_Cmath.D2R(270), slp * GrTiScale * (1 / (GrTitArBs + 1)))
+            ptR = TORRAVIO_Acad_Utilities.PolarPoint(ptR, TORRAVIO_Cmath.D2R(270), slp * GrTiScale * (1 / (GrTitArBs + 1)))
           Next m
 
           p1s = TORRAVIO_Acad_Utilities.PolarPoint(p1s, TORRAVIO_Cmath.D2R(270), slp * GrTiScale)
@@ -579,7 +579,7 @@ Partial Public Class glbDraw
             txt1 = Skyline_Globals.ThisDrawing.PaperSpace.AddText(txt1st, PtStartTC, delMinEl * sf)
             ' Labels rotated steeply are right-aligned and unrotated ones are centred. Left
             ' alignment keeps the insertion point.
-            If el >= 65 Then
+            If el > 65 Then
               txt1.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentRight
               txt1.TextAlignmentPoint = PtStartTC
             ElseIf el < 0.01 Then
