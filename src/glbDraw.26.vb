@@ -75,7 +75,7 @@ Partial Public Class glbDraw
         GVTEXTSTYLEInc = GVLst(16, 0)
         GVTEXTSTYLEScale = GVLst(13, 0)
         GVTEXTSTYLESta1 = GVLst(19, 0)
-        GVTEXTSTYLELines = GVLst(20, 0)
+        If IsDBNull(GVLst(20, 0)) Then GVTEXTSTYLELines = 0 Else GVTEXTSTYLELines = GVLst(20, 0)
         GVTEXTSTYLEAddY = 1.0#
         deltho = GVLst(22, 0)
         GVTEXTSTYLECurve = True
@@ -255,10 +255,10 @@ Partial Public Class glbDraw
         Sta2 = shtStas(1, i)
         StaLen = Sta2 - Sta1
 
-        ' Number of whole intervals in the sheet, truncated. For example, StaLen 950 and deltho
-        ' 100 give 9. Because the first tick is offset, the loop also checks CurSta against Sta2
+        ' Number of whole multiples of deltho past Sta1 up to Sta2. For example, Sta1 1230, Sta2
+        ' 2180 and deltho 100 give 9. Because the first tick is offset, the loop also checks CurSta against Sta2
         ' rather than trusting this count.
-        Interval = CLng(Fix(StaLen / deltho))
+        Interval = CLng(Fix(Sta2 / deltho) - Fix(Sta1 / deltho))
 
         Hext = bandht * sf
 
@@ -345,7 +345,7 @@ Partial Public Class glbDraw
                     ' Steep labels are right-aligned at the tick and unrotated labels are centred.
                     ' Non-left alignments need TextAlignmentPoint, because AutoCAD positions such
                     ' text by that point rather than by the insertion point.
-                    If GVTEXTSTYLELines >= 65 Then
+                    If GVTEXTSTYLELines > 65 Then
                         atext.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentRight
                         atext.TextAlignmentPoint = pt34
                     ElseIf GVTEXTSTYLELines < 0.01 Then
@@ -355,7 +355,7 @@ Partial Public Class glbDraw
                         atext.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentLeft
                     End If
 
-                    atext.layer = CMLLayer
+                    atext.layer = Trim(CMLLayer)
                     atext.Rotation = D2R(GVTEXTSTYLELines)
 
                     atext.SetXData(objXDataType, objXDataVariant)
