@@ -159,6 +159,7 @@ Partial Public Class glbDraw
                     hatchobject(ssCircle2, "AD_SHT032404USERBAND", lyr, CStr(plinepts(j + 1)), i)
 
                     ssCircle.Delete()
+                    ssCircle = ssCircle2
                 Else
                     ssCircle.Layer = lyr
                     ssCircle.SetXData(XDataType, XDataValue)
@@ -184,6 +185,10 @@ Partial Public Class glbDraw
                 ssPoint.Layer = Trim(lyr)
                 ssPoint.Move(p1, p2)
                 ssPoint.SetXData(XDataType, XDataValue)
+                If TxtAlignFlag = True Then
+                    ssPoint.Mirror(p2, p3)
+                    ssPoint.Delete()
+                End If
 
                 ssPoint = Nothing
 
