@@ -97,18 +97,18 @@ Partial Public Class glbDraw
 
 
         ' This value becomes the width factor (ScaleFactor) of every text object the band writes.
-        GapTxtSize = US.GetSettings("AlignmentDB", " & section & ", "Width", "0.8", "<DEFAULT>", "<NA>") 'This is the line band width
+        GapTxtSize = US.GetSettings("AlignmentDB", StaPrecision, "Width", "0.8", "<DEFAULT>", "<NA>") 'This is the line band width
         If GapTxtSize = 0 Then
             StaPrecision = "PipeMaterialBand"
-            GapTxtSize = US.GetSettings("AlignmentDB", " & section & ", "Width", "0.8", "<DEFAULT>", "<NA>") 'This is the line band width
+            GapTxtSize = US.GetSettings("AlignmentDB", StaPrecision, "Width", "0.8", "<DEFAULT>", "<NA>") 'This is the line band width
         End If
 
-        strLayerNameSeparator = US.GetSettings("AlignmentDB", " & section & ", "LayerCalls1", "TEXT", "<DEFAULT>", "<NA>")
+        strLayerNameSeparator = US.GetSettings("AlignmentDB", StaPrecision, "LayerCalls1", "TEXT", "<DEFAULT>", "<NA>")
         ' The metric defaults must be switched before the next two reads, because they fall back
         ' on US.Default_FontHeight.
         If ProjUnits = 1 Or ProjUnits = 4 Then US.ChangeDefaults(BSD_DataTypes.ProjectUnitType.Metric)
-        TextBH = US.GetSettings("AlignmentDB", " & section & ", "TextSize", US.Default_FontHeight, "<DEFAULT>", "<NA>") 'This is the line band text height
-        GapTxtGap = US.GetSettings("AlignmentDB", " & section & ", "TextGap", US.Default_FontHeight, "<DEFAULT>", "<NA>") 'This is the line band gap
+        TextBH = US.GetSettings("AlignmentDB", StaPrecision, "TextSize", US.Default_FontHeight, "<DEFAULT>", "<NA>") 'This is the line band text height
+        GapTxtGap = US.GetSettings("AlignmentDB", StaPrecision, "TextGap", US.Default_FontHeight, "<DEFAULT>", "<NA>") 'This is the line band gap
         ' Without viewport scaling, paper space distances come from dividing by the sheet's Scale
         ' field instead, so SF must be neutral.
         If bViewportScale = False Then SF = 1
@@ -506,9 +506,7 @@ Partial Public Class glbDraw
                         If AllUserBands(4, n) > 0 Then
                             TextBasePt = BSD_Acad_Utilities.PolarPoint(MidPt, tempLin.D2R(90), CDbl(TxtGap) * SF * 0.5)
                             OK = BSD_Acad_Utilities.PolarPoint(MidPt, tempLin.D2R(90), CDbl(TxtGap) * SF * 1.25)
-                            DrawPSDimLine(OK(0), OK(1), MatDist, SF, "UserBandDimensionLine", XDataType, XDataValue, CDbl(TxtHeight))
                         Else
-                            DrawPSDimLine(MidPt(0), MidPt(1), MatDist, SF, "UserBandDimensionLine", XDataType, XDataValue, CDbl(TxtHeight))
                             TextBasePt = BSD_Acad_Utilities.PolarPoint(MidPt, tempLin.D2R(90), -CDbl(TxtGap) * SF)
                         End If
 
@@ -531,6 +529,13 @@ Partial Public Class glbDraw
                         WrapInt = WrapString(DescStr, B, CInt(TxtWrap))
                     End If
                     If WrapInt < 1 Then
+                        If AllUserBands(8, n) = True Then 'Then draw band line
+                            If AllUserBands(4, n) > 0 Then
+                                DrawPSDimLine(OK(0), OK(1), MatDist, SF, "UserBandDimensionLine", XDataType, XDataValue, CDbl(TxtHeight))
+                            Else
+                                DrawPSDimLine(MidPt(0), MidPt(1), MatDist, SF, "UserBandDimensionLine", XDataType, XDataValue, CDbl(TxtHeight))
+                            End If
+                        End If
                         txt = ThisDrawing.PaperSpace.AddText(DescStr, TextBasePt, CDbl(TxtHeight) * SF)
                         txt.Alignment = tmpAlign
                         txt.TextAlignmentPoint = TextBasePt
@@ -565,15 +570,8 @@ Partial Public Class glbDraw
                         Else
                             TextBasePt = BSD_Acad_Utilities.PolarPoint(TextBasePt, tempLin.D2R(90), -CDbl(TxtHeight) * SF * 0.2 * WrapInt)
                         End If
-                        ' Only the along-band shift applies here. Vertical placement comes from
-                        ' the WrapInt offsets above.
-                        If CDbl(TxtGap) <> 0 Then
-                            If tmpBoolDir = True Then
-                                TextBasePt(0) = TextBasePt(0) - CDbl(TxtGap) * SF
-                            Else
-                                TextBasePt(0) = TextBasePt(0) + CDbl(TxtGap) * SF
-                            End If
-                        End If
+                        ' The gap shift is already in TextBasePt from above. Line placement
+                        ' comes from the WrapInt offsets.
                         For WrapCntr = 0 To WrapInt
                             txt = ThisDrawing.PaperSpace.AddText(B(WrapCntr), TextBasePt, CDbl(TxtHeight) * SF)
                             txt.Alignment = tmpAlign
@@ -595,6 +593,7 @@ Partial Public Class glbDraw
                 End If
             Next
 
+            ThisDrawing.SetVariable("textstyle", CurrentFont)
             Return j2
         Catch ex As Exception
             ' Entities drawn before the error stay in paper space. The log names the band and the
