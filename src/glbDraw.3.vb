@@ -8,13 +8,13 @@ Partial Public Class glbDraw
 
         att = blk.GetAttributes
 
-         On Error Resume Next
+         On Error GoTo 0
 
         For Each prop In listAtt
             For i = LBound(att) To UBound(att)
                 ' The tag is the key text before "+"; only the first attribute with a matching tag
                 ' receives the value.
-                If prop.Key.Substring(0, prop.Key.IndexOf("+")) = att(i).TagString.ToString Then
+                If prop.Key.IndexOf("+") >= 0 AndAlso prop.Key.Substring(0, prop.Key.IndexOf("+")) = att(i).TagString.ToString Then
                     att(i).TextString = prop.Value
                     Exit For
                 End If
