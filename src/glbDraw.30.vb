@@ -400,7 +400,7 @@ Partial Public Class glbDraw
                 Next
 
             End If
-            oldtextStyle = ThisDrawing.GetVariable("textstyle")
+            ThisDrawing.SetVariable("textstyle", oldtextStyle)
         Catch ex As Exception
             ' Entities added before a failure stay in the drawing.
             MsgBox("Error in Band Definition", MsgBoxStyle.ApplicationModal)
