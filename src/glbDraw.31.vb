@@ -314,6 +314,7 @@ MatLeadOut:
 
             Exit Sub
         Catch ex As Exception
+            MsgBox("The material band could not be drawn: " & ex.Message, MsgBoxStyle.Exclamation, "Material Band")
             ' OldStyle is put back only here. A run that completes leaves MATERIAL as the active
             ' text style.
             ThisDrawing.SetVariable("textstyle", OldStyle)
