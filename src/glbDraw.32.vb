@@ -133,11 +133,12 @@ Partial Public Class glbDraw
 
                 End If
 
-                txstyle.fontFile = MatTableTextStyle
-                If Err.Number <> 0 Then
+                Try
+                    txstyle.fontFile = MatTableTextStyle
+                Catch ex As Exception
                     txstyle.fontFile = "Romans.shx"
                     glbu1.Write_Error_Log("MatTable: Font " & MatTableTextStyle & "Error. Used Romans.shx Instead!", 0.0#, 0.0#)
-                End If
+                End Try
 
                 ThisDrawing.ActiveTextStyle = txstyle
             End If
