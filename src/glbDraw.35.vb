@@ -131,15 +131,16 @@ Partial Public Class glbDraw
                 AcadTextAlign = AcAlignment.acAlignmentLeft
 
                 StyleName = "BOMTABLETEXT"
+                BOMTextStyleLayer = US.GetSettings("AlignmentDB", "MatTable1", "TextLayer", "MATTEXT", "<DEFAULT>", "<NA>")
                 AcadTextStyle2 = ThisDrawing.TextStyles.Add(StyleName)
                 ' A bare font name gets ".shx" and is lowercased, so "Romans" becomes
                 ' "romans.shx". Lowercasing also lets the ".ttf" test match any case.
                 If InStr(1, texttoAttachFont, ".", CompareMethod.Text) = 0 Then texttoAttachFont = texttoAttachFont & ".shx"
                 texttoAttachFont = StrConv(texttoAttachFont, VbStrConv.Lowercase)
                 If texttoAttachFont.EndsWith(".ttf") Then
-                    If Not ActiveBOMText.Contains("\") Then
+                    If Not texttoAttachFont.Contains("\") Then
                         Try
-                            texttoAttachFont = System.Environment.GetEnvironmentVariable("windir") & "\Fonts\" & ActiveBOMText
+                            texttoAttachFont = System.Environment.GetEnvironmentVariable("windir") & "\Fonts\" & texttoAttachFont
                         Catch ex As System.Exception
                             MsgBox("Font not found!", MsgBoxStyle.Information, Title:="BOM Table")
                             Return
@@ -187,7 +188,7 @@ Partial Public Class glbDraw
             FontHT = US.GetSettings("AlignmentDB", "PipeMaterialBand", "TextSize1", US.Default_FontHeight, "<DEFAULT>", "<NA>")
 
             ' Settings arrive as strings and convert implicitly under Option Strict Off. A value
-            ' that is not a number throws into the outer Catch, and the method ends there without
+            ' that is not a number throws into the outer Catch, and the method ends there with
             ' a message.
             LineSpacing = US.GetSettings("AlignmentDB", "MatTable1", "Gap", "0.0", "<DEFAULT>", "<NA>")
             RowHT = US.GetSettings("AlignmentDB", "MatTable1", "RowHT", "0.125", "<DEFAULT>", "<NA>")
@@ -478,14 +479,15 @@ Partial Public Class glbDraw
                     PartListRecordset.Open(uomCmd, Type.Missing, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
 
                     ' When several rows match, only the first row's unit is used.
+                    matuom = ""
                     If PartListRecordset.RecordCount > 0 Then
-                        matuom = PartListRecordset.Fields("MatUOM").Value
+                        If Not IsDBNull(PartListRecordset.Fields("MatUOM").Value) Then matuom = PartListRecordset.Fields("MatUOM").Value
                     End If
                     PartListRecordset.Close()
 
                     ' A null MatUOM leaves the bare quantity set above. Example with QtyPrec 0,
                     ' qty 12 and unit LF: the result is "12LF", or "12 LF" with SpaceUOM on.
-                    If Not IsDBNull(matuom) Then
+                    If matuom <> "" Then
                         If drawSpaceUOM Then matuom = " " & matuom
                         QtyUOM = Format(qty, qtyFormat) & matuom
                     End If
@@ -838,7 +840,7 @@ Partial Public Class glbDraw
                     topRight = BSD_Acad_Utilities.PolarPoint(topRight, D2R(270), RowHT * recCount * SF)
                 End If
 
-                rowsHT = rowsHT + RowHT * SF
+                rowsHT = rowsHT + RowHT * (recCount + 1) * SF
                 ' The column breaks once the summed row height reaches tableHT, and the title row
                 ' counts as a row. Example with RowHT 0.125, tableHT 0.3 and titles on: the title
                 ' row gives 0.125, item 1 gives 0.25 and item 2 gives 0.375, so item 3 starts a
@@ -911,7 +913,7 @@ Partial Public Class glbDraw
 
             Next
         Catch ex As System.Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Information, Title:="BOM Table")
         End Try
     End Sub
 End Class
