@@ -6,8 +6,7 @@ Imports Acaapp = Autodesk.AutoCAD.ApplicationServices.Core.Application
 Partial Public Class glbDraw
     Public Function DrawPSAnnotationLeader(ByVal ptInsertion As Object, ByVal ptText As Object, ByVal strText As String, ByVal textStyle As Long, ByVal bDrawBox As Boolean, ByVal SF As Double, ByVal xdata As ResultBuffer, Optional bDrawViewPortAnnot As Boolean = False) As Boolean
         Dim bRes As Boolean = True
-        ' With viewport scaling off, the text style and leader line weight use the unscaled text
-        ' height.
+        ' With viewport scaling off, the text style uses the unscaled text height.
         If bViewportScale = False Then
             SF = 1
         End If
@@ -83,8 +82,8 @@ Partial Public Class glbDraw
                 End If
 
                 mldr.AddLastVertex(leadLineID, New Autodesk.AutoCAD.Geometry.Point3d(ptText(0), ptText(1), 0))
-                ' Scales with the text, e.g. height 2.5 and SF 1 gives 2.5.
-                mldr.LeaderLineWeight = txtFormat.Height * SF
+                ' Follows the line weight of the leader's layer.
+                mldr.LeaderLineWeight = LineWeight.ByLayer
                 mldr.Layer = txtFormat.Layer
                 ' The same xdata goes on both the text and the leader so either entity can be
                 ' matched later.
@@ -164,6 +163,7 @@ Partial Public Class glbDraw
             apline = ThisDrawing.ModelSpace.Add3DPoly(plinepts)
 
             apline.SetXData(alignxdata, alignxvalue)
+            apline.Layer = Trim(alignlayer)
 
             apline.Update()
 
@@ -183,7 +183,7 @@ Partial Public Class glbDraw
             Return apline.EntityName
 
         Catch ex As System.Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Function
@@ -256,11 +256,12 @@ Partial Public Class glbDraw
 
 
             wa = Nothing
-            ' Any error after this point is swallowed and the function returns Nothing.
+            ' Any error is reported, a partly built polyline is removed, and the function returns Nothing.
             Return apline.EntityName
 
         Catch ex As System.Exception
-
+            If apline IsNot Nothing Then apline.Delete()
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         End Try
 
     End Function
