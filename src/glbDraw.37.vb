@@ -224,8 +224,8 @@ Err_1:
         ' Draw 2D Polyline.
         lwPline = ThisDrawing.ModelSpace.AddLightWeightPolyline(plinepts)
         For i = UBound(alignPTs, 2) - 1 To 0 Step -1
+            lwPline.SetWidth((UBound(alignPTs, 2) - i - 1), width, width)
             If alignBulg(i) <> 0.0# Then
-                lwPline.SetWidth(i, width, width)
 
                 ' Reversing the points turns original segment i into segment UBound - i - 1, and
                 ' the bulge is negated because the arc is now traversed the other way. With four
