@@ -163,9 +163,8 @@ Exit_Routine:
         End If
 
         vobj = plobj
-        ' On Error Resume Next stays in force to the end of this function, so a failing step below
-        ' is skipped silently and the function still returns 1.
-        On Error Resume Next    '   Pline may not start from world 0,0 but must be 2nd pt layout prob
+        ' From here a failing step below jumps to badLine, so the function returns 0.
+        On Error GoTo badLine    '   Pline may not start from world 0,0 but must be 2nd pt layout prob
         xdata = vobj.Coordinate(0)
         xdataType = vobj.Coordinate(1)
 
@@ -183,7 +182,7 @@ Exit_Routine:
         angle = 0.000001
         angle = BSD_Acad_Utilities.AngleFromXAxis(firstPoint, lastPoint)
 
-        ' The function returns 0 and draws no boundary only when AngleFromXAxis returns exactly
+        ' The function returns 0 and draws no boundary when AngleFromXAxis returns exactly
         ' this value.
         If angle = 0.000001 Then GoTo badLine
         Dim pt1 As Object
@@ -257,11 +256,11 @@ Exit_Routine:
         pt4 = Nothing
         plobj = Nothing
 
-        vobj.Delete()
         vobj = Nothing
         Exit Function
 
 badLine:
+        hachvals.Delete()
         DrawPSHatchObjectByBB = 0
     End Function
 
@@ -319,9 +318,8 @@ badLine:
                 Else
                     newStyle.Hscale = rs.Fields("HatchScale").Value
                 End If
-                ' This field is compared with a literal marker text instead of being tested for
-                ' DBNull.
-                If rs.Fields("HatchPattern").Value = "[EditValue is null]" Then
+                ' This field is tested for DBNull and also compared with a literal marker text.
+                If IsDBNull(rs.Fields("HatchPattern").Value) OrElse rs.Fields("HatchPattern").Value = "[EditValue is null]" Then
                     newStyle.HPattern = "SOLID"
                 Else
                     newStyle.HPattern = rs.Fields("HatchPattern").Value
@@ -330,7 +328,7 @@ badLine:
                 If IsDBNull(rs.Fields("MinLength").Value) Then
                     newStyle.MinLength = CDbl("0.01")
                 Else
-                    X6a = rs.Fields("MinLength").Value
+                    newStyle.MinLength = rs.Fields("MinLength").Value
                 End If
                 If IsDBNull(rs.Fields("Linetype").Value) Then
                     newStyle.LineType = "Continuous"
@@ -341,7 +339,7 @@ badLine:
                 If IsDBNull(rs.Fields("HatchAngle").Value) Then
                     newStyle.HatchAngle = CDbl("0")
                 Else
-                    X0 = rs.Fields("Hatchangle").Value
+                    newStyle.HatchAngle = rs.Fields("Hatchangle").Value
                 End If
                 If IsDBNull(rs.Fields("EraseBoundry").Value) Then
                     newStyle.EraseBoundry = CBool("0")
@@ -357,6 +355,9 @@ badLine:
 
             Return newStyle
         Catch ex As Exception
+            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then
+                rs.Close()
+            End If
             If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then
                 globalDbs.Close()
             End If
