@@ -180,6 +180,8 @@ Partial Public Class glbDraw
         ' placed.
         If cols = 0 Then
             glbu1.Write_Error_Log("Ownership Table not drawn - number of rows to draw is set to 0.", 0, 0)
+            sqlpdb.Close()
+            ThisDrawing.SetVariable("textstyle", oldstyl)
             Exit Function
         End If
 
@@ -677,6 +679,7 @@ Partial Public Class glbDraw
                     tbl.ScaleFactor = wd
                     tbl.Rotation = 0
                     tbl.Layer = Trim(layr)
+                    tbl.StyleName = fn
                     tbl.ObliqueAngle = D2R(txstyle.Oblique)
                     tbl.SetXData(fields1, fieldvalues1)
                     tbl = Nothing
@@ -779,6 +782,7 @@ Partial Public Class glbDraw
 
                 ' Same property order as the title text. Alignment comes first so that the
                 ' alignment point set next takes effect.
+                If Not IsNothing(tbl) Then
                 tbl.Alignment = Just1
                 tbl.TextAlignmentPoint = R1Pt1
                 tbl.ScaleFactor = wd
@@ -787,6 +791,7 @@ Partial Public Class glbDraw
                 tbl.StyleName = fn
                 tbl.ObliqueAngle = D2R(txstyle.Oblique)
                 tbl.SetXData(fields1, fieldvalues1)
+                End If
                 tbl = Nothing
 
                 '.................2nd column ......................
@@ -812,6 +817,7 @@ Partial Public Class glbDraw
                     tbl = ThisDrawing.PaperSpace.AddText(str_off, R1Pt4, ht * SF)
                 End If
 
+                If Not IsNothing(tbl) Then
                 tbl.Alignment = Just2
                 tbl.TextAlignmentPoint = R1Pt4
                 tbl.ScaleFactor = wd
@@ -820,6 +826,7 @@ Partial Public Class glbDraw
                 tbl.StyleName = fn
                 tbl.ObliqueAngle = D2R(txstyle.Oblique)
                 tbl.SetXData(fields1, fieldvalues1)
+                End If
                 tbl = Nothing
 
                 ' Columns 3 to 6 are drawn only up to the configured column count. Columns 1 and 2
@@ -847,6 +854,7 @@ Partial Public Class glbDraw
                     ElseIf UCase(Col3) = "DISTANCE" Then
                         tbl = ThisDrawing.PaperSpace.AddText(str_off, R1PT5, ht * SF)
                     End If
+                    If Not IsNothing(tbl) Then
                     tbl.Alignment = Just3
                     tbl.TextAlignmentPoint = R1PT5
                     tbl.ScaleFactor = wd
@@ -855,6 +863,7 @@ Partial Public Class glbDraw
                     tbl.StyleName = fn
                     tbl.ObliqueAngle = D2R(txstyle.Oblique)
                     tbl.SetXData(fields1, fieldvalues1)
+                    End If
                     tbl = Nothing
                 End If
 
@@ -882,6 +891,7 @@ Partial Public Class glbDraw
                         tbl = ThisDrawing.PaperSpace.AddText(str_off, R1PT6, ht * SF)
                     End If
 
+                    If Not IsNothing(tbl) Then
                     tbl.Alignment = Just4
                     tbl.TextAlignmentPoint = R1PT6
                     tbl.ScaleFactor = wd
@@ -890,6 +900,7 @@ Partial Public Class glbDraw
                     tbl.StyleName = fn
                     tbl.ObliqueAngle = D2R(txstyle.Oblique)
                     tbl.SetXData(fields1, fieldvalues1)
+                    End If
                     tbl = Nothing
                 End If
 
@@ -917,6 +928,7 @@ Partial Public Class glbDraw
                         tbl = ThisDrawing.PaperSpace.AddText(str_off, UpRowPt6, ht * SF)
                     End If
 
+                    If Not IsNothing(tbl) Then
                     tbl.Alignment = Just5
                     tbl.TextAlignmentPoint = UpRowPt6
                     tbl.ScaleFactor = wd
@@ -925,6 +937,7 @@ Partial Public Class glbDraw
                     tbl.StyleName = fn
                     tbl.ObliqueAngle = D2R(txstyle.Oblique)
                     tbl.SetXData(fields1, fieldvalues1)
+                    End If
                     tbl = Nothing
                 End If
 
@@ -952,6 +965,7 @@ Partial Public Class glbDraw
                         tbl = ThisDrawing.PaperSpace.AddText(str_off, UpRowPt7, ht * SF)
                     End If
 
+                    If Not IsNothing(tbl) Then
                     tbl.Alignment = Just6
                     tbl.TextAlignmentPoint = UpRowPt7
                     tbl.ScaleFactor = wd
@@ -960,6 +974,7 @@ Partial Public Class glbDraw
                     tbl.StyleName = fn
                     tbl.ObliqueAngle = D2R(txstyle.Oblique)
                     tbl.SetXData(fields1, fieldvalues1)
+                    End If
                     tbl = Nothing
                 End If
 
@@ -1025,7 +1040,7 @@ Partial Public Class glbDraw
                             TbLine.SetXData(fields1, fieldvalues1)
                             TbLine = Nothing
                             TbLine = ThisDrawing.PaperSpace.AddLine(RowphtPT1, RowphtPT4)    'Bot Hz line
-                            TbLine.Layer = linet
+                            TbLine.Layer = Trim(linet)
                             TbLine.SetXData(fields1, fieldvalues1)
                             TbLine = Nothing
                             TbLine = ThisDrawing.PaperSpace.AddLine(Ptb, RowphtPT1)    'Left Vt line
