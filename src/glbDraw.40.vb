@@ -244,7 +244,7 @@ bye:    Return Format(dbAng, "00.0")
             Exit Function
         Catch ex As Exception
             MsgBox(Err.Description)
-            rs_symbol.Close()
+            If rs_symbol.State <> ADODB.ObjectStateEnum.adStateClosed Then rs_symbol.Close()
             findSymbol = ""
             Exit Function
         End Try
@@ -338,15 +338,18 @@ er1:
         chars = Len(OString)
 
 
-        ' Text that is longer than MaxChars or contains "\P" is split on "\P" below, not wrapped
+        ' Text that contains "\P" is split on "\P" below, not wrapped
         ' by words.
-        If chars > MaxChars Or InStr(1, OString, "\P", vbTextCompare) > 0 Then GoTo toomany
+        If InStr(1, OString, "\P", vbTextCompare) > 0 Then GoTo toomany
 
         ReDim StrList(0)
 
         If chars < MaxChars Then
-            ' Shorter text without "\P" returns 0 and leaves StrList with a single empty slot.
-            If InStr(1, OString, "\P", vbTextCompare) < 1 Then Return 0
+            ' Shorter text without "\P" returns 0 and leaves StrList with the text as its single line.
+            If InStr(1, OString, "\P", vbTextCompare) < 1 Then
+                StrList(0) = OString
+                Return 0
+            End If
         End If
 
         strs = Split(OString, " ")
