@@ -32,8 +32,8 @@ Partial Public Class glbDraw
         Dim XDataType(3) As Short
         Dim XDataValue(3) As Object
 
-        ' Any failure leaves through ErrorExit, and the function then returns Nothing without
-        ' reporting.
+        ' Any failure leaves through ErrorExit, where it is logged and the function then returns
+        ' Nothing.
         On Error GoTo ErrorExit
         If Not (DoesLayerExist(Trim(blklayer))) Then
             CreateLayer(Trim(blklayer), 0, "Continuous")
@@ -41,7 +41,7 @@ Partial Public Class glbDraw
 
         'current settings
 
-        Dim StaTag As String = US.GetSettings("AlignmentDB", "SheetExtract", "cboStationTag", station, "<DEFAULT>", "<NA>")
+        Dim StaTag As String = US.GetSettings("AlignmentDB", "SheetExtract", "cboStationTag", "station", "<DEFAULT>", "<NA>")
         Dim DescTag As String = US.GetSettings("AlignmentDB", "SheetExtract", "cboDescTag", "desc", "<DEFAULT>", "<NA>")
         Dim PntTag As String = US.GetSettings("AlignmentDB", "SheetExtract", "cboPointTag", "point", "<DEFAULT>", "<NA>")
         Dim RecTag As String = US.GetSettings("AlignmentDB", "SheetExtract", "cboRecordTag", "record", "<DEFAULT>", "<NA>")
@@ -111,8 +111,10 @@ Partial Public Class glbDraw
         spObjBlock.Update()
         InsertPSStaBlock = spObjBlock
         spObjBlock = Nothing
+        Exit Function
 
 ErrorExit:
+        glbu1.Write_Error_Log(Err.Description, 0, 0)
 
     End Function
 
@@ -121,6 +123,7 @@ ErrorExit:
         Dim coords2(2) As Double
         Dim BB(2) As Object
         Dim k As Short = InStr(1, txt, " ", CompareMethod.Text)
+        If k = 0 Then k = Len(txt) + 1
         Dim ii As Short
         Dim chk, WordCheck As String
         Dim txtobj As Autodesk.AutoCAD.Interop.Common.AcadText
