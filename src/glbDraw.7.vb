@@ -500,7 +500,7 @@ Partial Public Class glbDraw
                 End If
                 MatchLine.Update()
 
-                ' Stareq is the sheet's beginning equation station in kilometres (divided by 1000)
+                ' Stareq starts as the sheet's beginning equation station in kilometres (divided by 1000)
                 ' or miles (divided by 5280). For example, 10560 ft gives 2.0000 with four
                 ' decimals.
                 If ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.Metric Or ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.MetricISO Then
@@ -567,7 +567,11 @@ Partial Public Class glbDraw
                         End If
                     Else
                     End If
-                    Offset = Format((CDbl(shtrow("End_StaEQ")) * 0.0001893939393939394) + AlignBegMP, tstring)
+                    If ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.Metric Or ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.MetricISO Then  'convert to Kms if XT set to UNITS_METRIC
+                        Offset = Format((CDbl(shtrow("End_StaEQ")) * 0.001) + AlignBegMP, tstring)
+                    Else
+                        Offset = Format((CDbl(shtrow("End_StaEQ")) * 0.0001893939393939394) + AlignBegMP, tstring)
+                    End If
                     If Direction Then
                         If Not shtrow("Prevsheet").Equals(System.DBNull.Value) Then
                             docname = ML2Prefix & shtrow("prevsheet")
@@ -580,6 +584,11 @@ Partial Public Class glbDraw
                         Else
                             docname = " "
                         End If
+                    End If
+                    If ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.Metric Or ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.MetricISO Then
+                        Stareq = Format(shtrow("End_StaEQ") / 1000.0, tstring)
+                    Else
+                        Stareq = Format(shtrow("End_StaEQ") / 5280.0, tstring)
                     End If
                     MLStaStr = Format(CDbl(shtrow("End_StaEQ")), StaFormat)
                 End If
@@ -837,7 +846,7 @@ Partial Public Class glbDraw
                 Tmpstr = MLPrefix & Tmpstr
 
                 If ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.Metric Or ProjUnits = TORRAVIO_DataTypes.ProjectUnitType.MetricISO Then  'convert to Kms if XT set to UNITS_METRIC
-                    Offset = Format((CDbl(shtrow("end_staeq")) * 0.001) + AlignBegMP, tstring)
+                    Offset = Format((CDbl(shtrow(If(Direction, "end_staeq", "beg_staeq"))) * 0.001) + AlignBegMP, tstring)
                 Else  'else we just assume that the user wants to see Stationing in feet
                     If Direction Then
                         Offset = Format((CDbl(shtrow("end_staeq")) * 0.0001893939393939394) + AlignBegMP, tstring)
@@ -947,7 +956,8 @@ Partial Public Class glbDraw
                 ' shift made for this sheet.
                 ActiveBorder.BdrDrwYD = SaveYD
             Catch ex As Exception
-
+                ActiveBorder.BdrDrwYD = SaveYD
+                glbu1.Write_Error_Log(ex.Message, 0, 0)
             End Try
         End Function
 
