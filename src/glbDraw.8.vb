@@ -47,9 +47,9 @@ Partial Public Class glbDraw
         Call ThisBlockRef.GetBoundingBox(blkPT1, blkPT2)
         Dim blockstringheight As Double()
         ReDim blockstringheight(2)
-        ' Shifts the block down by blkPT2(1) - blkPT1(1) * hgt and sets Z to 0. For example, box Y
-        ' values 10 and 12 with hgt 1 give a shift of 2.
-        blockstringheight(0) = PT1(0) : blockstringheight(1) = PT1(1) - (blkPT2(1) - blkPT1(1) * hgt) : blockstringheight(2) = 0
+        ' Shifts the block down by its bounding box height (blkPT2(1) - blkPT1(1)), which already
+        ' includes the hgt scale, and sets Z to 0. For example, box Y values 10 and 12 give a shift of 2.
+        blockstringheight(0) = PT1(0) : blockstringheight(1) = PT1(1) - (blkPT2(1) - blkPT1(1)) : blockstringheight(2) = 0
         Call ThisBlockRef.Move(PT1, blockstringheight)
 
         Call ThisBlockRef.SetXData(Xvar, Xval)
