@@ -322,8 +322,8 @@ Partial Public Class glbDraw
         If NumGridsHor > 0 Then
             'draw the gridlines based on subdivisions
             For Cnt = 1 To NumGridsHor
-                NID = TORRAVIO_Acad_Utilities.PolarPoint(Bpt, TORRAVIO_Cmath.D2R(90), bl * Math.Log(Math.Log(5, 10), 10))
-                NIDEnd = TORRAVIO_Acad_Utilities.PolarPoint(Bpt2, TORRAVIO_Cmath.D2R(90), bl * Math.Log(Math.Log(5, 10), 10))
+                NID = TORRAVIO_Acad_Utilities.PolarPoint(Bpt, TORRAVIO_Cmath.D2R(90), bl * Math.Log(5, 10))
+                NIDEnd = TORRAVIO_Acad_Utilities.PolarPoint(Bpt2, TORRAVIO_Cmath.D2R(90), bl * Math.Log(5, 10))
 
                 'draw the subgridlines of the cycle
                 For LineCnt = 1 To NumLines
@@ -457,7 +457,7 @@ Partial Public Class glbDraw
                     If GVLst(25, 0) = True Then
                         TxtObj = ThisDrawing.PaperSpace.AddText(Txt, LblPt, TxtHt * sf)
                         'orientation of the label depends on the text angle
-                        If TextAng > 65 Then
+                        If TextAng >= 65 Then
                             TxtObj.HorizontalAlignment = AcHorizontalAlignment.acHorizontalAlignmentRight
                             TxtObj.TextAlignmentPoint = LblPt
                         ElseIf TextAng < 0.01 Then
