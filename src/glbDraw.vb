@@ -56,7 +56,9 @@ Partial Public Class glbDraw
             If Not (zData Is Nothing) And Not (zType Is Nothing) Then
                 ' Item 3 of the xdata must equal the index i, and only entities tagged with appnm
                 ' qualify.
-                If CInt(zData(3)) = i And zData(0) = appnm Then 'check for index
+                Dim isMatch As Boolean = False
+                isMatch = (CInt(zData(3)) = i And zData(0) = appnm)
+                If isMatch Then 'check for index
                     AcadObj.Erase()
                 End If
             End If
