@@ -74,6 +74,9 @@ Partial Public Class glbDraw
             zdim = zdim & "0"
         Next
 
+        'Saving current textstyle to put back after extraction is complete
+        CurrentTextStyle = ThisDrawing.GetVariable("textstyle")
+
         ElevTextStyleInt = US.GetSettings("AlignmentDB", "ProfExtract", "ElevationTextStyle", -1, "<DEFAULT>", "<NA>")
 
         If ElevTextStyleInt > 0 Then 'custom Text Style
@@ -164,9 +167,6 @@ Partial Public Class glbDraw
             MsgBox("No Active .dwg Open. Please Open a .dwg file.", MsgBoxStyle.Information, "Information")
             Exit Sub
         End Try
-
-        'Saving current textstyle to put back after extraction is complete
-        CurrentTextStyle = ThisDrawing.GetVariable("textstyle")
 
         If bViewportScale Then
             ' zScale is the vertical exaggeration. With 400 horizontal and 200 vertical it is
@@ -305,15 +305,14 @@ Partial Public Class glbDraw
                 If TextStyleName <> "" Then
                     text.StyleName = TextStyleName
                 End If
-                text.ObliqueAngle = BSD_Cmath.D2R(ElevTextStyle.Oblique)
+                If Not IsNothing(ElevTextStyle) Then text.ObliqueAngle = BSD_Cmath.D2R(ElevTextStyle.Oblique)
 
                 text.SetXData(xDat, xVal)
                 text.Update()
-
-                ' Restores the text style saved before drawing. This only happens when the
-                ' first elevation is shown.
-                ThisDrawing.SetVariable("textstyle", CurrentTextStyle)
             End If
+
+            ' Restores the text style saved before drawing.
+            ThisDrawing.SetVariable("textstyle", CurrentTextStyle)
 
             If LabelSurface Then
                 Dim sGrdText As String = profName
