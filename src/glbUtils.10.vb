@@ -55,10 +55,7 @@ Partial Public Class glbUtils
 
         Dim acPly As Polyline
         Dim tr As Transaction = acCurDb.TransactionManager.StartTransaction()
-        Using tr
-            acPly = tr.GetObject(lwpolyID, OpenMode.ForRead)
-            tr.Commit()
-        End Using
+        acPly = tr.GetObject(lwpolyID, OpenMode.ForRead)
 
         rcnt = 0
 
@@ -160,8 +157,8 @@ Partial Public Class glbUtils
                 ' above.
                 .Fields("endlat").Value = beglllat
                 .Fields("endlng").Value = beglllng
-                globalRst.Fields("begslopesta").Value = pslopesta
-                globalRst.Fields("endslopesta").Value = Esslopesta
+                .Fields("begslopesta").Value = pslopesta
+                .Fields("endslopesta").Value = Esslopesta
                 .Update()
 
                 .MoveNext()
@@ -171,11 +168,17 @@ Partial Public Class glbUtils
                 End If
             Loop
 
-            If ze = 0 Then ze = Elevation
-            WriteMat2Point(xe, ye, ze, beglllat, beglllng, fldCode, ESta, Esslopesta)
+            If rcnt > 0 Then
+                If ze = 0 Then ze = Elevation
+                WriteMat2Point(xe, ye, ze, beglllat, beglllng, fldCode, ESta, Esslopesta)
+            End If
 
 
         End With
+
+        tr.Commit()
+        tr.Dispose()
+        acLwPoly.Delete()
 
         rstmat.Close()
         If DBtrans.State = 1 Then DBtrans.Close()
@@ -288,6 +291,7 @@ L0:
             ent1.GetXData(appnm, data, value)
             If VarType(data) Then
                 ent1.Erase()
+                cnt += 1
             End If
         Next ent1
 
@@ -449,14 +453,15 @@ L0:
             End If
 
             Dim tmpcusfmt As String = ""
-            ' Number of ticks is the whole count of spacings in the station range, and the first
+            ' Number of ticks is the count of multiples of sw after the begin station up to the
+            ' end station, and the first
             ' tick is rounded up to the next multiple of sw. With begin 1234, end 1750 and sw 100,
             ' ot is 5 and dif0 is (1 - (12.34 - 12)) * 100 = 66, so ticks fall at 1300 through
             ' 1700. A begin on an exact multiple, such as 1200, gives dif0 = sw, so the first tick
             ' is 1300 and none is drawn at the begin station.
-            Dim ot As Integer = CInt(Fix((sendX0 - sbegX0) / sw))
             Dim dif0 As Double = (1 - (((sbegX0 / sw) - Fix(sbegX0 / sw)))) * sw
             Dim sta0 As Double = sbegX0 + dif0
+            Dim ot As Integer = CInt(Math.Floor((sendX0 - sta0) / sw)) + 1
             Dim intc As Integer, pxa As Integer
 
             Dim layxx As AcadLayer = ThisDrawing.Layers.Add(si)
