@@ -150,9 +150,9 @@ Partial Public Class glbUtils
             minText = CDbl(alignSSTAs(UBound(alignSSTAs)))
         End If
 
-        ' Number of ticks is the range divided by the spacing, truncated. For example, 1234 to
-        ' 1500 at 50 gives 5.
-        minCount = CInt(Fix((minText - minTalign) / minTic))
+        ' Number of ticks is the count of spacing multiples after the start up to the end. For
+        ' example, 1234 to 1500 at 50 gives 6.
+        minCount = CInt(Fix(minText / minTic) - Fix(minTalign / minTic))
         ' Distance from the first station up to the next multiple of the spacing. For example,
         ' 1234 with a spacing of 50 gives 16, so the first tick is at 1250. When the start is
         ' already a multiple, this gives a full spacing, so the start station itself gets no tick.
@@ -248,6 +248,7 @@ Partial Public Class glbUtils
         Data(1) = MID
         ' Selects only entities whose XData has this app name and whose first string value equals
         ' MID.
+        Try
         acSSet.Select(AcSelect.acSelectionSetAll, , , typecode, Data)
         For Each acSSetObj In acSSet
 
@@ -257,7 +258,9 @@ Partial Public Class glbUtils
                 acSSetObj.Erase()
             End If
         Next
+        Finally
         ThisDrawing.SelectionSets.Item("SS1").Delete()
+        End Try
 
 
     End Function
