@@ -85,7 +85,7 @@ Partial Public Class glbUtils
                             cnt = cnt + 1
                         End If
                     End If
-                ElseIf alignSTAs(i) > endsta Then
+                ElseIf alignSTAs(i) > endsta And i > 0 Then
                     ' Only the first vertex past endsta adds a point, because later vertices
                     ' have a predecessor also past it. A vertex exactly on endsta was already
                     ' copied, so the strict test avoids a duplicate.
