@@ -504,7 +504,9 @@ Partial Public Class glbUtils
 ' Exit Function returns GetBorder as it stands. The caller gets an object filled only up to the
 ' failing field, never Nothing. No message is shown except for the path case.
 ErrOut:
-        rs.Close()
+        If rs.State = ADODB.ObjectStateEnum.adStateOpen Then
+            rs.Close()
+        End If
         If con1.State = ADODB.ObjectStateEnum.adStateOpen Then
             con1.Close()
         End If
