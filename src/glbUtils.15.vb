@@ -518,7 +518,7 @@ Partial Public Class glbUtils
 ' Reached by any runtime error, by the GoTo on a null Path and by the Err.Raise on a null BID. It
 ' always returns 0.
 ErrorHandler:
-        dbRst.Close()
+        If dbRst.State = ADODB.ObjectStateEnum.adStateOpen Then dbRst.Close()
         If dbConnection.State = ADODB.ObjectStateEnum.adStateOpen Then dbConnection.Close()
         Return 0
     End Function
