@@ -61,6 +61,7 @@ Partial Public Class glbUtils
                 .Fields("BegEquationSta").Value = endEquationSta
                 .Fields("EndEQuationSta").Value = begEquationSta
                 .Update()
+                itemCnt = itemCnt + 1
 
                 .MoveNext()
             Loop
@@ -131,6 +132,7 @@ Err_Renamed:
                 .Fields("EqStation1").Value = endEquationSta
                 .Fields("EqStation2").Value = begEquationSta
                 .Update()
+                itemCnt = itemCnt + 1
 
                 .MoveNext()
             Loop
@@ -142,6 +144,7 @@ Err_Renamed:
 
 Err_Renamed:
         On Error Resume Next
+        rstMat.Close()
 
         Return 0
 
@@ -260,6 +263,8 @@ Exception_Renamed:
 
 Exception_Renamed:
         On Error Resume Next
+        rst.Close()
+        ReDim AttLst(1, 0)
         Return 0
     End Function
 
