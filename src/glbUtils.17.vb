@@ -44,7 +44,7 @@ Partial Public Class glbUtils
         ' Rows that start at or beyond endsta, or end at or before stSta, fall into the two
         ' empty branches and are skipped. Every other row matches exactly one of the four
         ' filling branches below.
-        While rs.EOF = False
+        While rs.State = ObjectStateEnum.adStateOpen AndAlso rs.EOF = False
             ' Lets Windows Forms process pending messages for each record so the UI keeps
             ' responding. Event handlers can therefore run while the loop is still going.
             Application.DoEvents()
@@ -68,8 +68,8 @@ Partial Public Class glbUtils
                 ' A nonzero stored Roddage wins here. Otherwise rods are length / 16.5, e.g.
                 ' 330 * 0.0606... = 20. The clipped branches below always compute rods from
                 ' the clipped length.
-                If rs.Fields("Roddage").Value <> 0 Then
-                    PropTableLst(5, i) = rs.Fields("Roddage").Value
+                If rs.Fields(4).Value <> 0 Then
+                    PropTableLst(5, i) = rs.Fields(4).Value
                 Else
                     PropTableLst(5, i) = Math.Abs(rs.Fields(1).Value - rs.Fields(0).Value) * 0.0606060606060606
                 End If
