@@ -98,8 +98,8 @@ Partial Public Class glbUtils
                 SlbldChecked(fldIx) = True
             ElseIf PropField.Item(fldIx) = "County,State" Then
                 tempstr = tempstr & ", [Property].[County], [Property].[State]"
-                LbldChecked(fldIx) = False
-                SlbldChecked(fldIx) = True
+                LbldChecked(fldIx) = True
+                SlbldChecked(fldIx) = False
             ElseIf PropField.Item(fldIx) = "Volume,Page" Then
                 tempstr = tempstr & ", [Property].[Volume], [Property].[Page]"
                 LbldChecked(fldIx) = True
@@ -291,7 +291,7 @@ Partial Public Class glbUtils
                         ElseIf PropField.Item(fldIx) = "Linear Distance" Then
                             tempstr = Format(Skyline_Globals.PropStasLst(2, intCol), orgstrFormat)
                         ElseIf PropField.Item(fldIx) = "Slope Distance" Then
-                            tempstr = Format(Skyline_Globals.PropEqStasLst(2, intCol), orgstrFormat)
+                            tempstr = Format(Skyline_Globals.PropSlopeStasLst(2, intCol), orgstrFormat)
                         Else
                             ' Grouped choices are joined with single spaces. Null parts are left
                             ' out.
@@ -434,7 +434,7 @@ Partial Public Class glbUtils
                             ElseIf PropField.Item(fldIx) = "Linear Distance" Then
                                 tempstr = Format(Skyline_Globals.PropStasLst(2, intCol), orgstrFormat)
                             ElseIf PropField.Item(fldIx) = "Slope Distance" Then
-                                tempstr = Format(Skyline_Globals.PropEqStasLst(2, intCol), orgstrFormat)
+                                tempstr = Format(Skyline_Globals.PropSlopeStasLst(2, intCol), orgstrFormat)
                             Else
                                 tempstr = rsProp.Fields(7 + LblCol).Value
 
@@ -520,7 +520,7 @@ Partial Public Class glbUtils
                             ElseIf PropField.Item(fldIx) = "Linear Distance" Then
                                 tempstr = Format(Skyline_Globals.PropStasLst(2, intCol), orgstrFormat)
                             ElseIf PropField.Item(fldIx) = "Slope Distance" Then
-                                tempstr = Format(Skyline_Globals.PropEqStasLst(2, intCol), orgstrFormat)
+                                tempstr = Format(Skyline_Globals.PropSlopeStasLst(2, intCol), orgstrFormat)
                             Else
                                 tempstr = rsProp.Fields(7 + LblCol).Value
 
@@ -605,7 +605,7 @@ Partial Public Class glbUtils
                         ElseIf PropField.Item(fldIx) = "Linear Distance" Then
                             tempstr = Format(Skyline_Globals.PropStasLst(2, intCol), orgstrFormat)
                         ElseIf PropField.Item(fldIx) = "Slope Distance" Then
-                            tempstr = Format(Skyline_Globals.PropEqStasLst(2, intCol), orgstrFormat)
+                            tempstr = Format(Skyline_Globals.PropSlopeStasLst(2, intCol), orgstrFormat)
                         Else
                             tempstr = rsProp.Fields(7 + LblCol).Value
 
@@ -638,6 +638,7 @@ Partial Public Class glbUtils
             rsProp.MoveNext()
         Loop
         rsProp.Close()
+        cnADO.Close()
         ' The lists hold intCol columns only when intCol is above 0. With no entry they keep the
         ' single column set at the start.
         Return intCol
@@ -646,6 +647,8 @@ errHandler:
         ' Any runtime error, including a failed open or query, ends here with 0. Entries already
         ' written to the global lists are left in place.
         On Error Resume Next
+        rsProp.Close()
+        cnADO.Close()
         Return 0
 
     End Function
