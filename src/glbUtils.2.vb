@@ -32,6 +32,7 @@ Partial Public Class glbUtils
 
         ' Keyset cursors with optimistic locking let AddNew and Update insert rows through the
         ' recordset. They also let the new row's key be read back afterwards.
+        Try
         EntityRS.Open("Select * from [Entity]", dbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic) '  We need to insert record into the entity table
         EntDefRS.Open("Select * from [EntDef]", dbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic) ' We need to insert the definition into the EntDef table
         ' CompareMethod.Text makes every name test case-insensitive, so "ACDBLINE" matches as
@@ -387,11 +388,22 @@ Partial Public Class glbUtils
                 .Close()
             End With
         End If
+        Finally
+            CloseRecordset(EntityRS)
+            CloseRecordset(EntDefRS)
+        End Try
         EntityRS = Nothing
         EntDefRS = Nothing
         ' Entity_ID stays 0 when no insert took place, and 0 is what the caller gets in that case.
         CreateEntity = Entity_ID
     End Function
+
+    Private Sub CloseRecordset(ByVal rs As ADODB.Recordset)
+        If (rs.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+            If rs.EditMode <> ADODB.EditModeEnum.adEditNone Then rs.CancelUpdate()
+            rs.Close()
+        End If
+    End Sub
 
 #End Region 'Insert (1)
 #End Region 'Drawing Manipulation (49)
