@@ -269,7 +269,7 @@ Partial Public Class glbUtils
                             If IsDBNull(sqlRec.Fields(7).Value) Then
                                 PropDescLst(0, counter) = Format(0#, staprec)
                             Else
-                                PropDescLst(0, counter) = Format(PropEqStasLst(2, counter), eqstaprec)
+                                PropDescLst(0, counter) = Format(PropSlopeStasLst(2, counter), eqstaprec)
                             End If
                         Else
                             ' Plain single-column label, where null becomes "".
@@ -381,7 +381,7 @@ Partial Public Class glbUtils
                                 If IsDBNull(sqlRec.Fields(7).Value) Then
                                     PropDescLst(0, counter) = Format(0#, staprec)
                                 Else
-                                    PropDescLst(0, counter) = Format(PropEqStasLst(2, counter), eqstaprec)
+                                    PropDescLst(0, counter) = Format(PropSlopeStasLst(2, counter), eqstaprec)
                                 End If
                             Else
                                 If IsDBNull(sqlRec.Fields(7).Value) Then
@@ -462,7 +462,7 @@ Partial Public Class glbUtils
                                 If IsDBNull(sqlRec.Fields(7).Value) Then
                                     PropDescLst(0, counter) = Format(0#, staprec)
                                 Else
-                                    PropDescLst(0, counter) = Format(PropEqStasLst(2, counter), eqstaprec)
+                                    PropDescLst(0, counter) = Format(PropSlopeStasLst(2, counter), eqstaprec)
                                 End If
                             Else
                                 If IsDBNull(sqlRec.Fields(7).Value) Then
@@ -541,7 +541,7 @@ Partial Public Class glbUtils
                             If IsDBNull(sqlRec.Fields(7).Value) Then
                                 PropDescLst(0, counter) = Format(0#, staprec)
                             Else
-                                PropDescLst(0, counter) = Format(PropEqStasLst(2, counter), eqstaprec)
+                                PropDescLst(0, counter) = Format(PropSlopeStasLst(2, counter), eqstaprec)
                             End If
                         Else
                             If IsDBNull(sqlRec.Fields(7).Value) Then
@@ -558,10 +558,13 @@ Partial Public Class glbUtils
             sqlRec.MoveNext()
         End While
         sqlRec.Close()
+        sqlCon.Close()
         ' Equals the number of filled entries, so valid entry indexes run from 0 to counter - 1.
         Return counter
 ErrorHandle:
         On Error Resume Next
+        sqlRec.Close()
+        sqlCon.Close()
         ' Entries written before the error stay in the arrays, but the count returned is 0.
         Return 0
     End Function
