@@ -119,7 +119,7 @@ Partial Public Class glbUtils
             ' starting station.
             s = Math.Abs(Fix((stamax - stamin) / (maxm * DefMPMod))) + 1
         Else
-            s = Math.Abs(Fix((stamax - stamin) / (maxm * DefMPMod)))
+            s = Math.Abs(Fix((stamax - stamin) / (maxm * DefMPMod))) + 1
         End If
 
 
@@ -184,9 +184,9 @@ Partial Public Class glbUtils
                 System.Windows.Forms.Application.DoEvents()
                 Select Case UCase(attArray(nbr2).tagstring)
                     Case "STATION"
-                        ' This gives the whole-unit station for marker nbr1. For example, stamin
-                        ' 7920 and nbr1 1 give (1 + 1) * 5280 = 10560.
-                        attArray(nbr2).TextString = Format(((CStr(nbr1) + Fix(stamin / maxm)) * maxm), strDefMPformat)
+                        ' This gives the station of marker nbr1. For example, stamin
+                        ' 7920 and nbr1 1 give 10560.
+                        attArray(nbr2).TextString = Format(sta, strDefMPformat)
                     Case Else
                         ' A positive station is labelled in marker units, measured from the
                         ' alignment start when MPStationZero is set. Otherwise the label falls
@@ -213,8 +213,11 @@ Partial Public Class glbUtils
             sta = sta + (maxm * DefMPMod)
         Next
         blockref.Delete()
+        Exit Function
 ' Any error jumps here and ends the function. The return value is never assigned, so it is 0.
 L0:
+        If Not blockref Is Nothing Then blockref.Delete()
+        MsgBox("There was an error inserting the markers.", vbExclamation, "Error")
     End Function
     Public Sub StationAlignEquation(ByVal SF As Double, ByVal stationType As Short)
         Dim eqListObj As EquationList
