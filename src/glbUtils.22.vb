@@ -198,7 +198,7 @@ Partial Public Class glbUtils
 
                     PropEqStasLst(0, i) = rs(2).Value
                     PropEqStasLst(1, i) = endeqsta
-                    PropEqStasLst(2, i) = Math.Abs(endsta - rs(2).Value)
+                    PropEqStasLst(2, i) = Math.Abs(endeqsta - rs(2).Value)
                     If k = 1 Then
                         If IsDBNull(rs(5).Value) Then
                             PropDescLst(0, i) = ""
@@ -262,7 +262,7 @@ Partial Public Class glbUtils
 
                     PropEqStasLst(0, i) = StEqSta
                     PropEqStasLst(1, i) = rs(3).Value
-                    PropEqStasLst(2, i) = Math.Abs(rs(3).Value - stSta)
+                    PropEqStasLst(2, i) = Math.Abs(rs(3).Value - StEqSta)
 
                     If k = 1 Then
                         If IsDBNull(rs(5).Value) Then
@@ -382,12 +382,15 @@ Partial Public Class glbUtils
             rs.MoveNext()
         Loop
         rs.Close()
+        conn.Close()
         readPropLocPlan = i
         Exit Function
 ' Every failure returns 0, the same as finding no parcels. Lists may be left partly filled up to
 ' the failing row.
 Err_Renamed:
         On Error Resume Next
+        If rs.State <> 0 Then rs.Close()
+        If conn.State <> 0 Then conn.Close()
         readPropLocPlan = 0
         Exit Function
     End Function
