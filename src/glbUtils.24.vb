@@ -109,6 +109,7 @@ Partial Public Class glbUtils
         ' desc is an SQL keyword, so each occurrence is bracketed as a column name. A keyset
         ' cursor is used so that RecordCount gives the real count.
         rs.Open(asql.Replace("desc", "[desc]"), globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
+        Try
 
         ' The arrays are reset to one empty slot before the count check, so an empty result leaves
         ' a single default entry, not stale data.
@@ -167,13 +168,13 @@ Partial Public Class glbUtils
 
                         ' A merged record is dropped even when its description is null or matches;
                         ' only a differing one is appended.
-                        If Not IsDBNull(rs.Fields("desc").Value) And AllDesc(i - 1) <> rs.Fields("desc").Value Then
+                        If Not IsDBNull(rs.Fields("desc").Value) AndAlso AllDesc(i - 1) <> rs.Fields("desc").Value Then
                             ' Example: "EP" then "CL" gives "EP & CL".
                             AllDesc(i - 1) = AllDesc(i - 1) & " & " & rs.Fields("Desc").Value
-                            ' Cnt2 is the record count minus the merges so far, so it never drops
+                            ' Cnt2 is set to the kept count i, so it never drops
                             ' below i. The shrink only trims unused tail slots, and entries 0 to
                             ' i-1 stay intact.
-                            Cnt2 = Cnt2 - 1
+                            Cnt2 = i
                             ReDim Preserve AllStas(0 To Cnt2 - 1)
                             ReDim Preserve AllEQStas(0 To Cnt2 - 1)
                             ReDim Preserve AllOffs(0 To Cnt2 - 1)
@@ -301,6 +302,9 @@ Partial Public Class glbUtils
         End If
 
         rs.Close()
+        Finally
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+        End Try
         SQLDB = Nothing
 
         Return 0
