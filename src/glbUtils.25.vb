@@ -110,12 +110,15 @@ Partial Public Class glbUtils
             globalDbs.Open(DwgDB)
         End If
         globalRst.Open(sqlstring, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
-        StaVals(0) = globalRst.Fields("beg_sta").Value
-        StaVals(1) = globalRst.Fields("End_sta").Value
-        globalRst.Close()
-        If globalDbs.State = 1 Then
-            globalDbs.Close()
-        End If
+        Try
+            StaVals(0) = globalRst.Fields("beg_sta").Value
+            StaVals(1) = globalRst.Fields("End_sta").Value
+        Finally
+            globalRst.Close()
+            If globalDbs.State = 1 Then
+                globalDbs.Close()
+            End If
+        End Try
         Return StaVals
     End Function
 
@@ -149,6 +152,9 @@ Partial Public Class glbUtils
         Rst.Close()
         Return 1
 FuncError:
+        If Rst.State = 1 Then
+            Rst.Close()
+        End If
         Return 0
     End Function
 
@@ -194,8 +200,8 @@ FuncError:
             ' With no rows, ProfStas and ProfElev keep their earlier contents, and the function
             ' still returns 1.
             If rst.RecordCount > 0 Then
-                ReDim ProfStas(rst.RecordCount - 1)
-                ReDim ProfElev(rst.RecordCount - 1)
+                ReDim Preserve ProfStas(index + rst.RecordCount - 1)
+                ReDim Preserve ProfElev(index + rst.RecordCount - 1)
                 rst.MoveFirst()
                 While Not rst.EOF
                     ' Keeps the window responsive while a long profile is read.
@@ -220,6 +226,9 @@ FuncError:
             rst.Close()
             iRtn = 1
         Catch ex As System.Exception
+            If rst.State = 1 Then
+                rst.Close()
+            End If
             iRtn = 0
         End Try
 
