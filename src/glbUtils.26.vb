@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Globalization
 
 Imports System.Windows.Forms
 
@@ -49,6 +50,7 @@ Partial Public Class glbUtils
         Try
             ProfJ = UBound(ProfStas)
         Catch
+            ProfJ = -1
         End Try
 
         If ProfJ < 0 Then
@@ -168,8 +170,8 @@ Partial Public Class glbUtils
                             shtProfPts(0, i) = endsta
                             shtProfPts(1, i) = ProfElev(LpTxt - 1)
 
-                            shtMinEl = ProfElev(LpTxt - 1)
-                            shtMaxEl = ProfElev(LpTxt - 1) + sngRise
+                            If ProfElev(LpTxt - 1) < shtMinEl Then shtMinEl = ProfElev(LpTxt - 1)
+                            If ProfElev(LpTxt - 1) > shtMaxEl Then shtMaxEl = ProfElev(LpTxt - 1)
 
                             i = i + 1
 
@@ -231,6 +233,10 @@ Partial Public Class glbUtils
         Exit Sub
 
 Err_:
+        MsgBox(Err.Description)
+        If Not shtSurf Is Nothing Then
+            If shtSurf.State <> ADODB.ObjectStateEnum.adStateClosed Then shtSurf.Close()
+        End If
         Exit Sub
     End Sub
     Public Sub calcDOC(ByVal TOPSID As Long, ByVal NGSID As Long)
@@ -282,13 +288,15 @@ Err_:
             rsNGS.Close()
         Catch ex As Exception
             MsgBox(ex.Message)
+            If rsNGS.State <> ADODB.ObjectStateEnum.adStateClosed Then rsNGS.Close()
+            Exit Sub
         End Try
 
         rsTOP.Open(SQL1, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
 
         ctrcount = rsTOP.RecordCount
 
-        rsTOP.MoveFirst()
+        If Not rsTOP.EOF Then rsTOP.MoveFirst()
 
         ctr = 0
 
@@ -351,7 +359,7 @@ Err_:
             Else
                 ' No ground station lies at or after this top station, so the last two ground
                 ' points are used to extrapolate.
-                If prevInverted Then
+                If prevInverted AndAlso Index1 > 0 Then
                     prevSta_ = ngsSta(index1 - 1)
                     prevELEV_ = ngsELEV(index1 - 1)
                     nextSta_ = ngsSta(index1)
@@ -381,7 +389,7 @@ Err_:
 
             ' Station is matched within a tolerance because it is written back as text. Elevation
             ' must match exactly.
-            SQL = "Update SurfDef SET DOC=" & End_Sta & " WHERE (SID=" & TOPSID & " AND ABS(Station - " & ThisSta & ") < 0.000001 AND Elevation=" & ThisElev & ")"
+            SQL = "Update SurfDef SET DOC=" & End_Sta.ToString("R", CultureInfo.InvariantCulture) & " WHERE (SID=" & TOPSID & " AND ABS(Station - " & ThisSta.ToString("R", CultureInfo.InvariantCulture) & ") < 0.000001 AND Elevation=" & ThisElev.ToString("R", CultureInfo.InvariantCulture) & ")"
 
             Try
                 globalDbs.Execute(SQL)
