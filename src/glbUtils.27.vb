@@ -73,6 +73,7 @@ Partial Public Class glbUtils
         Return Mati
 DbErrorHandler:
         On Error Resume Next
+        AdoRs.Close()
 
         Return 0
 
@@ -166,6 +167,8 @@ Optional ByRef OnlyCl As Boolean = False, Optional ByRef CodeStr As String = "",
         AdoRs.Close()
         Return 1
 DbErrorHandler:
+        On Error Resume Next
+        AdoRs.Close()
         Return 0
 
     End Function
@@ -238,6 +241,9 @@ DbErrorHandler:
             Return 1
         Catch ex As Exception
             Return 0
+        Finally
+            If AdoRs.State = 1 Then AdoRs.Close()
+            If Adocn.State = 1 Then Adocn.Close()
         End Try
 
     End Function
@@ -402,6 +408,9 @@ DbErrorHandler:
         Catch ex As Exception
             MsgBox(ex.Message)
 
+        Finally
+            If AdoRs IsNot Nothing AndAlso AdoRs.State = 1 Then AdoRs.Close()
+            If Adocn IsNot Nothing AndAlso Adocn.State = 1 Then Adocn.Close()
         End Try
         Return 0
 
