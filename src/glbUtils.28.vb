@@ -177,9 +177,10 @@ Partial Public Class glbUtils
         End While
         rs.Close()
         Return c
-' Any error lands here and falls through to End Function. The function then returns 0 and leaves
-' the recordset as it was.
+' Any error lands here and falls through to End Function. The function then returns 0 after
+' closing the recordset if it is still open.
 ErrHandler:
+        If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
     End Function
     ''' <summary>
     ''' Fills WeldStasLst, WeldEqStasLst, Weldfields and WeldTblData. The extra columns come from
@@ -227,6 +228,7 @@ ErrHandler:
                 rs1.MoveNext()
             End While
         End If
+        rs1.Close()
         ' Drops the last comma so the select list has no trailing separator. With no attribute
         ' rows fn is still Nothing, this call raises, and the function returns 0 through
         ' ErrHandler.
@@ -320,6 +322,8 @@ ErrHandler:
         rs.Close()
         Return c
 ErrHandler:
+        If rs1.State = ADODB.ObjectStateEnum.adStateOpen Then rs1.Close()
+        If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
     End Function
     ''' <summary>
     ''' Returns only the post value unless StationAndMP is set. In that case the station and post
