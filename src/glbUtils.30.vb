@@ -157,7 +157,7 @@ Partial Public Class glbUtils
                             ' for it is never read.
                             EnvDescLst(0, cnt) = Format(EnvStasLst(2, cnt), strFormat)
                         Else
-                            If IsDBNull(rs(4).Value) Then
+                            If PropFields = "" OrElse IsDBNull(rs(4).Value) Then
                                 EnvDescLst(0, cnt) = ""
                             Else
                                 EnvDescLst(0, cnt) = rs(4).Value
@@ -225,7 +225,7 @@ Partial Public Class glbUtils
                             If PropField = "Footage" Then
                                 EnvDescLst(0, cnt) = Format(EnvStasLst(2, cnt), strFormat)
                             Else
-                                If IsDBNull(rs(4).Value) Then
+                                If PropFields = "" OrElse IsDBNull(rs(4).Value) Then
                                     EnvDescLst(0, cnt) = ""
                                 Else
                                     EnvDescLst(0, cnt) = rs(4).Value
@@ -293,7 +293,7 @@ Partial Public Class glbUtils
                             If PropField = "Footage" Then
                                 EnvDescLst(0, cnt) = Format(EnvStasLst(2, cnt), strFormat)
                             Else
-                                If IsDBNull(rs(4).Value) Then
+                                If PropFields = "" OrElse IsDBNull(rs(4).Value) Then
                                     EnvDescLst(0, cnt) = ""
                                 Else
                                     EnvDescLst(0, cnt) = rs(4).Value
@@ -360,7 +360,7 @@ Partial Public Class glbUtils
                         If PropField = "Footage" Then
                             EnvDescLst(0, cnt) = Format(EnvStasLst(2, cnt), strFormat)
                         Else
-                            If IsDBNull(rs(4).Value) Then
+                            If PropFields = "" OrElse IsDBNull(rs(4).Value) Then
                                 EnvDescLst(0, cnt) = ""
                             Else
                                 EnvDescLst(0, cnt) = rs(4).Value
