@@ -97,6 +97,7 @@ Partial Public Class glbUtils
         rs.Close()
         Return cnt
 1:
+        If rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         Return Nothing
     End Function
     Public Function DeleteUDBandBySht(ByRef SheetID As Integer) As Integer
@@ -157,7 +158,7 @@ Partial Public Class glbUtils
         Exit Function
 1:
         MsgBox(Err.Description, MsgBoxStyle.ApplicationModal)
-        rs.Close()
+        If rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         If globalDbs.State = ObjectStateEnum.adStateOpen Then globalDbs.Close()
         findUBSymbol = ""
     End Function
@@ -188,7 +189,7 @@ Partial Public Class glbUtils
             Dim k As Integer, index As Integer = 0
             ' The keyset cursor gives a real count here. Exit Function leaves the Integer result
             ' at 0.
-            If rs.RecordCount < 1 Then MsgBox("No Userbands") : GoTo 2
+            If rs.RecordCount < 1 Then MsgBox("No Userbands") : rs.Close() : GoTo 2
             Do Until rs.EOF
                 found = False
                 ' The joins can return the same UDBID more than once. Only its first,
@@ -228,6 +229,7 @@ Partial Public Class glbUtils
             Return 1
 2:          Exit Function
         Catch ex As Exception
+            If rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
             Return 0
         End Try
     End Function
