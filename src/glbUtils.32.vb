@@ -67,7 +67,8 @@ Partial Public Class glbUtils
             readUserBands = 1
 
         Catch ex As Exception
-            ' Any failure returns 0, and the recordset is left open in that case.
+            ' Any failure returns 0, and the recordset is closed if it was opened.
+            If Not rsSearch Is Nothing AndAlso rsSearch.State <> 0 Then rsSearch.Close()
             readUserBands = 0
         End Try
 
@@ -99,6 +100,7 @@ Partial Public Class glbUtils
             findCatType = Evt
 
         Catch ex As Exception
+            If rsTables.State <> 0 Then rsTables.Close()
             findCatType = 0
 
         End Try
@@ -155,7 +157,7 @@ Partial Public Class glbUtils
                                 ' Raises SymLen to the scaled minimum length when it is shorter;
                                 ' MIN carries the change on to following stacked items.
                                 If GroupScale * colUBItems(I).MatMinLen > colUBItems(I).SymLen Then
-                                    MIN = colUBItems(I).SymLen / GroupScale * colUBItems(I).MatMinLen
+                                    If colUBItems(I).SymLen > 0 Then MIN = GroupScale * colUBItems(I).MatMinLen / colUBItems(I).SymLen
                                     colUBItems(I).SymLen = GroupScale * colUBItems(I).MatMinLen
                                 End If
                             End If
