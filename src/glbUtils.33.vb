@@ -90,7 +90,7 @@ Partial Public Class glbUtils
                 System.Windows.Forms.Application.DoEvents()
                 ' Only XDist is written back, matched on the UBandSyms key, so the collection
                 ' order does not matter here.
-                strUpdate = "UPDATE UBANDSYMS SET XDist = " & colUBItems(I).XDist & " WHERE UBandSyms = " & colUBItems(I).UBandSyms
+                strUpdate = "UPDATE UBANDSYMS SET XDist = " & Convert.ToString(colUBItems(I).XDist, System.Globalization.CultureInfo.InvariantCulture) & " WHERE UBandSyms = " & colUBItems(I).UBandSyms
                 ' Each update commits on its own, so a failure partway leaves the earlier rows
                 ' already changed.
                 globalDbs.Execute(strUpdate)
@@ -114,9 +114,8 @@ Partial Public Class glbUtils
             sSQL = "select [MatCategory], [MATTable] from [MatCategory] where [MatType] = " & ProjType & ";"
             rs.Open(sSQL, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)    'select all categories for profile and Plan
             If rs Is Nothing Then Exit Sub
-            ' On an empty result MoveFirst raises an error, which the empty Catch absorbs, so the
-            ' list keeps its one blank column.
-            rs.MoveFirst()
+            ' On an empty result MoveFirst is skipped, so the list keeps its one blank column.
+            If Not rs.EOF Then rs.MoveFirst()
             Do While Not rs.EOF
                 ' Categories with no MATTable are skipped and take no slot.
                 If Not IsDBNull(rs.Fields(1).Value) Then
