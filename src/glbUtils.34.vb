@@ -43,6 +43,7 @@ Partial Public Class glbUtils
             ' 0, so callers must rely on the returned count, not UBound.
             ReDim MatStasLst(2, 0)
             ReDim MatEqStasLst(2, 0)
+            ReDim MatSlopeStasLst(2, 0)
             ReDim MatDescLst(2, 0)
             ReDim MatSymID(0)
             ReDim MatMID(0)
@@ -231,6 +232,7 @@ Partial Public Class glbUtils
                     'feature starts before the start of the perspective station range and ends within the perspective station range
                     ReDim Preserve MatStasLst(2, i)
                     ReDim Preserve MatEqStasLst(2, i)
+                    ReDim Preserve MatSlopeStasLst(2, i)
                     ReDim Preserve MatDescLst(2, i)
                     ReDim Preserve MatSymID(i)
                     ReDim Preserve MatMID(i)
@@ -246,6 +248,10 @@ Partial Public Class glbUtils
                     MatEqStasLst(0, i) = StStaEQ        'min station of alignment
                     MatEqStasLst(1, i) = EndStaEQ        'max station of alignment
                     MatEqStasLst(2, i) = Abs(EndStaEQ - StStaEQ)  'length
+
+                    MatSlopeStasLst(0, i) = StStaEQ        'min station of alignment
+                    MatSlopeStasLst(1, i) = EndStaEQ        'max station of alignment
+                    MatSlopeStasLst(2, i) = Abs(EndStaEQ - StStaEQ)  'length
 
                     MatDescLst(0, i) = rsTemp.Fields(2).Value
 
@@ -280,6 +286,9 @@ Partial Public Class glbUtils
             readMatCat = i
 
         Catch ex As Exception
+            If rsTemp IsNot Nothing AndAlso rsTemp.State <> ObjectStateEnum.adStateClosed Then
+                rsTemp.Close()
+            End If
             ' Any failure returns 0, the same value as an empty result. The arrays may already
             ' hold rows read before the failure.
             readMatCat = 0
