@@ -130,6 +130,7 @@ Partial Public Class glbUtils
             rs.Close()
             readMatEvent = value
         Catch ex As System.Exception
+            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             readMatEvent = 0
         End Try
 ' Reached only from the empty-name jump, leaving the Long default of 0.
@@ -195,6 +196,7 @@ exitfunction:
             rs = Nothing
             readMatSYMID = SYMID
         Catch ex As System.Exception
+            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             readMatSYMID = 0
         End Try
     End Function
@@ -215,6 +217,7 @@ exitfunction:
             rs = Nothing
             Return MatNum
         Catch ex As System.Exception
+            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             Return "0"
         End Try
     End Function
@@ -234,6 +237,7 @@ exitfunction:
             rs.Close()
             rs = Nothing
         Catch ex As System.Exception
+            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             readMatBOMOrder = DBNull.Value.ToString()
         End Try
     End Function
@@ -274,6 +278,10 @@ exitfunction:
             comm = Nothing
             Return 1
         Catch
+            If comm.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If comm.EditMode <> ADODB.EditModeEnum.adEditNone Then comm.CancelUpdate()
+                comm.Close()
+            End If
         End Try
     End Function
 
