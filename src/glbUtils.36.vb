@@ -182,6 +182,7 @@ Partial Public Class glbUtils
             If GetLSymLength <= 0.001 Then GetLSymLength = tSymMatDist
 
         Catch ex As Exception
+            If Rs.State <> ADODB.ObjectStateEnum.adStateClosed Then Rs.Close()
             GetLSymLength = tSymMatDist
         End Try
     End Function
