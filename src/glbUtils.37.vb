@@ -20,6 +20,7 @@ Partial Public Class glbUtils
         Dim UBandSymsRst2 As ADODB.Recordset = New Recordset()
         Dim symid As Integer
         Dim slen As Double
+        Dim bNoSheet As Boolean = False
 
 
         Try
@@ -30,7 +31,8 @@ Partial Public Class glbUtils
 
 
             ' Exactly one MatBySheet row is expected for this span. With no match, reading SymID
-            ' at EOF raises an error and the function returns 1.
+            ' at EOF raises an error and the minimum length is taken from the material instead.
+            Try
             UBandSymsRst2.Open("select * from [MatBySheet] where [AID] = " & Aid & " and [SID] = " & SheetIndx & " and [begsta] =" & DSta & " and EndSta= " & ESta, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             ' Lets the form process pending window messages, so UI event handlers may run at this
             ' point.
@@ -50,14 +52,18 @@ Partial Public Class glbUtils
                 MatMinLen = slen
             End If
 
+            If UBandSymsRst2.EditMode <> EditModeEnum.adEditNone Then UBandSymsRst2.CancelUpdate()
             UBandSymsRst2.Close()
+            Catch ex2 As Exception
+                bNoSheet = True
+            End Try
 
             ' SF is ByRef, so forcing it to 1 here also changes the caller's variable.
             If bViewportScale = False Then
                 SF = 1
             End If
 
-            If Err().Number > 0 Then
+            If Err().Number > 0 Or bNoSheet Then
                 Err().Clear()
 
                 ' The fallback takes the minimum length of the class-0 symbol of material matid.
@@ -361,6 +367,11 @@ Partial Public Class glbUtils
             WriteUBANDSYM = 1
 
         Catch ex As Exception
+            If iRstn IsNot Nothing AndAlso iRstn.State = ObjectStateEnum.adStateOpen Then
+                If iRstn.EditMode <> EditModeEnum.adEditNone Then iRstn.CancelUpdate()
+                iRstn.Close()
+            End If
+            If iConn IsNot Nothing AndAlso iConn.State = ObjectStateEnum.adStateOpen Then iConn.Close()
             WriteUBANDSYM = 0
         End Try
 
