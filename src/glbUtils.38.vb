@@ -183,8 +183,8 @@ Partial Public Class glbUtils
                             ProfMxEl = rst.Fields(1).Value
                         End If
 
+                        idx = idx + 1
                     End If
-                    idx = idx + 1
                     .MoveNext()
                 Loop
             End With
@@ -192,6 +192,7 @@ Partial Public Class glbUtils
             rst = Nothing
             readGVProfile = 1
         Catch ex As System.Exception
+            If rst IsNot Nothing AndAlso rst.State = ObjectStateEnum.adStateOpen Then rst.Close()
 
             readGVProfile = 0
 
@@ -255,34 +256,38 @@ Err_:
 
             With rst
                 .AddNew()
-                globalRst.Fields("AID").Value = Aid
-                globalRst.Fields("SID").Value = SheetIndx
-                globalRst.Fields("Station").Value = Sta
+                .Fields("AID").Value = Aid
+                .Fields("SID").Value = SheetIndx
+                .Fields("Station").Value = Sta
                 ' An empty Desc is not written, so the field keeps its database default.
-                If Desc <> "" Then globalRst.Fields("Desc").Value = Desc
-                globalRst.Fields("SF").Value = SF
-                globalRst.Fields("Name").Value = Name
-                globalRst.Fields("StyLayer").Value = StyLayer
-                globalRst.Fields("StyName").Value = styname
-                globalRst.Fields("StyColor").Value = stycolor
-                globalRst.Fields("StyWidth").Value = StyWidth
-                globalRst.Fields("StyAng").Value = StyAng
-                globalRst.Fields("StyFont").Value = styfont
-                globalRst.Fields("StyJust").Value = StyJust
-                globalRst.Fields("StyHeight").Value = StyHeight
-                globalRst.Fields("SymLayer").Value = Symlayer
-                globalRst.Fields("SymName").Value = SymName
-                globalRst.Fields("SymLen").Value = SymLen
-                globalRst.Fields("Ydist").Value = YDist
-                globalRst.Fields("TsymID").Value = TSymID
-                globalRst.Fields("YToff").Value = StyOffset
-                globalRst.Fields("MaxChars").Value = StyChars
+                If Desc <> "" Then .Fields("Desc").Value = Desc
+                .Fields("SF").Value = SF
+                .Fields("Name").Value = Name
+                .Fields("StyLayer").Value = StyLayer
+                .Fields("StyName").Value = styname
+                .Fields("StyColor").Value = stycolor
+                .Fields("StyWidth").Value = StyWidth
+                .Fields("StyAng").Value = StyAng
+                .Fields("StyFont").Value = styfont
+                .Fields("StyJust").Value = StyJust
+                .Fields("StyHeight").Value = StyHeight
+                .Fields("SymLayer").Value = Symlayer
+                .Fields("SymName").Value = SymName
+                .Fields("SymLen").Value = SymLen
+                .Fields("Ydist").Value = YDist
+                .Fields("TsymID").Value = TSymID
+                .Fields("YToff").Value = StyOffset
+                .Fields("MaxChars").Value = StyChars
                 .Update()
             End With
             rst.Close()
             WriteUBANDSYMS = 1
 
         Catch ex As System.Exception
+            If rst.State = ObjectStateEnum.adStateOpen Then
+                If rst.EditMode <> EditModeEnum.adEditNone Then rst.CancelUpdate()
+                rst.Close()
+            End If
 
             WriteUBANDSYMS = 0
 
@@ -314,6 +319,10 @@ Err_:
         End If
 
         rst.Open(sSQL, globalDbs, 1, 3)
+        If rst.State <> ObjectStateEnum.adStateOpen Then
+            ReadMatBySheet = -1
+            Exit Function
+        End If
 
         With rst
             Do Until rst.EOF = True
@@ -387,6 +396,7 @@ Err_:
             CountMHs = cnt
 
         Catch ex As Exception
+            If rst.State = ObjectStateEnum.adStateOpen Then rst.Close()
             CountMHs = 0
         End Try
     End Function
