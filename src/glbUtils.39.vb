@@ -27,12 +27,12 @@ Partial Public Class glbUtils
             Symid = 0
             If globalDbs.State = ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
             OpenParamRecordset(rs, sql, Cat)
-            If IsDBNull(rs.Fields("MATCODE").Value) Then Symid = 0 : Exit Function
+            If IsDBNull(rs.Fields("MATCODE").Value) Then Symid = 0 : rs.Close() : Exit Function
             Matcode = rs.Fields("MATCODE").Value
             rs.Close()
             sql = "select [SymID] from [Code] WHERE [Code] = ?"
             OpenParamRecordset(rs, sql, Matcode)
-            If IsDBNull(rs.Fields("SymID").Value) Then Symid = 0 : Exit Function
+            If IsDBNull(rs.Fields("SymID").Value) Then Symid = 0 : rs.Close() : Exit Function
             Symid = rs.Fields("SymID").Value
             rs.Close()
             Return Symid
@@ -150,7 +150,7 @@ Partial Public Class glbUtils
                 Process.Start(New ProcessStartInfo(Fname) With {.UseShellExecute = True})
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
@@ -164,7 +164,7 @@ Partial Public Class glbUtils
                 Process.Start(New ProcessStartInfo(Fname) With {.UseShellExecute = True})
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
@@ -207,7 +207,7 @@ Partial Public Class glbUtils
         Dim rs As New ADODB.Recordset
         Dim sql As String
         Dim cncnt As Object
-        Dim Layer As String
+        Dim Layer As String = "0"
         Try
             If globalDbs.State = ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
             sql = "select [Code], [Layer] from [Code]"
@@ -301,6 +301,7 @@ Partial Public Class glbUtils
             Loop
             attrib = Nothing
             rs.Close()
+            Return 1
         Catch ex As System.Exception
             MsgBox(ex.Message)
         End Try
@@ -457,7 +458,7 @@ err001:
         Xmax = -1000000.0#
         ymax = -1000000.0#
         UBNum = UBound(EntDefPTs, 2)
-        If UBNum > 0 Then
+        If UBNum >= 0 Then
             For pt = 0 To UBNum
                 X = EntDefPTs(0, pt)
                 Y = EntDefPTs(1, pt)
@@ -505,7 +506,7 @@ err001:
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Function
     Public Sub Draw3DPLineCode(ByRef lyr As String, Optional ByRef zoomto As Boolean = False)
@@ -534,7 +535,7 @@ err001:
             l = Nothing
 
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
     ''' <summary>
