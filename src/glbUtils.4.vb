@@ -222,7 +222,7 @@ Partial Public Class glbUtils
                     ReDim Preserve shtMSImage(iNos - 1)
                     shtStas(0, i) = Lstation
                     shtStas(1, i) = alignSTAs(SBoxCount)
-                    shtStasEQ(0, i) = Lstation
+                    shtStasEQ(0, i) = Esta
                     shtStasEQ(1, i) = alignSTAs(SBoxCount)
                     shtDwgs(i) = Format(i + 1, "0000")
                     shtDwgNo(i) = Format(i + 1, "0000")
@@ -234,10 +234,11 @@ Partial Public Class glbUtils
                     shtModPts(3, i) = 0
                     shtSheetNo(i) = i + 1
                     shtSheetIndx(i) = i + 1
+                    i = i + 1
                 End If
             End If
             ' After reading stored rows this is the row count. After generating sheets it is the
-            ' loop index left by the For loop.
+            ' number of sheets made.
             calc_shtStas = i
         End With
         Exit Function
