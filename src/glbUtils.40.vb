@@ -121,6 +121,7 @@ L0:
 
     Public Function ScanLinearEvents(matCat As String)
         Dim RSet As New Recordset
+        Dim RSet2 As New Recordset
         Dim qstring As String
         Dim handle As String
         Dim EType As String
@@ -156,7 +157,6 @@ L0:
 
             Dim qstring2 As String
             qstring2 = "Select [MatKey] from [MatDesc] where [MatCategory] = '" & Replace(matCat, "'", "''") & "'"
-            Dim RSet2 As New Recordset
             RSet2.Open(qstring2, globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
             If RSet2.RecordCount > 0 Then
                 RSet2.MoveFirst()
@@ -180,6 +180,8 @@ L0:
 
             MsgBox("Scan successful!", MsgBoxStyle.Information, "Scan Linear Events")
         Catch ex As Exception
+            If (RSet.State And ObjectStateEnum.adStateOpen) <> 0 Then RSet.Close()
+            If (RSet2.State And ObjectStateEnum.adStateOpen) <> 0 Then RSet2.Close()
             MsgBox("Error in Scan Linear Events!", MsgBoxStyle.Critical, "Scan Linear Events")
         End Try
 
