@@ -92,6 +92,12 @@ Partial Public Class glbUtils
             globalDbs.Execute("delete from [Material] Where [aid] = " & alignID & " and [MatKey] = " & matKey)
             rst.Open(strSQL, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
             If rst.RecordCount = 0 Then
+                rst.Close()
+                ThisDrawing.SelectionSets.Item("SS3").Delete()
+                ssEvents = Nothing
+                Pline.Delete()
+                Pline = Nothing
+                Cursor.Current = Cursors.Default
                 MsgBox("There is no Linear Events crossings to be appended!", MsgBoxStyle.Information, "Scan Linear Events")
                 Exit Function
             End If
@@ -244,6 +250,8 @@ Partial Public Class glbUtils
                                         ' Runs at most once: the next crossing becomes the segment
                                         ' end. The MoveNext below then steps past it, so crossings
                                         ' pair as 1–2, 3–4.
+                                        endSta = begSta
+                                        newVal = vSSta
                                         While Not .EOF
                                             If Math.Abs(CInt(lastSta) - CInt(.Fields("Station").Value)) < 2 Then
                                                 Exit While
@@ -294,6 +302,10 @@ Partial Public Class glbUtils
                         Next i
                     End With
                 Catch ex As Exception
+                    If globalRst.State <> 0 Then globalRst.Close()
+                    If rstCTable.EditMode = ADODB.EditModeEnum.adEditAdd Then rstCTable.CancelUpdate()
+                    globalDbs.Execute("delete from [Material] Where [aid] = " & alignID & " and [MatKey] = " & matKey)
+                    Throw
                 End Try
                 rstCTable.Close()
                 rstCTable = Nothing
@@ -329,6 +341,7 @@ Partial Public Class glbUtils
             If ConnectionType = ConnectionType.SQLServer Then sqlS = sqlS.Replace("*", " ")
             globalDbs.Execute(sqlS)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
