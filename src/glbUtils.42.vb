@@ -27,7 +27,7 @@ Partial Public Class glbUtils
 			If Replace_Renamed = MsgBoxResult.Yes Then
 				DeleteXProp(alignID)
 				X_Ownership_Object = True
-			ElseIf answer = MsgBoxResult.Cancel Then
+			ElseIf Replace_Renamed = MsgBoxResult.Cancel Then
 				Exit Function
 			Else
 				If Replace_Renamed = MsgBoxResult.No And OnlyNewProperties And Not auto_Renamed Then
@@ -75,6 +75,7 @@ Partial Public Class glbUtils
 
 
 		Catch ex As Exception
+			If rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
 			' Any failure only shows a message, and the function returns no value.
 			MsgBox("Error in Scan Ownership!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Scan Ownership")
 		End Try
@@ -180,8 +181,7 @@ funcFail:
 					' Option Compare Text makes this match "MATKEY_" anywhere in the name,
 					' ignoring case.
 					If InStr(1, ThisDrawing.Layers.Item(layerincr).Name, "MATKEY_") > 0 Then
-						flag += 1
-						ReDim Preserve AllXLay(6, flag)
+						ReDim Preserve AllXLay(9, flag)
 						AllXLay(0, flag) = ThisDrawing.Layers.Item(layerincr).Name
 						AllXLay(1, flag) = ThisDrawing.Layers.Item(layerincr).Description
 						AllXLay(2, flag) = ThisDrawing.Layers.Item(layerincr).Description
@@ -189,6 +189,7 @@ funcFail:
 						AllXLay(4, flag) = 0
 						AllXLay(5, flag) = 0
 						AllXLay(6, flag) = 0
+						flag += 1
 					End If
 				Next layerincr
 			End If
@@ -197,6 +198,7 @@ funcFail:
 			' one.
 			readXLayers = flag
 		Catch
+			If rs IsNot Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
 			readXLayers = 0
 		End Try
 
@@ -212,7 +214,7 @@ funcFail:
 		Dim DatabasePath As String = GetSetting("Lightning", "Enterprise", "ProjectGDBLocation", "")
 
 		If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
-		s = "Select [PARCEL_ID] from Property where [ProjID] = " & ProjectID
+		s = "Select [PARCEL_ID] from Property where [ProjID] = " & ProjectID & " Order by [PARCEL_ID]"
 		Dim Top As Long
 		Dim bottom As Long
 		Dim flag As Integer
@@ -226,15 +228,15 @@ funcFail:
 				rs.MoveNext()
 			Loop
 			' The range is first and last PARCEL_ID, for example "101-145".
-			RangeString = Top.ToString & "-" & bottom.ToString()
-			' Quotes in the user name are doubled so the SQL literal stays intact.
-			Dim strSQL As String = "INSERT INTO [TriggerEvents] ([EventName],  [IDRange], [Triggered_By], [Date_Triggered], [ProjID], [Replace]) VALUES ('Write Properties', '" & RangeString & "', '" & System.Environment.UserName.Replace("'", "''") & "', '" & FormatDateTime(Now, DateFormat.GeneralDate) & "', " & ProjectID & ", " & replace & ")"
+			If Not rs.BOF Then RangeString = Top.ToString & "-" & bottom.ToString()
 			' Concatenating a Boolean writes "True" or "False", so these are turned into 1 or 0
 			' for the database.
-			strSQL = strSQL.Replace("False", 0).Replace("True", 1)
+			Dim replaceValue As String = replace.ToString().Replace("False", 0).Replace("True", 1)
+			' Quotes in the user name are doubled so the SQL literal stays intact.
+			Dim strSQL As String = "INSERT INTO [TriggerEvents] ([EventName],  [IDRange], [Triggered_By], [Date_Triggered], [ProjID], [Replace]) VALUES ('Write Properties', '" & RangeString & "', '" & System.Environment.UserName.Replace("'", "''") & "', '" & FormatDateTime(Now, DateFormat.GeneralDate) & "', " & ProjectID & ", " & replaceValue & ")"
 			If IsNothing(RangeString) = False Then globalDbs.Execute(strSQL, flag)
 			rs.Close()
-			MsgBox("Trigger Events for Properties have been created!", MsgBoxStyle.Information)
+			If IsNothing(RangeString) = False Then MsgBox("Trigger Events for Properties have been created!", MsgBoxStyle.Information)
 		Catch ex As Exception
 			MsgBox("Trigger Events for Properties cannot be created! " & ex.ToString() & "", MsgBoxStyle.Information)
 		End Try
