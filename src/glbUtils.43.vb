@@ -146,7 +146,7 @@ Partial Public Class glbUtils
             globalDbs.Open(DwgDB)
         End If
         If OnlyNewProperties Then
-            FieldString = "SELECT Event_Crossing.Handle, Event_Crossing.RefTable_ID, Event_Crossing.CADFile, PropLocation.AID FROM Event_Crossing LEFT JOIN PropLocation ON Event_Crossing.[RefTable_ID] = PropLocation.[PARCEL_ID] WHERE (((Event_Crossing.CADFile)='" & ThisDrawing.FullName.Replace("'", "''") & "') AND ((PropLocation.PARCEL_ID) Is Null) AND ((Event_Crossing.RefTable)='property') AND ((PropLocation.AID)= " & AlignID & "));"
+            FieldString = "SELECT Event_Crossing.Handle, Event_Crossing.RefTable_ID, Event_Crossing.Entity_ID FROM Event_Crossing WHERE (((Event_Crossing.CADFile)='" & ThisDrawing.FullName.Replace("'", "''") & "') AND ((Event_Crossing.RefTable)='property') AND Event_Crossing.RefTable_ID NOT IN (SELECT PropLocation.PARCEL_ID FROM PropLocation WHERE PropLocation.AID = " & AlignID & " AND PropLocation.PARCEL_ID Is Not Null));"
         Else
             ' A full scan rebuilds PropLocation for this alignment from nothing; the
             ' new-properties mode keeps existing rows and only appends.
@@ -157,6 +157,10 @@ Partial Public Class glbUtils
         ScanCADFileTbl.Open(FieldString, globalDbs, 1, 3)
 
         If ScanCADFileTbl.RecordCount = 0 And OnlyNewProperties = True Then
+            ScanCADFileTbl.Close()
+            ThisDrawing.SelectionSets.Item("SS3").Delete()
+            alCur.Delete()
+            Cursor.Current = Cursors.Default
             MsgBox("There is no Property crossings to be appended!", vbInformation, "Scan Ownership")
             Exit Function
         End If
@@ -301,9 +305,11 @@ Partial Public Class glbUtils
                                 Else
                                     ' Runs at most once: the next record becomes the end station
                                     ' unless it rounds to within 2 of the start, in which case
-                                    ' EndStation keeps its earlier value.
+                                    ' the span has zero length.
                                     Do While Not globalRst.EOF
                                         If Abs(CInt(intoStation) - CInt(globalRst.Fields("Station").Value)) < 2 Then
+                                            EndStation = finalStation
+                                            EndSstation = finalSlopeStation
                                             Exit Do
                                         Else
                                             EndStation = globalRst.Fields("Station").Value
@@ -382,6 +388,10 @@ Partial Public Class glbUtils
                     Next
 
                 Catch ex As System.Exception
+                    If globalRst.State <> 0 Then
+                        globalRst.Close()
+                    End If
+                    Throw
                 End Try
                 r.Close()
                 r = Nothing
