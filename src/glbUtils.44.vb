@@ -52,6 +52,7 @@ Partial Public Class glbUtils
             .Update()  'update the file
         End With
         rds.Close() 'close the table
+        If Err.Number <> 0 Then Return 0
 
 
         Return 1
@@ -76,7 +77,10 @@ Partial Public Class glbUtils
             ' Yes removes this alignment's stored WetLocation rows before the scan, so the rescan
             ' does not add duplicates.
             If Replace_Renamed = MsgBoxResult.Yes Then
-                DeleteXEnv(alignID)
+                If DeleteXEnv(alignID) = 0 Then
+                    MsgBox("Could not delete existing Scanned Environmental!", MsgBoxStyle.Critical, "Scan Environmental")
+                    Exit Function
+                End If
                 found = True
             ElseIf Replace_Renamed = MsgBoxResult.No And OnlyNewProperties = False And auto_Renamed = False Then
                 MsgBox("You have chosen to not delete existing Scanned Environmental!" & vbLf & "You may have duplicates!", MsgBoxStyle.Exclamation, "Caution:")
@@ -125,6 +129,7 @@ Partial Public Class glbUtils
             End If
 
         Catch ex As Exception
+            If (rds.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then rds.Close()
             MsgBox("Error in Scan Environmental!", MsgBoxStyle.Critical, "Scan Environmental")
         End Try
     End Function
