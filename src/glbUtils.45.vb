@@ -196,7 +196,7 @@ Partial Public Class glbUtils
                     Dim END1 As Double
                     Dim SSTA As Double
                     Dim SSTA2 As Double
-                    Dim LastSta As Double
+                    Dim LastSta As Double = 0
                     ' With more than two crossings, stations are paired in order into separate
                     ' regions. With one or two, a single region runs from the first crossing to
                     ' the last.
@@ -219,6 +219,8 @@ Partial Public Class glbUtils
                                 END1 = STAT
                                 SSTA2 = SSTA
                             Else
+                                END1 = STAT
+                                SSTA2 = SSTA
                                 Do While Not globalRst.EOF
                                     ' The next record ends the region unless it lies within 2 of
                                     ' the start.
@@ -298,8 +300,11 @@ Partial Public Class glbUtils
             If Not IsNothing(M) Then
                 M.Delete()
             End If
-            If Not IsNothing(rstWRITE) Then
+            If Not IsNothing(rstWRITE) AndAlso rstWRITE.State <> ADODB.ObjectStateEnum.adStateClosed Then
                 rstWRITE.Close()
+            End If
+            If Not IsNothing(globalRst) AndAlso globalRst.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                globalRst.Close()
             End If
             If Not IsNothing(SS3) Then
                 ThisDrawing.SelectionSets.Item("SS3").Delete()
