@@ -94,7 +94,7 @@ Partial Public Class glbUtils
         ' a failing statement is skipped and the loop carries on. Cancelling still reaches err_
         ' through the explicit GoTo.
         On Error GoTo err_
-        strdate = Format(Now, "MM/dd/yyyy hh:mm")
+        strdate = Format(Now, "MM/dd/yyyy HH:mm")
 
         Dim lineObj As AcadLWPolyline
         Dim plyline As AcadLWPolyline
@@ -243,27 +243,27 @@ Partial Public Class glbUtils
 
                         ' The alignment polyline's elevation is matched to the crossing entity so
                         ' both lie in one plane for intersection. For a line, Z is set to 0 on
-                        ' both ends of the drawing entity itself. For arcs and splines, the
-                        ' alignment is moved to elevation 0.
+                        ' both ends of the drawing entity itself until the intersection is found.
+                        ' For lines, arcs and splines, the alignment is moved to elevation 0.
                         If StrComp(.EntityName, "AcDbPolyline", vbTextCompare) = 0 Then
                             lineObj.Elevation = .Elevation
                             tmpElev = .Elevation
                         Else
                             If StrComp(.EntityName, "AcDb3dPolyline", vbTextCompare) = 0 Then
-                                lineObj = em
-                                lineObj.Elevation = lineObj.Coordinates(2)
-                                tmpElev = lineObj.Coordinates(2)
+                                lineObj.Elevation = em.Coordinates(2)
+                                tmpElev = em.Coordinates(2)
                             Else
                                 If StrComp(.EntityName, "AcDbLine", vbTextCompare) = 0 Then
                                     sp = em.StartPoint
                                     spt = em.EndPoint
-                                    pp = sp
-                                    ppEnd = spt
+                                    pp = em.StartPoint
+                                    ppEnd = em.EndPoint
                                     sp(2) = 0
                                     spt(2) = 0
                                     em.StartPoint = sp
                                     em.EndPoint = spt
                                     em.Update()
+                                    lineObj.Elevation = 0
                                 Else
                                     lineObj.Elevation = 0
                                 End If
@@ -278,6 +278,12 @@ Partial Public Class glbUtils
                         ' polyObj is not assigned anywhere else in this function. The station and
                         ' taper steps below rely on this call to set it.
                         Call findIntersectPoints(em, lineObj, polyObj, pp3d)
+
+                        If StrComp(.EntityName, "AcDbLine", vbTextCompare) = 0 Then
+                            em.StartPoint = pp
+                            em.EndPoint = ppEnd
+                            em.Update()
+                        End If
 
                         If CurXing <> 1 Then GoTo L5
 
@@ -393,10 +399,10 @@ Partial Public Class glbUtils
                                             ' picked when the point lies within its X range, or
                                             ' else within its Y range. Both bounds are rounded to
                                             ' 4 decimals first. For example, Sta 12.34567 gives
-                                            ' CLng(123456.7)/10000 = 12.3457. The range test
-                                            ' assumes the first vertex has the smaller value.
-                                            If (CLng(Sta * 10000) / 10000 >= (Math.Round(tpVert1Pt.X * 10000) / 10000) And CLng(Sta * 10000) / 10000 <= (Math.Round(tpVert2Pt.X * 10000) / 10000)) Or
-                                            CLng(off * 10000) / 10000 >= (Math.Round(tpVert1Pt.Y * 10000) / 10000) And CLng(off * 10000) / 10000 <= (Math.Round(tpVert2Pt.Y * 10000) / 10000) Then
+                                            ' CLng(123456.7)/10000 = 12.3457. The range runs
+                                            ' from the smaller to the larger vertex value.
+                                            If (CLng(Sta * 10000) / 10000 >= (Math.Round(Math.Min(tpVert1Pt.X, tpVert2Pt.X) * 10000) / 10000) And CLng(Sta * 10000) / 10000 <= (Math.Round(Math.Max(tpVert1Pt.X, tpVert2Pt.X) * 10000) / 10000)) Or
+                                            CLng(off * 10000) / 10000 >= (Math.Round(Math.Min(tpVert1Pt.Y, tpVert2Pt.Y) * 10000) / 10000) And CLng(off * 10000) / 10000 <= (Math.Round(Math.Max(tpVert1Pt.Y, tpVert2Pt.Y) * 10000) / 10000) Then
                                                 tpinsideA = True
                                                 ReDim tparr(3)
 
@@ -437,8 +443,8 @@ Partial Public Class glbUtils
                                             ' This branch takes the first segment whose start
                                             ' vertex is at or past the crossing point in X or Y.
                                             ' That segment is kept only when its own intersection
-                                            ' with the alignment gives exactly the same station as
-                                            ' distFromStart.
+                                            ' with the alignment gives the same station, within
+                                            ' DiffDist, as distFromStart.
                                             If (CLng(tpVert1Pt.X * 10000) / 10000 >= CLng(Sta * 10000) / 10000 Or (Math.Round(tpVert1Pt.Y * 10000) / 10000) >= CLng(off * 10000) / 10000) Then
                                                 tpinsideA = True
                                                 ReDim tparr(3)
@@ -463,7 +469,7 @@ Partial Public Class glbUtils
                                                         tempDistFromStart = tempDistFromStart + AlignBegSta
 
                                                         taperPtFound = False
-                                                        If tempDistFromStart = distFromStart Then
+                                                        If Math.Abs(tempDistFromStart - distFromStart) < DiffDist Then
                                                             taperPtFound = True
                                                             Exit For
                                                         End If
@@ -528,6 +534,11 @@ Partial Public Class glbUtils
                                     On Error Resume Next
                                     If Not IsNothing(Obj) Then
                                         .Fields("code").Value = Obj(1)
+                                        .Fields("desc").Value = Obj(2)
+                                        .Fields("BaseWidth").Value = BaseWidth
+                                        .Fields("BackClearance").Value = BackClearance
+                                        .Fields("AheadClearance").Value = aheadClearance
+                                        .Fields("ElevationClearance").Value = ElevationClearance
                                         If Not IsNothing(XDataStr2) Then
 
                                             Dim ExtDat As Array = XDataStr2.Split(";")
@@ -542,11 +553,6 @@ Partial Public Class glbUtils
                                             End If
 
                                         End If
-                                        .Fields("desc").Value = Obj(2)
-                                        .Fields("BaseWidth").Value = BaseWidth
-                                        .Fields("BackClearance").Value = BackClearance
-                                        .Fields("AheadClearance").Value = aheadClearance
-                                        .Fields("ElevationClearance").Value = ElevationClearance
                                         .Fields("EnterGrade").Value = EnterGrade
                                         .Fields("ExitGrade").Value = ExitGrade
                                         .Fields("UseGrade").Value = GradeCalc
@@ -672,13 +678,14 @@ L5:
 
         On Error Resume Next
         adoRs.Close()
+        rsLF.Close()
 
         lineObj.Delete()
         plyline.Delete()
 
         ThisDrawing.Application.ZoomPrevious()
         frmStatus.Close()
-        ThisDrawing.SelectionSets.Item("ss").Delete()
+        ThisDrawing.SelectionSets.Item("ss3DXings").Delete()
         If auto = False Then
             MsgBox("Scan successful " & vbLf & XingCnt & " crossings imported", vbInformation, "Alignment Database")
         End If
@@ -694,7 +701,7 @@ err_:
         ThisDrawing.Regen(AcRegenType.acActiveViewport)
 
 
-        ThisDrawing.SelectionSets.Item("ss").Delete()
+        ThisDrawing.SelectionSets.Item("ss3DXings").Delete()
 
         lineObj.Delete()
         plyline.Delete()
@@ -702,6 +709,7 @@ err_:
         ThisDrawing.Application.ZoomPrevious()
 
         adoRs.Close()
+        rsLF.Close()
         frmStatus.Hide()
         frmStatus.Close()
         If auto = False Then
