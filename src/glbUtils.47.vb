@@ -71,6 +71,7 @@ Partial Public Class glbUtils
             SelectionX = ThisDrawing.SelectionSets.Item("ssXings")
             SelectionX.Clear()
         End If
+        On Error GoTo 0
 
         SelectionX.Select(AcSelect.acSelectionSetAll, , , sSetFilter, ValueSet)
 
@@ -218,6 +219,7 @@ Partial Public Class glbUtils
                         End If
                     End If
 
+                    On Error GoTo 0
                     .Update()
 
                 End With
