@@ -188,7 +188,7 @@ Partial Public Class glbUtils
 		' caller sees the change.
 		If SS.Count > 6000 And WriteEntDef = True Then
 			Dim rspns As Short = MsgBox("There are " & SS.Count & " Possible Crossings, To Increase Scan Speed Do you wish to Turn Off Entity Definition Feature?" & vbLf & "You will not be able to regenerate the crossing entities", vbYesNo + vbQuestion, "Question?")
-			If rspns = vbNo Then
+			If rspns = vbYes Then
 				WriteEntDef = False
 			End If
 
@@ -257,11 +257,12 @@ Partial Public Class glbUtils
 						tpoly.Elevation = eta.Coordinates(2)
 					ElseIf StrComp(i.EntityName, "AcDbLine", vbTextCompare) = 0 Then 'xing line segment
 						' A crossing line is changed in the drawing itself: both end points are
-						' written back with Z = 0.
+						' written back with Z = 0 until the intersection is found.
+						tpoly.Elevation = 0
 						startPt = BseItm.StartPoint
 						endPt = BseItm.EndPoint
-						origStartPt = startPt
-						origEndPt = endPt
+						origStartPt = BseItm.StartPoint
+						origEndPt = BseItm.EndPoint
 						startPt(2) = 0
 						endPt(2) = 0
 						BseItm.StartPoint = startPt
@@ -275,6 +276,11 @@ Partial Public Class glbUtils
 
 					Dim pntsInter As New Point3dCollection
 					findIntersectPoints(BseItm, tpoly, alinpoly2dPline, pntsInter)
+					If StrComp(i.EntityName, "AcDbLine", vbTextCompare) = 0 Then
+						BseItm.StartPoint = origStartPt
+						BseItm.EndPoint = origEndPt
+						BseItm.Update()
+					End If
 
 					If ct2 = 1 Then
 						stepCnt = 0
@@ -416,8 +422,8 @@ Partial Public Class glbUtils
 												Dim pt2 = xingPline.GetPoint2dAt(PltypDef + 1)
 
 
-												If ((CLng(Eastg * 10000) / 10000 >= CLng(pt1.X * 10000) / 10000 And CLng(Eastg * 10000) / 10000 <= CLng(pt2.X * 10000) / 10000) _
-												Or (CLng(Northg * 10000) / 10000 >= CLng(pt1.Y * 10000) / 10000 And CLng(Northg * 10000) / 10000 <= CLng(pt2.Y * 10000) / 10000)) Then
+												If ((CLng(Eastg * 10000) / 10000 >= CLng(Min(pt1.X, pt2.X) * 10000) / 10000 And CLng(Eastg * 10000) / 10000 <= CLng(Max(pt1.X, pt2.X) * 10000) / 10000) _
+												Or (CLng(Northg * 10000) / 10000 >= CLng(Min(pt1.Y, pt2.Y) * 10000) / 10000 And CLng(Northg * 10000) / 10000 <= CLng(Max(pt1.Y, pt2.Y) * 10000) / 10000)) Then
 													slopedetectx = True
 													ReDim alinpolyEntityData(3)
 													alinpolyEntityData(0) = pt1.X
@@ -429,9 +435,10 @@ Partial Public Class glbUtils
 												' Each candidate segment is drawn as a temporary
 												' polyline and intersected with the alignment. The
 												' first one that intersects is kept, and Exit For
-												' leaves it in the drawing.
+												' leaves it until the next search or the next entity.
 												If alinpolyEntityData IsNot Nothing Then
 
+													If Not temppoly Is Nothing Then temppoly.Delete()
 													temppoly = ThisDrawing.ModelSpace.AddLightWeightPolyline(alinpolyEntityData)
 													temppoly.Layer = "0"
 
@@ -443,6 +450,7 @@ Partial Public Class glbUtils
 													alinpolyEntityData = Nothing
 
 													temppoly.Delete()
+													temppoly = Nothing
 												End If
 											Next
 										End If
@@ -497,7 +505,8 @@ Partial Public Class glbUtils
 
 										' With MELVOVO_LD_052412 xdata, code and XingType come from
 										' element 1 and desc from element 2. Clearances and grades
-										' come from the layer table.
+										' come from the layer table, unless a five-part string under
+										' that name gives desc and the clearances.
 										BseItm.GetXData("MELVOVO_LD_052412", xdataarr, xArray)
 										Xdatas = GetXdata_NET_Str_Single("MELVOVO_LD_052412", BseItm)
 
@@ -506,6 +515,11 @@ Partial Public Class glbUtils
 										If Not IsNothing(xArray) Then
 
 											Crossing_Rs.Fields("code").Value = xArray(1)
+											Crossing_Rs.Fields("desc").Value = xArray(2)
+											Crossing_Rs.Fields("BaseWidth").Value = basewidth
+											Crossing_Rs.Fields("BackClearance").Value = BackClear
+											Crossing_Rs.Fields("AheadClearance").Value = AheadClear
+											Crossing_Rs.Fields("ElevationClearance").Value = ElevClear
 
 											If Not IsNothing(Xdatas) Then
 												Dim xsplit As Array = Xdatas.Split(";")
@@ -518,11 +532,6 @@ Partial Public Class glbUtils
 												End If
 											End If
 
-											Crossing_Rs.Fields("desc").Value = xArray(2)
-											Crossing_Rs.Fields("BaseWidth").Value = basewidth
-											Crossing_Rs.Fields("BackClearance").Value = BackClear
-											Crossing_Rs.Fields("AheadClearance").Value = AheadClear
-											Crossing_Rs.Fields("ElevationClearance").Value = ElevClear
 											Crossing_Rs.Fields("EnterGrade").Value = EnterGrade
 											Crossing_Rs.Fields("ExitGrade").Value = ExitGrade
 											Crossing_Rs.Fields("UseGrade").Value = UseGrade
@@ -642,6 +651,7 @@ Partial Public Class glbUtils
 			i = Nothing
 ExitForScan:
 			If Not temppoly Is Nothing Then temppoly.Delete()
+			temppoly = Nothing
 			frmStatus.IncreaseProgress(1, SS.Count)
 			HorCrossFound = HorCrossFound + 1
 			frmStatus.txtStatus.Text = prfnd & " Crossings Imported"
@@ -658,11 +668,12 @@ ExitForScan:
 
 		PLinesDB_Rs.Close()
 		Crossing_Rs.Close()
+		LineAttribDB_Rs.Close()
 		If tpoly IsNot Nothing Then tpoly.Delete()
 
 		frmStatus.Close()
 
-		ThisDrawing.SelectionSets.Item("ss").Delete()
+		ThisDrawing.SelectionSets.Item("ssCrossing").Delete()
 
 		If Not auto_Renamed Then
 			MsgBox("Scan successful " & vbLf & prfnd & " crossings imported", vbInformation, "Alignment Database")
@@ -674,9 +685,10 @@ ExitForScan:
 ' case and is reset to 0.
 errout:
 		ThisDrawing.Regen(AcRegenType.acActiveViewport)
-		ThisDrawing.SelectionSets.Item("ss").Delete()
+		ThisDrawing.SelectionSets.Item("ssCrossing").Delete()
 		PLinesDB_Rs.Close()
 		Crossing_Rs.Close()
+		LineAttribDB_Rs.Close()
 		tpoly.Delete()
 		frmStatus.Hide()
 		frmStatus.Close()
