@@ -100,6 +100,7 @@ Partial Public Class glbUtils
                     If safeCopy IsNot Nothing Then
                         ' Safely do whatever read-only inspection you need
                         SafeProcessEntity(safeCopy, ed)
+                        safeCopy.Dispose()
                     End If
 
                     trans.Commit()
@@ -158,7 +159,7 @@ Partial Public Class glbUtils
                 ' UBound takes a 1-based dimension number, so 2 is the column count of alignPTs.
                 ' Row 0 holds X and row 1 holds Y of each PI, and i > 0 needs at least two PIs.
                 i = UBound(alignPTs, 2)
-                pidist = 100000000
+                pidist = ptStation
 
                 'find the two PIs between which intersect point lies
                 If i > 0 Then
@@ -191,9 +192,11 @@ Partial Public Class glbUtils
             ' -1. Callers must treat a negative value as "no segment found".
             Return index - 1
         Catch ex As System.Exception
-            ' After the message the function runs off its end and returns 0. A failure then looks
-            ' like segment 0.
+            ' After the message the function returns -1. A failure then looks like "no segment
+            ' found".
+            If Not db_Trans.IsDisposed Then db_Trans.Dispose()
             MsgBox(ex.Message)
+            Return -1
         End Try
     End Function
     Public Sub findIntersectPoints(elem As AcadEntity, tempobj As AcadLWPolyline, ByRef poly As Polyline, ByRef points As Point3dCollection)
@@ -385,12 +388,14 @@ Partial Public Class glbUtils
                     Dim poly3dAcad As Autodesk.AutoCAD.DatabaseServices.Polyline3d
                     Dim ptList As New List(Of Point2d)
                     poly3dAcad = CType(trxTransaction.GetObject(objIdelem, OpenMode.ForWrite), Autodesk.AutoCAD.DatabaseServices.Polyline3d)
+                    If poly3dAcad.Closed Then
+                        bClosed = True
+                    End If
 
                     For Each vId In poly3dAcad
                         Dim idVertex As ObjectId = vId
                         Dim vertex3d As PolylineVertex3d = trxTransaction.GetObject(idVertex, OpenMode.ForRead)
-                        ' Only X and Y are kept, so elevation is dropped. This branch never sets
-                        ' bClosed, even for a closed 3D polyline.
+                        ' Only X and Y are kept, so elevation is dropped.
                         ptList.Add(New Point2d(vertex3d.Position.X, vertex3d.Position.Y))
                     Next
 
@@ -416,9 +421,9 @@ Partial Public Class glbUtils
 
                         Dim dbObj As ObjectId = vert
                         Dim pVert As Vertex2d = DirectCast(trxTransaction.GetObject(dbObj, OpenMode.ForRead), Vertex2d)
-                        ' Bulge is always 0, so any arc segment in the source polyline becomes a
-                        ' straight chord.
-                        poly.AddVertexAt(counter, New Point2d(pVert.Position.X, pVert.Position.Y), 0, 0, 0)
+                        ' The vertex bulge is kept, so arc segments in the source polyline stay
+                        ' arcs.
+                        poly.AddVertexAt(counter, New Point2d(pVert.Position.X, pVert.Position.Y), pVert.Bulge, 0, 0)
                         counter += 1
                     Next
 
