@@ -55,8 +55,9 @@ Partial Public Class glbUtils
             End Using
 
         Catch ex As System.Exception
-            ' Failures only show a message; the caller gets no signal and points may be empty.
+            ' Failures show a message and are then passed on to the caller.
             MsgBox(ex.Message)
+            Throw
         End Try
     End Sub
 
