@@ -60,11 +60,9 @@ Partial Public Class glbUtils
 
         PntFrm.Action.Text = ""
 
-        ' Yes calls DeletePts for this alignment and PntType before scanning. Cancel returns
+        ' Yes is confirmed by the replace prompt below before DeletePts runs. Cancel returns
         ' before the database is opened or anything is selected.
-        If ans = MsgBoxResult.Yes Then
-            PtDelAns = DeletePts(alignID, PntType)
-        ElseIf ans = MsgBoxResult.Cancel Then
+        If ans = MsgBoxResult.Cancel Then
             Exit Function
         End If
 
@@ -153,7 +151,7 @@ Partial Public Class glbUtils
 
         End If
 
-        ' Yes asks again before a second DeletePts call. Any other incoming answer is used as is,
+        ' Yes asks before the DeletePts call. Any other incoming answer is used as is,
         ' so the default Abort goes on without deleting.
         If ans = MsgBoxResult.Yes Then
             PtDelAns = MsgBox("Warning! Do you wish to replace the existing Scanned Points?!", MsgBoxStyle.Critical + MsgBoxStyle.YesNoCancel, "Alignment Database")
@@ -194,6 +192,9 @@ Partial Public Class glbUtils
 
 
             PntFrm.IncreaseProgress(1, ss1.Count)
+            PntNumAtt = ""
+            PntCodeAtt = ""
+            PntZAtt = ""
             ' A stop through glbExit or a hidden form jumps to SimpleScanned; records already
             ' saved stay saved.
             If (glbExit = 1) Or Not PntFrm.Visible Then
@@ -1275,6 +1276,14 @@ Partial Public Class glbUtils
                 PntBlock.GetXData("AD_SHT032404" & alignID, PntXAtts2, PntXType)
 
                 layerLock = PntBlock.layer
+                Layer = 0
+
+                For i = 0 To UBound(AllIGLay, 2)
+                    If StrComp(layerLock, AllIGLay(0, i), vbTextCompare) = 0 Then
+                        Layer = 1
+                        Exit For
+                    End If
+                Next i
                 ' Any other selected block is imported only when its layer matches a row 0 name in
                 ' AllXLay, ignoring case. The loop goes on after a write, so a layer listed twice
                 ' in AllXLay writes the block twice.
@@ -1314,7 +1323,7 @@ Partial Public Class glbUtils
 
                                 ' "Code" and "DESC" both feed the description, with the later
                                 ' attribute winning. ELEV replaces the insertion point Z. The
-                                ' POINT text goes into PntCount and becomes this block's pnt
+                                ' POINT text goes into PntNumAtt and becomes this block's pnt
                                 ' below.
                                 If Atts(x).tagstring = "Code" Then
                                     PntCodeAtt = Atts(x).TextString
@@ -1324,7 +1333,7 @@ Partial Public Class glbUtils
                                 ElseIf Atts(x).tagstring = ("ELEV") Then
                                     PntElevZ = Atts(x).TextString
                                 ElseIf Atts(x).tagstring = ("POINT") Then
-                                    PntCount = Atts(x).TextString
+                                    PntNumAtt = Atts(x).TextString
 
                                 End If
 
@@ -1416,9 +1425,13 @@ Partial Public Class glbUtils
 
                                 PntFrm.Action.Text = "Writing Record"
                                 .AddNew()
-                                ' PntCount here is the POINT attribute value when the block has
-                                ' one, otherwise the running count.
-                                .Fields("pnt").Value = PntCount
+                                ' pnt is the POINT attribute value when the block has one,
+                                ' otherwise the running count.
+                                If PntNumAtt <> "" Then
+                                    .Fields("pnt").Value = PntNumAtt
+                                Else
+                                    .Fields("pnt").Value = PntCount
+                                End If
                                 .Fields("layer").Value = layerLock
 
                                 .Fields("scale").Value = PntScale
@@ -1442,6 +1455,7 @@ Partial Public Class glbUtils
 Next_loc:
         Next PntBlock
         ptRec.Close()
+        defpoints.Close()
         PntFrm.Hide()
         PntFrm.Action.Text = ""
         ' b_count counts log entries, so one imported block can add several errors.
