@@ -56,6 +56,7 @@ Partial Public Class glbUtils
             globalRst = Nothing
             readIgnoreLayers = 1
         Catch ex As Exception
+            If globalRst.State <> 0 Then globalRst.Close()
             readIgnoreLayers = 0
         End Try
     End Function
@@ -104,7 +105,7 @@ Partial Public Class glbUtils
         frm.Text = "Scan Points"
         frm.txtStatus.Text = "0 Points Imported!"
         frm.Refresh()
-        EntCreationTime = Format(Now, "MM/dd/yyyy hh:mm")
+        EntCreationTime = Format(Now, "MM/dd/yyyy HH:mm")
 
         ' A reference id of 0 means the drawing has none yet.
         refid = GetREFID(ThisDrawing.Name, ThisDrawing.Path)
@@ -119,7 +120,7 @@ Partial Public Class glbUtils
         filterType(0) = 100
         filterData(0) = "AcDbPoint"
 
-        ' From here on, errors do not stop the function. Add fails when a set named "ss" already
+        ' Errors are skipped while the selection set is made. Add fails when a set named "ss" already
         ' exists, so the existing set is reused and emptied.
         On Error Resume Next
         SS = ThisDrawing.SelectionSets.Add("ss")
@@ -127,6 +128,7 @@ Partial Public Class glbUtils
             SS = ThisDrawing.SelectionSets.Item("ss")
             SS.Clear()
         End If
+        On Error GoTo AbortScan
 
         frm.Action.Text = "Creating Selection Set"
         SS.Select(AcSelect.acSelectionSetAll, , , filterType, filterData)
@@ -146,9 +148,9 @@ Partial Public Class glbUtils
                     eventid = GetEntity(globalDbs, List, 0, False, refid, EntCreationTime)
                     List.GetXData("AD_SHT032404" & alignID, RCode, RValue)
                     Px = .Coordinates
-                    frm.Action.Text = "Point Found @ " & cX & "," & cY
                     cX = Px(0)
                     cY = Px(1)
+                    frm.Action.Text = "Point Found @ " & cX & "," & cY
                     Elev = Px(2)
                     Layer = .layer
                     iX = 0
@@ -240,6 +242,7 @@ Partial Public Class glbUtils
             frm.txtStatus.Text = rws & " Points Imported!"
         Next
         globalRst.Close()
+        RST2.Close()
 
         iX = 0
         frm.Hide()
@@ -251,6 +254,8 @@ Partial Public Class glbUtils
         Exit Function
 AbortScan:
         ThisDrawing.SelectionSets.Item("ss").Delete()
+        If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+        If RST2.EditMode <> EditModeEnum.adEditNone Then RST2.CancelUpdate()
         globalRst.Close()
         RST2.Close()
         frm.Hide()
