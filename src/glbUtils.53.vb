@@ -386,6 +386,7 @@ Partial Public Class glbUtils
         ' again.
         ThisDrawing.SelectionSets.Item("ss").Delete()
         globalRst.Close()
+        pointRst.Close()
         StatForm.Hide()
         ' Ignored-layer points are included in pointCount only when they come from the first
         ' branch. The message reports ignored layers separately.
