@@ -57,6 +57,7 @@ Partial Public Class glbUtils
         ElseIf r = MsgBoxResult.Cancel Then
             Exit Function
         End If
+        readIgnoreLayers()
 
 
 
@@ -69,13 +70,15 @@ Partial Public Class glbUtils
         prs.Open(usps, globalDbs, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         If prs.RecordCount = 0 Then
             MsgBox("There is no User Point defined in UserPoint table.", MsgBoxStyle.Information, "Scan User Points")
+            prs.Close()
+            frmSTS.Close()
             Exit Function
         End If
 
         adminrsp.Open((rsp2), globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
         adminrs.Open((sql), globalDbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
 
-        [cdate] = Format(Now, "MM/dd/yyyy hh:mm")
+        [cdate] = Format(Now, "MM/dd/yyyy HH:mm")
 
         REFID = GetREFID(Skyline_Globals.Name, Skyline_Globals.Path)
         If REFID = 0 Then
@@ -88,12 +91,13 @@ Partial Public Class glbUtils
         ' Group code 100 filters on the subclass marker, so the set holds only block references.
         FilterType(0) = 100
         FilterData(0) = "AcDbBlockReference"
-        SS = Skyline_Globals.ThisDrawing.SelectionSets.Add("ss")
-        If Err.Number <> 0 Then
+        Try
+            SS = Skyline_Globals.ThisDrawing.SelectionSets.Add("ss")
+        Catch
 
             SS = Skyline_Globals.ThisDrawing.SelectionSets.Item("ss")
             SS.Clear()
-        End If
+        End Try
 
         frmSTS.Action.Text = "Creating Selection Set"
         SS.Select(Autodesk.AutoCAD.Interop.Common.AcSelect.acSelectionSetAll, , , FilterType, FilterData)
@@ -114,6 +118,7 @@ Partial Public Class glbUtils
                 prs.MoveNext()
             Loop
         End If
+        prs.Close()
         ' This walks all of model space rather than the selection set; the set only supplies
         ' SS.Count as the progress total.
         For Each AcadEnt In Skyline_Globals.ThisDrawing.ModelSpace
@@ -172,7 +177,9 @@ Partial Public Class glbUtils
                                 elev2 = Write_Error_Log("Unable to Calculate Station", X, Y)
                             End If
                             desc = AcadEnt.GetAttributes
-                            AttNum = 0
+                            ocode = "0"
+                            addesc = ""
+                            adelev = ""
                             For elev = LBound(desc) To UBound(desc)
                                 If desc(elev).tagstring = pointInp(A) Then
                                     ocode = desc(elev).TextString
