@@ -82,7 +82,7 @@ Partial Public Class glbUtils
         ca = l * Math.Cos(delta)
 
         ''for offset determination adjust station azimuth because it could be radial station to radial station. May not be 90-deg to this azimuth
-        If h + 2 < j Then
+        If h + 2 <= j Then
             ' tm is the deflection from this segment to the next one. It stays 0 when no vertex
             ' follows.
             pt3_4 = alignPTs(0, h + 2)
@@ -384,13 +384,13 @@ Partial Public Class glbUtils
                     If dist > 0 Then
                         ptOffset = -dist
                     Else
-                        ptOffset = dist
+                        ptOffset = Math.Abs(dist)
                     End If
                 Else
                     If dist < 0 Then
                         ptOffset = dist
                     Else
-                        ptOffset = -dist
+                        ptOffset = dist
                     End If
                 End If
             Else
