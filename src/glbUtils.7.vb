@@ -157,9 +157,9 @@ Partial Public Class glbUtils
         C = Dis2D(Pt1(0), Pt1(1), X, Y)
         w_mo = C * Math.Cos(test)
 
-        ' The turn is only measured while I+2 is before the last vertex. Otherwise direcOccur
+        ' The turn is only measured while vertex I+2 exists. Otherwise direcOccur
         ' stays 0 and the sharp-turn branch is skipped.
-        If I + 2 < pteMax Then
+        If I + 2 <= pteMax Then
             nextPtE = tempAlignPTs(0, I + 2)
             nextPtSta = tempAlignPTs(1, I + 2)
             tmpSSta = tempAlignPTs(2, I + 2)
@@ -325,6 +325,12 @@ Partial Public Class glbUtils
                             ss_Sta = alignSSTAs(I)
                             cbulg = alignBulg(I)
                         End If
+                    Else
+                        C = sp_Sta
+                        sp_Cord = tmp_rad_chord
+                        test = tmpAngDiff
+                        LOS_port_slope = tmp_rad_vertAngle
+                        angl3 = 0
                     End If
 
 
