@@ -115,9 +115,9 @@ Partial Public Class glbUtils
         dist1 = Dis2D(x1, y1, X, Y)
         DistOffset = dist1 * Cos(deltaAxis)
 
-        ' The next vertex exists only when pk + 2 is below UB. Otherwise delPI stays 0 and the
+        ' The next vertex exists only when pk + 2 is at most UB. Otherwise delPI stays 0 and the
         ' sharp-turn test below is never taken.
-        If pk + 2 < UB Then
+        If pk + 2 <= UB Then
             x3 = alignPTs(0, pk + 2)
             y3 = alignPTs(1, pk + 2)
             z3 = alignPTs(2, pk + 2)
@@ -136,17 +136,20 @@ Partial Public Class glbUtils
         keepDeltaAxis = deltaAxis
         keepSlopeAngle = slopeAngle
         keepOffset = dist1 * Sin(deltaAxis)
+        bulge = alignBulg(which)
+        datumstation = alignSTAs(pk)
+        datumSSTA = alignSSTAs(pk)
         If bulge = 0.0# Then          '  If bulge = Existing Curvature
             ' A deflection of about a right angle or more at the next vertex sends the point
             ' through the corner handling below.
             If Abs(delPI) >= 1.5707962953789685 Then
                 If which <> 0 Then
 
-                    x1 = alignPTs(0, which)
-                    y1 = alignPTs(1, which)
-                    x2 = alignPTs(0, which + 1)
-                    y2 = alignPTs(1, which + 1)
-                    pk = which
+                    x1 = alignPTs(0, which + 1)
+                    y1 = alignPTs(1, which + 1)
+                    x2 = alignPTs(0, which + 2)
+                    y2 = alignPTs(1, which + 2)
+                    pk = which + 1
 
                     eachPT(0) = x1
                     eachPT(1) = y1
@@ -163,8 +166,8 @@ Partial Public Class glbUtils
                     'm's Distance of current selection
                     dist = Dis2D(x1, y1, x2, y2)
                     'in meters
-                    lengS = Dis3D(x1, y1, alignPTs(2, which), x2, y2, alignPTs(2, which + 1))
-                    deltaz = Abs(alignPTs(2, which) - alignPTs(2, which + 1))
+                    lengS = Dis3D(x1, y1, alignPTs(2, which + 1), x2, y2, alignPTs(2, which + 2))
+                    deltaz = Abs(alignPTs(2, which + 1) - alignPTs(2, which + 2))
 
                     If dist <> 0.0# Then
                         Dim slopeRatio2 As Object = Abs(deltaz / dist)
