@@ -148,7 +148,7 @@ Partial Public Class glbUtils
 ' that point.
 errHand:
 
-        myRsO_AID.Close()
+        If myRsO_AID.State = 1 Then myRsO_AID.Close()
 
         Exit Sub
 
@@ -187,9 +187,12 @@ errHand:
 
         Exit Function
 
-' Errors are swallowed, so a failed insert gives the caller no signal.
+' Errors close what was opened here and are passed on to the caller.
 errHand:
-        Exit Function
+        Dim errEx As Exception = Err.GetException()
+        If myRs1.State = 1 Then myRs1.Close()
+        If cnCode.State = 1 Then cnCode.Close()
+        Throw errEx
 
     End Function
 
@@ -229,6 +232,8 @@ errHand:
             ' A failure in either update closes the shared connection, and the next helper that
             ' needs it reopens it with DwgDB.
             If globalDbs.State = 1 Then globalDbs.Close()
+            If cn.State = 1 Then cn.Close()
+            Throw
         End Try
     End Sub
 
@@ -244,6 +249,7 @@ errHand:
 
         Catch ex As Exception
             If globalDbs.State = 1 Then globalDbs.Close()
+            Throw
         End Try
     End Sub
     Function CreateRefID(ByRef dbs As ADODB.Connection, ByRef DocName As String,
@@ -338,6 +344,7 @@ ByRef DocPath As String) As Integer
                     arr(i) = .Fields(i).Value
                 Next
                 GetRecord = arr
+                .Close()
             Else
                 .Close()
             End If
