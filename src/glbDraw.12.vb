@@ -498,14 +498,24 @@ Partial Public Class glbDraw
                 ' each label stays at its own station position.
                 bReturnNoLinePoint = True 'don't want to return any point
                 If areaTop < 0 Then areaTop = 0
-                ' The insert point moves right by half of dist, then left by half the drawing
-                ' length less any overrun, scaled by TextScale.
+                ' The insert point moves back to the band centre, then toward the band start by half
+                ' the drawing length less any overrun, scaled by TextScale.
                 If ActiveBorder.BdrDrwL * 0.5 > areaTop Then
-                    ptInsert(0) = ptInsert(0) + dist * 0.5
-                    ptInsert = TORRAVIO_Acad_Utilities.PolarPoint(ptInsert, TORRAVIO_Cmath.D2R(180), (ActiveBorder.BdrDrwL - areaTop) * 0.5 * TextScale)
+                    If aligndir Then
+                        ptInsert(0) = ptInsert(0) + dist * 0.5
+                        ptInsert = TORRAVIO_Acad_Utilities.PolarPoint(ptInsert, TORRAVIO_Cmath.D2R(180), (ActiveBorder.BdrDrwL - areaTop) * 0.5 * TextScale)
+                    Else
+                        ptInsert(0) = ptInsert(0) - dist * 0.5
+                        ptInsert = TORRAVIO_Acad_Utilities.PolarPoint(ptInsert, 0, (ActiveBorder.BdrDrwL - areaTop) * 0.5 * TextScale)
+                    End If
                 Else
-                    ptInsert(0) = ptInsert(0) + dist * 0.5
-                    ptInsert = TORRAVIO_Acad_Utilities.PolarPoint(ptInsert, TORRAVIO_Cmath.D2R(180), ActiveBorder.BdrDrwL * 0.5 * TextScale)
+                    If aligndir Then
+                        ptInsert(0) = ptInsert(0) + dist * 0.5
+                        ptInsert = TORRAVIO_Acad_Utilities.PolarPoint(ptInsert, TORRAVIO_Cmath.D2R(180), ActiveBorder.BdrDrwL * 0.5 * TextScale)
+                    Else
+                        ptInsert(0) = ptInsert(0) - dist * 0.5
+                        ptInsert = TORRAVIO_Acad_Utilities.PolarPoint(ptInsert, 0, ActiveBorder.BdrDrwL * 0.5 * TextScale)
+                    End If
                 End If
             End If
 
