@@ -225,10 +225,6 @@ Partial Public Class glbDraw
             WEPt = BSD_Acad_Utilities.PolarPoint(WEPt, CDbl(BSD_Cmath.D2R(90)), (Skyline_Globals.ActiveBorder.BdrProfDCYD) * incl)
         End If
 
-        ' This rise is added on top of the one above, so the total is 2 × BdrProfDCYD × incl, plus
-        ' half the band height in middle mode.
-        WEPt = BSD_Acad_Utilities.PolarPoint(WEPt, BSD_Cmath.D2R(90), Skyline_Globals.ActiveBorder.BdrProfDCYD * incl)
-
         'start points
         NewBeg = BSD_Acad_Utilities.PolarPoint(WEPt, 0, 0.00001)
 
