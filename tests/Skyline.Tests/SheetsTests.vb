@@ -210,4 +210,29 @@ Public Class SheetsTests
         Assert.Single(HostSession.History, Function(l) l.StartsWith("VIEWPORT") AndAlso l.Contains("center=(12.5,6,0) 3x2"))
         Assert.Single(HostSession.History, Function(l) l.StartsWith("VIEWPORT") AndAlso l.Contains("center=(26.5,6,0) 3x2"))
     End Sub
+
+    <Fact>
+    Public Sub ChainageBandShowsASheetsOneCrossingAndNoStationPastItsEnd()
+        ' Sheet 2 has no crossing to show, and one material station.
+        Exec("UPDATE [Point] SET StaDisplay = 0 WHERE Desc = 'ROAD'", "INSERT INTO [MatDesc] (MatKey, MatDesc, ProjID) VALUES (1, 'PIPE', 1)",
+             "INSERT INTO [Material] (AID, MatKey, BegSta, EndSta, BegEquationSta, EndEquationSta) VALUES (1, 1, 130, 140, 130, 140)")
+        Dim f = Open()
+        DrawOnly(f, "chkSurfacesDraw")
+        C(Of CheckEdit)(f, "chkChainage").Checked = True
+        C(Of CheckEdit)(f, "chkCrossing").Checked = True
+        C(Of CheckEdit)(f, "chkMaterial").Checked = True
+        C(Of CheckEdit)(f, "chkDesc").Checked = True
+        C(Of ComboBoxEdit)(f, "cbChainageSelection").EditValue = "60"
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Empty(f.RunErrors)
+        ' Sheet 1 (0 to 100): 0+00, 0+60 and its crossing; sheet 2 (100 to 200): 1+00, 1+60 and its material.
+        Dim texts = HostSession.History.Where(Function(l) l.StartsWith("TEXT")).ToList()
+        Assert.Single(texts, Function(l) l.Contains("0+50 FENCE"))
+        Assert.Single(texts, Function(l) l.Contains("0+00"))
+        Assert.Single(texts, Function(l) l.Contains("1+60"))
+        Assert.Single(texts, Function(l) l.Contains("1+30 PIPE"))
+        Assert.DoesNotContain(texts, Function(l) l.Contains("1+20") OrElse l.Contains("2+20"))
+    End Sub
 End Class
