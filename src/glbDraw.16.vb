@@ -845,7 +845,7 @@ Partial Public Class glbDraw
                             End If
                             charStation = Replace(charStation, "NULL", "", 1, -1)
                             Text1 = ThisDrawing.PaperSpace.AddText(charStation, pntStaText, CDbl(TextStyle.Height) * SF)
-                            If CDbl(TextStyle.Angle) > 65 Then
+                            If CDbl(TextStyle.Angle) >= 65 Then
                                 Text1.Alignment = AcAlignment.acAlignmentBottomRight
                                 Text1.TextAlignmentPoint = pntStaText
                             ElseIf CDbl(TextStyle.Angle) < 0.01 Then
