@@ -59,7 +59,7 @@ Partial Public Class glbDraw
         End Using
         ' This runs after the transaction is disposed, so the inserted reference is already
         ' committed when BindAllXref opens its own transactions.
-        BindAllXref(name, insertBasePt)
+        If bind Then BindAllXref(name, insertBasePt)
         docLock.Dispose()
 
         Return acXrefId
@@ -112,7 +112,7 @@ Partial Public Class glbDraw
                 Try
                     Dim acBlkTbl As BlockTable
                     acBlkTbl = TryCast(acTrans.GetObject(acCurDb.BlockTableId, OpenMode.ForRead), BlockTable)
-                    If acBlkTbl.Has(blockToExplode) Then
+                    If acBlkTbl.Has(blockToExplode) AndAlso acObjIdColl(n) = acBlkTbl(blockToExplode) Then
                         Using acBlkRef As New BlockReference(insertPt, acObjIdColl(n))
                             Dim acBlkTblRec As BlockTableRecord
                             acBlkTblRec = acTrans.GetObject(acCurDb.CurrentSpaceId, OpenMode.ForWrite)
@@ -134,6 +134,7 @@ Partial Public Class glbDraw
                                     ent = acTrans.GetObject(dbobj.ObjectId, OpenMode.ForWrite)
                                 Next
                             End Using
+                            acBlkRef.Erase()
                         End Using
                     End If
 
