@@ -459,8 +459,8 @@ Public Class RoutineTests
         System.IO.File.WriteAllText(_pick, "")
         Dim sm = Switchboard()
         Run(sm, "Xref Model File")
-        ' Attached, bound, then inserted once more and exploded: only the model's block is inserted.
-        Assert.Equal(2, HostSession.History.Where(Function(l) l.StartsWith("INSERT")).Count())
+        ' Attached as a reference; the job asks for no binding, so nothing is bound, inserted once more or exploded.
+        Assert.Equal(1, HostSession.History.Where(Function(l) l.StartsWith("INSERT")).Count())
         Assert.All(HostSession.History.Where(Function(l) l.StartsWith("INSERT")), Sub(l) Assert.Contains("'model'", l))
         Dim doc = Core.Application.DocumentManager.MdiActiveDocument
         Using tr = doc.TransactionManager.StartTransaction()
