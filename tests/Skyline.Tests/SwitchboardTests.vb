@@ -512,6 +512,10 @@ Public Class SwitchboardTests
 
         Scalar("UPDATE [GVTable] SET GVType = 1", prj)
         Assert.Equal({"5 0.7 0 5 0.5 0", "13 1.1 0 13 0.5 0", "23 0.9 0 23 0.5 0", "31 1.13 0 31 0.5 0", "35 1.53 0 35 0.5 0", "41 1.7 0 41 0.5 0", "57 0.9 0 57 0.5 0"}.Select(Function(b) "OBJECT: " & b), graph(run()))
+
+        ' A clock view with no label angle stored, ticked every 200: sheet 2 (150 to 300), shorter than that, gets its tick at 2+00.
+        Scalar("UPDATE [GVTable] SET GVType = 2, StationAngle = NULL, GridHorSpcMN = 200", prj)
+        Assert.Contains("GRID1: 45 0.5 0 45 2.5 0", run())
     End Sub
 
     ' The border page: the seeded border deleted, one added with its template drawing and draw area; New Group then
