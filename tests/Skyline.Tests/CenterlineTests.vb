@@ -531,6 +531,7 @@ Public Class CenterlineTests
         Click(sm, "Draw Centerline 3D")
         Assert.Equal("Draw Centerline 3D: AcDb3dPolyline", Status(sm))
         Dim pl = Ents(Of Polyline3d)().Single()
+        Assert.Equal("ALIGNMENT_CL", pl.Layer)
         Near(150, 150, pl.EndPoint)
         Near(0, 0, pl.StartPoint)
     End Sub
@@ -558,6 +559,7 @@ Public Class CenterlineTests
         Near(150, 150, pl.StartPoint)
         Near(0, 0, pl.EndPoint)
         Assert.Equal(-Math.Tan(Math.PI / 8), pl.GetBulgeAt(1), 9)
+        Assert.Equal(1.0, pl.GetStartWidthAt(0))
         Assert.Equal(EndSta, pl.Length, 6)
     End Sub
 
