@@ -178,6 +178,26 @@ Public Class SheetsTests
         Assert.Equal(25D, CDec(C(Of SpinEdit)(again, "SpMaxLeft").EditValue))
     End Sub
 
+    ' With units shown, each BOM row's quantity carries its own material's unit, and none where the material has none.
+    <Fact>
+    Public Sub BOMTableShowsEachQuantityWithItsOwnUnit()
+        Exec("INSERT INTO [MatDesc] (MatDesc, MatCategory, ProjID, BOMOrder, MatUOM) VALUES ('PIPE', 'PIPE', 1, 1, 'LF'), ('VALVE', 'PIPE', 1, 2, NULL)",
+             "INSERT INTO [MatBySheet] (SID, AID, MatDesc, MatItem, MatNum, Qty) VALUES (1, 1, 'PIPE', '1', 'P1', 12), (1, 1, 'VALVE', '1', 'V1', 3)")
+        SaveSetting("AlignmentDB", "MatTable1", "UOM", "True")
+        SaveSetting("AlignmentDB", "SheetExtract", "MatBOMTextTextStyle", "1")
+        Try
+            Dim f = Open()
+            DrawOnly(f, "CbEventFeaturesDraw")
+            C(Of CheckEdit)(f, "Cbbom").Checked = True
+            HostSession.ClearHistory()
+            C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+            Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'12LF'"))
+            Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'3'"))
+        Finally
+            DeleteSetting("AlignmentDB", "MatTable1")
+        End Try
+    End Sub
+
     <Fact>
     Public Sub PITableNorthArrowAndKeyPlanAreDrawnOnEachSheet()
         Exec("UPDATE [Border] SET PiTableXDis = 2, PITableYDis = 9, NAXDis = 13, NAYDis = 9, XDistKeyPlan = 11, YDistKeyPlan = 5, LenKeyPlan = 3, HgtKeyPlan = 2")
