@@ -115,7 +115,7 @@ Partial Public Class glbDraw
 
     delMinEl = GVLst(19, 0)
 
-    el = GVLst(20, 0)
+    If IsDBNull(GVLst(20, 0)) Then el = 0 Else el = GVLst(20, 0)
 
     slp = GVLst(21, 0)
 
