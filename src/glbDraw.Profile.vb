@@ -116,7 +116,7 @@ Partial Public Class glbDraw
         NumLines = 1
         ppt = GVLst(13, 0)
         TxtHt = GVLst(19, 0)
-        TextAng = GVLst(20, 0)
+        If IsDBNull(GVLst(20, 0)) Then TextAng = 0 Else TextAng = GVLst(20, 0)
         MinEq = Int(Math.Log(shtMinEl, 10))
         ' Adding 0.99999 before Int rounds up except on exact powers of ten. For example, 2000
         ' gives Int(4.30) = 4, but 1000 gives Int(3.99999) = 3. Both elevations must be positive
