@@ -516,6 +516,9 @@ Public Class SwitchboardTests
         ' A clock view with no label angle stored, ticked every 200: sheet 2 (150 to 300), shorter than that, gets its tick at 2+00.
         Scalar("UPDATE [GVTable] SET GVType = 2, StationAngle = NULL, GridHorSpcMN = 200", prj)
         Assert.Contains("GRID1: 45 0.5 0 45 2.5 0", run())
+        ' The line view's grid takes the same missing angle.
+        Scalar("UPDATE [GVTable] SET GVType = 0", prj)
+        run()
     End Sub
 
     ' The border page: the seeded border deleted, one added with its template drawing and draw area; New Group then
