@@ -649,12 +649,14 @@ Public Class CenterlineTests
 
     <Fact>
     Public Sub Stationing_OnARightTurningArcFromAnOddBeginStation()
-        ' The centerline begins at 12+34: the first major station is 13+00, 66 along; 14+00 is 66 into the arc turning right.
+        ' The centerline begins at 12+34: the first major station is 13+00, 66 along; 14+00 is 66 into the arc turning right;
+        ' 15+00, 266 along, is on the last tangent before the end at 15+12.54.
         Dim sm = Seeded(-Math.Tan(Math.PI / 8), 1234)
         Click(sm, "Station Major")
-        Assert.Equal(2, Ents(Of DBText)().Count)
+        Assert.Equal(3, Ents(Of DBText)().Count)
         Near(66, 0, TextAt("13+00"))
         Near(100 + 50 * Math.Sin(66 / 50.0), -(50 - 50 * Math.Cos(66 / 50.0)), TextAt("14+00"))
+        Near(150, -(50 + 266 - ArcEnd), TextAt("15+00"))
         ' The label runs along the arc's tangent there.
         Assert.Equal(2 * Math.PI - 66 / 50.0, Ents(Of DBText)().Single(Function(t) t.TextString = "14+00").Rotation Mod (2 * Math.PI), 6)
     End Sub
