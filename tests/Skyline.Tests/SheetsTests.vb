@@ -198,6 +198,21 @@ Public Class SheetsTests
         End Try
     End Sub
 
+    ' A station style that wraps breaks a label longer than its MaxChar at the spaces into lines of at most MaxChar.
+    <Fact>
+    Public Sub ALongStationLabelWrapsAtTheStylesMaxChar()
+        Exec("UPDATE [Point] SET desc = 'CHAIN LINK FENCE' WHERE desc = 'FENCE'", "UPDATE [TSYMTable] SET MaxChar = 10, WrapText = -1")
+        Dim f = Open()
+        DrawOnly(f, "CbBorderDraw", "CbPlanViewDraw", "CBStationingDraw")
+        C(Of LookUpEdit)(f, "LookUpEdit2").EditValue = 1L
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+        Assert.Empty(f.RunErrors)
+        Dim texts = HostSession.History.Where(Function(l) l.StartsWith("TEXT")).ToList()
+        Assert.Single(texts, Function(l) l.Contains("'0+50CHAIN'"))
+        Assert.Single(texts, Function(l) l.Contains("'LINK FENCE'"))
+    End Sub
+
     <Fact>
     Public Sub PITableNorthArrowAndKeyPlanAreDrawnOnEachSheet()
         Exec("UPDATE [Border] SET PiTableXDis = 2, PITableYDis = 9, NAXDis = 13, NAYDis = 9, XDistKeyPlan = 11, YDistKeyPlan = 5, LenKeyPlan = 3, HgtKeyPlan = 2")
