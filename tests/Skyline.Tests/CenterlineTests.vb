@@ -450,6 +450,15 @@ Public Class CenterlineTests
     End Sub
 
     <Fact>
+    Public Sub StationMinor_FromAnOddBeginStationTicksUpToTheLastMultiple()
+        ' 12+34 to 15+12.54: ticks at 12+50 to 15+00, the last 266 along on the last leg.
+        Dim sm = Seeded(s0:=1234)
+        Click(sm, "Station Minor")
+        Assert.Equal(6, Ents(Of Line)().Where(Function(l) l.Layer = "MINORTIC").Count())
+        Near(150, 266 - ArcEnd + 50, TextAt("15+00"))
+    End Sub
+
+    <Fact>
     Public Sub StationMP_InsertsTheMarkerBlockAtEachPost()
         Dim sm = Seeded()
         ' A marker every 0.05 mile (264 ft) with two decimals; the marker block has an MP attribute.
