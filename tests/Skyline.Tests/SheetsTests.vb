@@ -120,6 +120,9 @@ Public Class SheetsTests
 
     <Fact>
     Public Sub CreateUpdateSheetsDrawsTheChosenBandsOfEachSheet()
+        ' A second fence and a sign just past 0+50 fold into its label.
+        Exec("INSERT INTO [Point] (AID, Type, Station, EQStation, slopestation, StaDisplay, desc, Code, x, Y, z, offset, Bulge) VALUES " &
+             "(1, 1, 50.1, 50.1, 50.1, 1, 'FENCE', 'FN', 50.1, 0, 0, 0, 0), (1, 1, 50.15, 50.15, 50.15, 1, 'SIGN', 'SG', 50.15, 0, 0, 0, 0)")
         Dim f = Open()
         Assert.Equal(2, f.Sheets.Rows.Count)
         DrawOnly(f, "CbBorderDraw", "CbPlanViewDraw", "CbMatchLinesDraw", "CBStationingDraw")
@@ -135,7 +138,7 @@ Public Class SheetsTests
         Assert.Equal(4, Drawn("LWPOLYLINE").Count)
         Assert.Contains(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("1+00"))
         Assert.Contains(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("2+00"))
-        Assert.Single(HostSession.History, Function(l) l.Contains("0+50FENCE") AndAlso X(l) > 1 AndAlso X(l) < 11)
+        Assert.Single(HostSession.History, Function(l) l.Contains("0+50FENCE & SIGN") AndAlso X(l) > 1 AndAlso X(l) < 11)
         Assert.Single(HostSession.History, Function(l) l.Contains("1+50ROAD"))
         ' Switched off: no PI band.
         Assert.Empty(Drawn("TEXT_PI"))
