@@ -30,6 +30,7 @@ Partial Public Class glbUtils
         DtVal(0) = LayerName
         Dim sysGpCd As Object = GpCd
         Dim stDtVal As Object = DtVal
+        Try
         acadSelSet.Select(AcSelect.acSelectionSetAll, Missing.Value, Missing.Value, sysGpCd, stDtVal)
 
         ' Only objects on the layer that carry extended data under appnm are erased; lay stays
@@ -40,8 +41,10 @@ Partial Public Class glbUtils
                 acadObj.Erase()
             End If
         Next acadObj
+        Finally
         ' Removing the set frees the name SS1, which Add rejects while a set of that name exists.
         ThisDrawing.SelectionSets.Item("SS1").Delete()
+        End Try
 
     End Function
     Public Function DeleteTemplate(ByRef appnm As String, layername As String, sxdata As Object) As Integer
@@ -63,6 +66,7 @@ Partial Public Class glbUtils
         DtVal(0) = layername
         Dim sysGpCd As Object = GpCd
         Dim stDtVal As Object = DtVal
+        Try
         acadSelSet.Select(AcSelect.acSelectionSetAll, Missing.Value, Missing.Value, sysGpCd, stDtVal)
 
         For Each acadObj In acadSelSet
@@ -76,7 +80,9 @@ Partial Public Class glbUtils
             End If
 
         Next acadObj
+        Finally
         ThisDrawing.SelectionSets.Item("SS1").Delete()
+        End Try
 
     End Function
     Public Function calc_LL(ByVal X As Double, ByVal Y As Double, Optional ByVal lat As Double = -1, Optional ByVal lng As Double = -1) As Torravio_Point
