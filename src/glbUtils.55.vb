@@ -133,9 +133,10 @@ DbErrorHandler: 'error
                     ent.Erase()
                 End If
             Next
+        Catch ex As System.Exception
+        Finally
             ' The named set is removed so the next call can add "SS1" again.
             ThisDrawing.SelectionSets.Item("SS1").Delete()
-        Catch ex As System.Exception
         End Try
 changeError:
     End Function
