@@ -511,7 +511,11 @@ Public Class SwitchboardTests
         Assert.Equal({"OBJECT: 5 0.7 0 13 1.1 0 23 0.9 0 31 1.13 0", "OBJECT: 35 1.53 0 41 1.7 0 57 0.9 0"}, graph(run()))
 
         Scalar("UPDATE [GVTable] SET GVType = 1", prj)
-        Assert.Equal({"5 0.7 0 5 0.5 0", "13 1.1 0 13 0.5 0", "23 0.9 0 23 0.5 0", "31 1.13 0 31 0.5 0", "35 1.53 0 35 0.5 0", "41 1.7 0 41 0.5 0", "57 0.9 0 57 0.5 0"}.Select(Function(b) "OBJECT: " & b), graph(run()))
+        Dim bars = graph(run())
+        Assert.Equal({"5 0.7 0 5 0.5 0", "13 1.1 0 13 0.5 0", "23 0.9 0 23 0.5 0", "31 1.13 0 31 0.5 0", "35 1.53 0 35 0.5 0", "41 1.7 0 41 0.5 0", "57 0.9 0 57 0.5 0"}.Select(Function(b) "OBJECT: " & b), bars)
+        ' A reading above the view's range 0 to 10 is left out, and leaves no empty point at station 0 in its place.
+        Scalar("INSERT INTO [EV_DEPTH] (AID, Station, Depth) SELECT AID, 90, 12 FROM Alignment", prj)
+        Assert.Equal(bars, graph(run()))
 
         ' A clock view with no label angle stored, ticked every 200: sheet 2 (150 to 300), shorter than that, gets its tick at 2+00.
         Scalar("UPDATE [GVTable] SET GVType = 2, StationAngle = NULL, GridHorSpcMN = 200", prj)
