@@ -273,4 +273,25 @@ Public Class SheetsTests
         Assert.Single(texts, Function(l) l.Contains("1+30 PIPE"))
         Assert.DoesNotContain(texts, Function(l) l.Contains("1+20") OrElse l.Contains("2+20"))
     End Sub
+
+    <Fact>
+    Public Sub EnvironmentalBandDrawsTheCrossingsOfARowShowingAnotherWetlandsColumn()
+        Exec("ALTER TABLE [Wetlands] ADD COLUMN [Crossing_Method] TEXT(255)",
+             "INSERT INTO [Wet_Type] (Wet_TypeID, Description, ProjID) VALUES (1, 'Marsh', 1)",
+             "INSERT INTO [Wetlands] (WETLANDID, Name, ProjID, Wet_TypeID, Crossing_Method) VALUES (1, 'W-1', 1, 1, 'Bore')",
+             "INSERT INTO [WetLocation] (WETLANDID, AID, Station1, Station2, EQStation1, EQStation2) VALUES (1, 1, 40, 60, 40, 60)")
+        ' One row, showing a Wetlands column its row on the band's page offers.
+        Dim us As New Skyline.BSD_Settings
+        us.SaveSettings("AlignmentDB", "EnvBand", "NoLines", "1")
+        us.SaveSettings("AlignmentDB", "EnvBand", "Line1", "Crossing_Method")
+        us.SaveSettings("AlignmentDB", "EnvBand", "EnvTextStyle1", "1")
+        Dim f = Open()
+        DrawOnly(f, "CbEnvironmentalDraw")
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Empty(f.RunErrors)
+        ' The crossing's ticks at stations 40 and 60 of sheet 1 (1:10 from x 1).
+        Assert.Equal({"(5,0,0)", "(7,0,0)"}, HostSession.History.Where(Function(l) l.StartsWith("LINE")).Select(Function(l) l.Substring(l.LastIndexOf("("c))).OrderBy(Function(p) p).ToArray())
+    End Sub
 End Class
