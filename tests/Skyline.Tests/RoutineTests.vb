@@ -676,4 +676,32 @@ Public Class RoutineTests
         Dim loc = Rows("SELECT Station1, Station2 FROM [PropLocation] ORDER BY Station1")
         Assert.Equal(New Double() {20, 40, 60, 80}, loc.Rows.Cast(Of DataRow)().SelectMany(Function(r) {Math.Round(CDbl(r(0)), 3), Math.Round(CDbl(r(1)), 3)}).ToArray())
     End Sub
+    ' Wetlands that meet at a shared edge each get their own stretches.
+    <Fact>
+    Public Sub ScanEnvironmental_WetlandsMeetingAtAnEdgeEachGetTheirStretches()
+        Exec("INSERT INTO [Wetlands] (WETLANDID, Name, ProjID, Wet_TypeID) VALUES (3, 'W-3', 1, 0), (4, 'W-4', 1, 0)")
+        For Each w In {3, 4}
+            Dim x = 20 + (w - 3) * 60
+            LinkedArea("Wetlands", w, New Point2d(x, -10), New Point2d(x + 60, -10), New Point2d(x + 60, 10), New Point2d(x + 40, 10),
+                       New Point2d(x + 40, -5), New Point2d(x + 20, -5), New Point2d(x + 20, 10), New Point2d(x, 10))
+        Next
+        Run(Switchboard(), "Scan Environmental")
+        Dim loc = Rows("SELECT Station1, Station2 FROM [WetLocation] ORDER BY WETLANDID, Station1")
+        Assert.Equal(New Double() {20, 40, 60, 80, 80, 100, 120, 140}, loc.Rows.Cast(Of DataRow)().SelectMany(Function(r) {Math.Round(CDbl(r(0)), 3), Math.Round(CDbl(r(1)), 3)}).ToArray())
+    End Sub
+
+    ' The crossing scans flatten a crossing line only to intersect it: the drawing's line keeps its elevation.
+    <Fact>
+    Public Sub CrossingScans_KeepTheElevationOfACrossingLine()
+        Dim id = Add(New Line(New Point3d(50, -10, 7), New Point3d(50, 10, 7)), "ROADS")
+        Dim sm = Switchboard()
+        Dim doc = Core.Application.DocumentManager.MdiActiveDocument
+        For Each job In {"Scan Crossings 2D", "Scan Crossings 3D"}
+            Run(sm, job)
+            Using tr = doc.TransactionManager.StartTransaction()
+                Dim l = CType(tr.GetObject(id, OpenMode.ForRead), Line)
+                Assert.Equal({7.0, 7.0}, {l.StartPoint.Z, l.EndPoint.Z})
+            End Using
+        Next
+    End Sub
 End Class
