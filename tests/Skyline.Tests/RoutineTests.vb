@@ -704,4 +704,15 @@ Public Class RoutineTests
             End Using
         Next
     End Sub
+
+    ' A user point block without the description tag stores no description, not the previous block's.
+    <Fact>
+    Public Sub ScanUserPoints_ABlockWithoutTheDescriptionTagStoresNone()
+        Exec("INSERT INTO [UserPoint] (Name, DESCTAG, ELEVTAG, POINTTAG) VALUES ('VALVEPT', 'D', 'E', 'P')")
+        AddBlock("VALVEPT", 40, 2, "SURVEY", {"P", "D", "E"}, {"5", "VALVE", "3.5"})
+        AddBlock("VALVEPT", 60, 2, "SURVEY", {"P", "E"}, {"6", "1"})
+        Run(Switchboard(), "Scan User Points")
+        Dim pts = Rows("SELECT Code FROM [Point] WHERE AID = 1 AND Type <> 0 ORDER BY Station")
+        Assert.Equal({"VALVE", Nothing}, pts.Rows.Cast(Of DataRow)().Select(Function(r) If(IsDBNull(r(0)), Nothing, CStr(r(0)))).ToArray())
+    End Sub
 End Class
