@@ -269,8 +269,8 @@ Module Skyline_Globals
     Public AllUserBands(,) As String
     Public AllUserBandsLoc(,) As String
     'Material Points
-    Public MatStasLst(,) As Double
-    Public MatEqStasLst(,) As Double
+    Public MatStasLst(,) As Object
+    Public MatEqStasLst(,) As Object
     Public MatSlopeStasLst(,) As Double
     Public MatDescLst(,) As String
     Public MatSymID() As Long
