@@ -407,8 +407,8 @@ Partial Public Class glbDraw
                 Text2 = ThisDrawing.PaperSpace.AddText(stat_temp2, pnt11a, CDbl(TextStyle.Height) * SF)
 
                 ' Text at 65 degrees or more hangs from its bottom-right corner, and flat text is
-                ' centred over its point. Between those, the style justification is used and no
-                ' alignment point is set.
+                ' centred over its point. Between those, the style justification is used at the
+                ' same point.
                 If CDbl(TextStyle.Angle) >= 65 Then
                     Text1.Alignment = AcAlignment.acAlignmentBottomRight
                     Text1.TextAlignmentPoint = pnt11
@@ -427,8 +427,10 @@ Partial Public Class glbDraw
                 Else
 
                     Text1.Alignment = GetAcadTextAlignment(TextStyle.Just, AcAlignment.acAlignmentLeft)
+                    Text1.TextAlignmentPoint = pnt11
 
                     Text2.Alignment = GetAcadTextAlignment(TextStyle.Just, AcAlignment.acAlignmentLeft)
+                    Text2.TextAlignmentPoint = pnt11a
 
                 End If
 
@@ -669,9 +671,9 @@ Partial Public Class glbDraw
                 ' Fills the part of the band above the last major line with minor lines. The Y
                 ' check stops any line from going past the band top.
                 If bViewportScale Then
-                    If vprof * vsc < profHei Then
+                    If vprof * vsc * trueScale < profHei Then
                         minorStep = vsc / (ltReq + 1)
-                        extraLines = Fix((profHei - vprof * vsc) / (minorStep * trueScale))
+                        extraLines = Fix((profHei - vprof * vsc * trueScale) / (minorStep * trueScale))
                         If extraLines > 0 Then
                             increment = BSD_Acad_Utilities.PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
                             pnt2c = BSD_Acad_Utilities.PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
@@ -688,9 +690,9 @@ Partial Public Class glbDraw
                         End If
                     End If
                 Else
-                    If vprof * vsc / CDbl(sht("Scale")) < profHei Then
+                    If vprof * vsc * trueScale < profHei Then
                         minorStep = vsc / (ltReq + 1)
-                        extraLines = Fix((profHei - vprof * vsc / CDbl(sht("Scale"))) / (minorStep * trueScale))
+                        extraLines = Fix((profHei - vprof * vsc * trueScale) / (minorStep * trueScale))
                         If extraLines > 0 Then
                             increment = BSD_Acad_Utilities.PolarPoint(pntb1, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
                             pnt2c = BSD_Acad_Utilities.PolarPoint(pntb2, D2R(90), vsc * trueScale * (1 / (ltReq + 1)))
@@ -772,6 +774,7 @@ Partial Public Class glbDraw
                                 Text1.TextAlignmentPoint = pntStaText
                             Else
                                 Text1.Alignment = GetAcadTextAlignment(TextStyle.Just, AcAlignment.acAlignmentLeft)
+                                Text1.TextAlignmentPoint = pntStaText
                             End If
                             Text1.Layer = TextStyle.Layer
                             Text1.StyleName = TextStyle.Name
@@ -853,6 +856,7 @@ Partial Public Class glbDraw
                                 Text1.TextAlignmentPoint = pntStaText
                             Else
                                 Text1.Alignment = GetAcadTextAlignment(TextStyle.Just, AcAlignment.acAlignmentLeft)
+                                Text1.TextAlignmentPoint = pntStaText
                             End If
                             Text1.Layer = TextStyle.Layer
                             Text1.StyleName = TextStyle.Name
