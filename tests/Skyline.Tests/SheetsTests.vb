@@ -294,4 +294,21 @@ Public Class SheetsTests
         ' The crossing's ticks at stations 40 and 60 of sheet 1 (1:10 from x 1).
         Assert.Equal({"(5,0,0)", "(7,0,0)"}, HostSession.History.Where(Function(l) l.StartsWith("LINE")).Select(Function(l) l.Substring(l.LastIndexOf("("c))).OrderBy(Function(p) p).ToArray())
     End Sub
+
+    ' A sheet scale of 100 at vertical scale 200 with sheets at 1:10 puts major lines 0.5 apart and one minor line
+    ' between each; the band is 2.3 high, so after the last major at 2 a minor line still fits at 2.25.
+    <Fact>
+    Public Sub ProfileGridFillsTheSpaceAboveTheLastMajorLine()
+        Exec("UPDATE [Border] SET HeightProfBnd = 2.3, YDistProfBnd = 0")
+        Dim f = Open()
+        DrawOnly(f, "CbProfileDraw")
+        C(Of SpinEdit)(f, "tbHorScale").EditValue = 100D
+        C(Of SpinEdit)(f, "tbMinorGridLn").EditValue = 1D
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Empty(f.RunErrors)
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,1.75,0)-(11,1.75,0)"))
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,2.25,0)-(11,2.25,0)"))
+    End Sub
 End Class
