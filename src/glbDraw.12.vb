@@ -469,10 +469,9 @@ Partial Public Class glbDraw
             If EqVRes > 0 Then
                 MatCounter = UBound(MatEqStasLst, 2)
 
-                'match against Equality stations already there from EQV and CRO to delete
+                'stations already there from EQV and CRO are not added again
                 If MatCounter >= 0 Then
                     sCount = AllStaCount
-                    'now add all stations to the list, but for those already there
                     For i = 0 To MatCounter
                         If Not allStaDict.ContainsKey(MatEqStasLst(0, i)) Then
                             allStaDict.Add(MatEqStasLst(0, i), MatStasLst(3, i))
