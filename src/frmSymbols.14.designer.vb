@@ -1,4 +1,0 @@
-Partial Class frmSymbols
-    Inherits DevExpress.XtraEditors.XtraForm
-
-End Class
