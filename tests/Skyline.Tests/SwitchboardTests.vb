@@ -393,7 +393,7 @@ Public Class SwitchboardTests
         Return sm
     End Function
 
-    ' Issue 19, from the start: Sheets lists and draws the new project's 4 sheets, each labelled in its own viewport, and Update
+    ' From the start: Sheets lists and draws the new project's 4 sheets, each labelled in its own viewport, and Update
     ' redraws the chosen bands of the chosen sheets in place; Plat Group works there too.
     <Fact>
     Public Sub NewProject_FromTheStart_SheetsDrawEachSheetAndPlatGroupWorks()
