@@ -457,7 +457,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         LoadLookups()
         LoadSettings()
         Loading = True
-        Cbogroup.EditValue = CLng(GroupID)
+        Cbogroup.EditValue = GroupID
         Loading = False
         LoadSheets()
     End Sub
