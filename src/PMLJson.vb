@@ -10,7 +10,7 @@ Namespace PMLJson
         ''' one object: project, alignment, file and the rows, each row an object of its columns.
         ''' </summary>
         Public Sub ExportDataJson(conn As ADODB.Connection, dbPath As String, dfile As String, jsonfilename As String, projID As Long, alignID As Long)
-            If conn.State = 0 Then conn.Open(dbPath)
+            If conn.State = ADODB.ObjectStateEnum.adStateClosed Then conn.Open(dbPath)
             Dim cmd As New ADODB.Command With {.ActiveConnection = conn, .CommandText = "SELECT * FROM [IMPORT] WHERE [ProjID] = ?"}
             cmd.Parameters.Append(cmd.CreateParameter("ProjID", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , projID))
             If Not String.IsNullOrEmpty(dfile) Then

@@ -753,7 +753,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
         RunErrors.Clear()
         Updating = XtraTabControl2.SelectedTabPage Is UpdateTab
         If Sheets Is Nothing Then LoadSheets()
-        If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
+        If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
         ThisDrawing = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(
             Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
         ' The sheets are laid out in paper space.
