@@ -589,7 +589,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
 
     ''' <summary>The entities DrawSheets or a band drew on sheet i of this centerline, by their tag (app, DwgDB, alignID, sheet index).</summary>
     Private Function Tagged(app As String, i As Integer) As DatabaseServices.ObjectId()
-        Dim res = ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(New EditorInput.SelectionFilter({New DatabaseServices.TypedValue(1001, "AD_SHT032404" & app)}))
+        Dim res = ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor.SelectAll(New EditorInput.SelectionFilter({New DatabaseServices.TypedValue(DatabaseServices.DxfCode.ExtendedDataRegAppName, "AD_SHT032404" & app)}))
         If res.Status <> EditorInput.PromptStatus.OK Then Return {}
         Using tr = res.Value.GetObjectIds()(0).Database.TransactionManager.StartTransaction()
             Return res.Value.GetObjectIds().Where(Function(id)
