@@ -1,4 +1,4 @@
-' Own types that the callers name but the first commit lacks: the station record, the unit enums and the error-handling helper.
+' Own types that the callers name: the station record, the unit enums and the error-handling class.
 
 ''' <summary>
 ''' One station of an alignment, as glbUtils.calcsta and its siblings return it: the point and its
