@@ -540,8 +540,7 @@ cbKeyPlanTempColor|KeyPlan|TempColor|"
     End Sub
 
     Private Sub CmdInsertTablepi_Click(sender As Object, e As EventArgs) Handles CmdInsertTablepi.Click, SimpleButton1.Click
-        Dim f As New PI_table_Form With {.ProjectID = ProjectID, .AlignID = alignID, .ConnectionString = DwgDB}
-        f.Show(Me)
+        Call New PI_table_Form With {.ProjectID = ProjectID, .AlignID = alignID, .ConnectionString = DwgDB}.Show(Me)
     End Sub
 
     Private Sub btnCalcDOC_Click(sender As Object, e As EventArgs) Handles btnCalcDOC.Click
