@@ -683,7 +683,7 @@ Public Class BSD_Borders_cls
 ERROR_Renamed:
         ' The handler closes the recordset and connection and reports 0. Fields assigned before
         ' the error keep their new values.
-        If rsBorder.State = 1 Then rsBorder.Close()
+        If rsBorder.State = ADODB.ObjectStateEnum.adStateOpen Then rsBorder.Close()
 
         If conBorder.State = 1 Then conBorder.Close()
 

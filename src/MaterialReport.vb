@@ -1022,7 +1022,7 @@ Public Class MaterialReport
         Catch ex As Exception
 
         Finally
-            If rsMaterials.State = 1 Then rsMaterials.Close()
+            If rsMaterials.State = ADODB.ObjectStateEnum.adStateOpen Then rsMaterials.Close()
         End Try
     End Sub
 End Class

@@ -74,7 +74,7 @@ Partial Public Class NewCenterlineTelecom
             LUMatdesc.EditValue = DefaultMatKey
         Catch ex As System.Exception
         Finally
-            If tmprs.State <> 0 Then tmprs.Close()
+            If tmprs.State <> ADODB.ObjectStateEnum.adStateClosed Then tmprs.Close()
         End Try
     End Sub
 
@@ -255,7 +255,7 @@ Partial Public Class NewCenterlineTelecom
             ' The query filters on the new AID, so this moves to that row.
             PointAlign.MoveLast()
         Catch ex As System.Exception
-            If PointAlign.State <> 0 Then PointAlign.Close()
+            If PointAlign.State <> ADODB.ObjectStateEnum.adStateClosed Then PointAlign.Close()
             If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
             MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             Return False

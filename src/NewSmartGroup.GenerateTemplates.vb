@@ -472,8 +472,8 @@ Partial Public Class NewSmartGroup
             If pPolyline IsNot Nothing Then pPolyline.Delete()
             pPolyline = Nothing
         Finally
-            If rs.State <> 0 Then rs.Close()
-            If conn.State <> 0 Then conn.Close()
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+            If conn.State <> ADODB.ObjectStateEnum.adStateClosed Then conn.Close()
         End Try
 
     End Sub

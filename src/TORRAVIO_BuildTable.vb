@@ -86,7 +86,7 @@ Public Function DoBuildSubCodeTable(ByVal code As String, Optional ByVal CheckIf
         ut.Write_Error_Log(ex.Message, 0, 0)
         Exit Function
     Finally
-        If globalRst.State <> 0 Then globalRst.Close()
+        If globalRst.State <> ADODB.ObjectStateEnum.adStateClosed Then globalRst.Close()
     End Try
 
     Dim TblSqlAccess As String = ""

@@ -194,11 +194,11 @@ Partial Public Class frmGraphView
 
             formActivate(lstGView.FocusedRowHandle)
         Catch ex As Exception
-            If globalRst.State = 1 Then
+            If globalRst.State = ADODB.ObjectStateEnum.adStateOpen Then
                 If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
                 globalRst.Close()
             End If
-            If globalDbs.State = 1 Then globalDbs.Close()
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
         End Try
     End Sub
 

@@ -161,7 +161,7 @@ Partial Public Class frmGraphView
             ' A fresh reload matches the database, so there are no pending edits.
             Dirty = False
         Catch ex As Exception
-            If rst.State <> 0 Then rst.Close()
+            If rst.State <> ADODB.ObjectStateEnum.adStateClosed Then rst.Close()
             MsgBox(ex.Message)
             If IsNothing(globalRst) Then Exit Sub
         End Try

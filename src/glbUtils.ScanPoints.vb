@@ -56,7 +56,7 @@ Partial Public Class glbUtils
             globalRst = Nothing
             readIgnoreLayers = 1
         Catch ex As Exception
-            If globalRst.State <> 0 Then globalRst.Close()
+            If globalRst.State <> ADODB.ObjectStateEnum.adStateClosed Then globalRst.Close()
             readIgnoreLayers = 0
         End Try
     End Function

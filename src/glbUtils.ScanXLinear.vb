@@ -302,7 +302,7 @@ Partial Public Class glbUtils
                         Next i
                     End With
                 Catch ex As Exception
-                    If globalRst.State <> 0 Then globalRst.Close()
+                    If globalRst.State <> ADODB.ObjectStateEnum.adStateClosed Then globalRst.Close()
                     If rstCTable.EditMode = ADODB.EditModeEnum.adEditAdd Then rstCTable.CancelUpdate()
                     globalDbs.Execute("delete from [Material] Where [aid] = " & alignID & " and [MatKey] = " & matKey)
                     Throw

@@ -388,7 +388,7 @@ Partial Public Class glbUtils
                     Next
 
                 Catch ex As System.Exception
-                    If globalRst.State <> 0 Then
+                    If globalRst.State <> ADODB.ObjectStateEnum.adStateClosed Then
                         globalRst.Close()
                     End If
                     Throw

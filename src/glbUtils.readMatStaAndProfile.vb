@@ -242,8 +242,8 @@ DbErrorHandler:
         Catch ex As Exception
             Return 0
         Finally
-            If AdoRs.State = 1 Then AdoRs.Close()
-            If Adocn.State = 1 Then Adocn.Close()
+            If AdoRs.State = ADODB.ObjectStateEnum.adStateOpen Then AdoRs.Close()
+            If Adocn.State = ADODB.ObjectStateEnum.adStateOpen Then Adocn.Close()
         End Try
 
     End Function
@@ -409,8 +409,8 @@ DbErrorHandler:
             MsgBox(ex.Message)
 
         Finally
-            If AdoRs IsNot Nothing AndAlso AdoRs.State = 1 Then AdoRs.Close()
-            If Adocn IsNot Nothing AndAlso Adocn.State = 1 Then Adocn.Close()
+            If AdoRs IsNot Nothing AndAlso AdoRs.State = ADODB.ObjectStateEnum.adStateOpen Then AdoRs.Close()
+            If Adocn IsNot Nothing AndAlso Adocn.State = ADODB.ObjectStateEnum.adStateOpen Then Adocn.Close()
         End Try
         Return 0
 

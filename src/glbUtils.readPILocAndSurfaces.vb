@@ -115,7 +115,7 @@ Partial Public Class glbUtils
             StaVals(1) = globalRst.Fields("End_sta").Value
         Finally
             globalRst.Close()
-            If globalDbs.State = 1 Then
+            If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then
                 globalDbs.Close()
             End If
         End Try
@@ -152,7 +152,7 @@ Partial Public Class glbUtils
         Rst.Close()
         Return 1
 FuncError:
-        If Rst.State = 1 Then
+        If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then
             Rst.Close()
         End If
         Return 0
@@ -226,7 +226,7 @@ FuncError:
             rst.Close()
             iRtn = 1
         Catch ex As System.Exception
-            If rst.State = 1 Then
+            If rst.State = ADODB.ObjectStateEnum.adStateOpen Then
                 rst.Close()
             End If
             iRtn = 0

@@ -389,8 +389,8 @@ Partial Public Class glbUtils
 ' the failing row.
 Err_Renamed:
         On Error Resume Next
-        If rs.State <> 0 Then rs.Close()
-        If conn.State <> 0 Then conn.Close()
+        If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+        If conn.State <> ADODB.ObjectStateEnum.adStateClosed Then conn.Close()
         readPropLocPlan = 0
         Exit Function
     End Function

@@ -68,7 +68,7 @@ Partial Public Class glbUtils
 
         Catch ex As Exception
             ' Any failure returns 0, and the recordset is closed if it was opened.
-            If Not rsSearch Is Nothing AndAlso rsSearch.State <> 0 Then rsSearch.Close()
+            If Not rsSearch Is Nothing AndAlso rsSearch.State <> ADODB.ObjectStateEnum.adStateClosed Then rsSearch.Close()
             readUserBands = 0
         End Try
 
@@ -100,7 +100,7 @@ Partial Public Class glbUtils
             findCatType = Evt
 
         Catch ex As Exception
-            If rsTables.State <> 0 Then rsTables.Close()
+            If rsTables.State <> ADODB.ObjectStateEnum.adStateClosed Then rsTables.Close()
             findCatType = 0
 
         End Try

@@ -148,7 +148,7 @@ Partial Public Class glbUtils
 ' that point.
 errHand:
 
-        If myRsO_AID.State = 1 Then myRsO_AID.Close()
+        If myRsO_AID.State = ADODB.ObjectStateEnum.adStateOpen Then myRsO_AID.Close()
 
         Exit Sub
 
@@ -190,8 +190,8 @@ errHand:
 ' Errors close what was opened here and are passed on to the caller.
 errHand:
         Dim errEx As Exception = Err.GetException()
-        If myRs1.State = 1 Then myRs1.Close()
-        If cnCode.State = 1 Then cnCode.Close()
+        If myRs1.State = ADODB.ObjectStateEnum.adStateOpen Then myRs1.Close()
+        If cnCode.State = ADODB.ObjectStateEnum.adStateOpen Then cnCode.Close()
         Throw errEx
 
     End Function
@@ -232,7 +232,7 @@ errHand:
             ' A failure in either update closes the shared connection, and the next helper that
             ' needs it reopens it with DwgDB.
             If globalDbs.State = 1 Then globalDbs.Close()
-            If cn.State = 1 Then cn.Close()
+            If cn.State = ADODB.ObjectStateEnum.adStateOpen Then cn.Close()
             Throw
         End Try
     End Sub
