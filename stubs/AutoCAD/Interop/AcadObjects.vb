@@ -101,7 +101,7 @@ Namespace Autodesk.AutoCAD.Interop.Common
                 XDataValue = Nothing
                 Return
             End If
-            XDataType = found.Select(Function(t) CShort(t.TypeCode)).ToArray()
+            XDataType = found.Select(Function(t) t.TypeCode).ToArray()
             XDataValue = found.Select(Function(t) FromTyped(t)).ToArray()
         End Sub
     End Class
