@@ -81,7 +81,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             _ModelSpaceId = AddRecord(BlockTableId, New BlockTableRecord() With {.Name = BlockTableRecord.ModelSpace})
             _PaperSpaceId = AddRecord(BlockTableId, New BlockTableRecord() With {.Name = BlockTableRecord.PaperSpace})
             MakeLayout("Model", ModelSpaceId, 0)
-            Dim l1 = MakeLayout("Layout1", PaperSpaceId, 1)
+            MakeLayout("Layout1", PaperSpaceId, 1)
             ' the paper-space overall viewport, first of Layout1's viewports
             Dim vp As New Viewport() With {.CenterPoint = New Point3d(6, 4.5, 0), .Width = 12, .Height = 9, .ViewCenter = New Point2d(6, 4.5), .ViewHeight = 9, .Number = 1, .On = True}
             vp._layer = "0"
