@@ -406,7 +406,6 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim c As New DBObjectCollection()
             Dim cuts = parameters.Select(Function(p) DistAtParam(p)).Concat({0.0, TotalLength()}).Distinct().OrderBy(Function(x) x).ToList()
             For i = 0 To cuts.Count - 2
-                Dim pl As New Polyline3d()
                 Dim pts As New List(Of Point3d) From {PointAtDist(cuts(i))}
                 Dim acc = 0.0
                 For Each s In Segs()
