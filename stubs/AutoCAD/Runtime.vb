@@ -148,13 +148,10 @@ Namespace Autodesk.AutoCAD.Runtime
                 Case AngularUnitFormat.Radians
                     Return Math.Round(deg * Math.PI / 180, precision).ToString("0." & New String("0"c, Math.Max(0, precision)), Inv).TrimEnd("."c) & "r"
                 Case AngularUnitFormat.Surveyor
-                    Dim ns = If(deg <= 180 AndAlso deg >= 0 AndAlso (deg < 180), "N", "S")
-                    Dim bearing As Double
                     If deg = 90 Then Return "E"
                     If deg = 270 Then Return "W"
                     If deg < 90 Then
-                        ns = "N" : bearing = 90 - deg
-                        Return ns & " " & Dms(bearing, precision) & " E"
+                        Return "N " & Dms(90 - deg, precision) & " E"
                     ElseIf deg < 180 Then
                         Return "N " & Dms(deg - 90, precision) & " W"
                     ElseIf deg < 270 Then
