@@ -617,8 +617,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Dim t = Me.GetType()
             While t IsNot Nothing AndAlso t IsNot GetType(Object)
                 For Each f In t.GetFields(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
-                    Dim v = f.GetValue(Me)
-                    d(f) = CopyValue(v)
+                    d(f) = CopyValue(f.GetValue(Me))
                 Next
                 t = t.BaseType
             End While
