@@ -267,8 +267,7 @@ Namespace Autodesk.AutoCAD.Interop
 
         Public ReadOnly Property Path As String
             Get
-                Dim p = IO.Path.GetDirectoryName(Doc.Name)
-                Return If(p, "")
+                Return If(IO.Path.GetDirectoryName(Doc.Name), "")
             End Get
         End Property
 
