@@ -116,8 +116,7 @@ Namespace Autodesk.AutoCAD.Geometry
             Return Me + v
         End Function
         Public Function RotateBy(angle As Double, center As Point2d) As Point2d
-            Dim v = center.GetVectorTo(Me).RotateBy(angle)
-            Return center + v
+            Return center + center.GetVectorTo(Me).RotateBy(angle)
         End Function
         Public Function IsEqualTo(p As Point2d) As Boolean
             Return GetDistanceTo(p) <= Tolerance.Global.EqualPoint
@@ -490,8 +489,7 @@ Namespace Autodesk.AutoCAD.Geometry
                 t * u.X * u.Y + s * u.Z, t * u.Y * u.Y + c, t * u.Y * u.Z - s * u.X, 0,
                 t * u.X * u.Z - s * u.Y, t * u.Y * u.Z + s * u.X, t * u.Z * u.Z + c, 0,
                 0, 0, 0, 1}
-            Dim rot = New Matrix3d(r)
-            Return Displacement(center.GetAsVector()) * rot * Displacement(-center.GetAsVector())
+            Return Displacement(center.GetAsVector()) * New Matrix3d(r) * Displacement(-center.GetAsVector())
         End Function
         Public Shared Function Mirroring(line As Line3d) As Matrix3d
             Dim p = line.PointOnLine, d = line.Direction.GetNormal()
