@@ -256,8 +256,7 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                 Case "DWGNAME"
                     Return IO.Path.GetFileName(Application.DocumentManager.MdiActiveDocument.Name)
                 Case "DWGPREFIX"
-                    Dim n = Application.DocumentManager.MdiActiveDocument.Name
-                    Dim dir = IO.Path.GetDirectoryName(n)
+                    Dim dir = IO.Path.GetDirectoryName(Application.DocumentManager.MdiActiveDocument.Name)
                     Return If(String.IsNullOrEmpty(dir), Environment.CurrentDirectory, dir) & IO.Path.DirectorySeparatorChar
                 Case "EXTMIN" : Return d.Extmin
                 Case "EXTMAX" : Return d.Extmax
