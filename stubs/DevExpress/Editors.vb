@@ -1162,8 +1162,7 @@ Namespace DevExpress.XtraEditors
                 Return GetDisplayText()
             End Get
             Set(v As String)
-                Dim k = Properties.GetKeyValueByDisplayValue(v)
-                EditValue = k
+                EditValue = Properties.GetKeyValueByDisplayValue(v)
             End Set
         End Property
         Protected Overrides Sub OnListIndexChosen(index As Integer)
