@@ -204,8 +204,7 @@ Namespace ADODB
                     k += 1
                 Loop
                 If endAt < 0 Then endAt = s.Length
-                Dim before = s.Substring(0, endAt).TrimEnd()
-                s = before & " LIMIT " & n & s.Substring(endAt)
+                s = s.Substring(0, endAt).TrimEnd() & " LIMIT " & n & s.Substring(endAt)
                 m = topRx.Match(s)
             Loop
             Return s
@@ -514,8 +513,7 @@ Namespace ADODB
                 Using cmd = cn.CreateCommand()
                     cmd.CommandText = Prepare(cn, sql)
                     If values IsNot Nothing Then BindParameters(cmd, values)
-                    Dim n = cmd.ExecuteNonQuery()
-                    Return Math.Max(n, 0)
+                    Return Math.Max(cmd.ExecuteNonQuery(), 0)
                 End Using
             Catch ex As Exception
                 Throw ProviderError(ex)
