@@ -27,7 +27,7 @@ Namespace ADODB
             End Get
         End Property
 
-        Public Sub Open(Optional ConnectionString As String = "", Optional UserID As String = "", Optional Password As String = "", Optional Options As Integer = -1)
+        Public Sub Open(Optional ConnectionString As String = "", Optional UserID As String = "", Optional Password As String = "", Optional Options As Integer = ConnectOptionEnum.adConnectUnspecified)
             If _db IsNot Nothing Then Throw SqliteBridge.AdoError("Operation is not allowed when the object is open.")
             If Not String.IsNullOrEmpty(ConnectionString) Then _cs = ConnectionString
             _db = SqliteBridge.OpenDatabase(_cs)

@@ -44,7 +44,7 @@ Namespace ADODB
             _fields = New Fields(Me)
         End Sub
 
-        Public Sub Open(Optional Source As Object = Nothing, Optional ActiveConnection As Object = Nothing, Optional CursorType As CursorTypeEnum = CursorTypeEnum.adOpenUnspecified, Optional LockType As LockTypeEnum = LockTypeEnum.adLockUnspecified, Optional Options As Integer = -1)
+        Public Sub Open(Optional Source As Object = Nothing, Optional ActiveConnection As Object = Nothing, Optional CursorType As CursorTypeEnum = CursorTypeEnum.adOpenUnspecified, Optional LockType As LockTypeEnum = LockTypeEnum.adLockUnspecified, Optional Options As Integer = CommandTypeEnum.adCmdUnspecified)
             If _open Then Throw SqliteBridge.AdoError("Operation is not allowed when the object is open.")
             Dim values As IEnumerable(Of KeyValuePair(Of String, Object)) = Nothing
             Dim sql As String
