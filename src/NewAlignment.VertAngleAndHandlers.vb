@@ -466,19 +466,19 @@ Partial Public Class NewAlignment
 
         'CALCULATION OF ARCSIN
 
-        Dim ZZZZZZZ_ As Double
+        Dim ArcSinRad As Double
 
         ' The value is the angle whose sine is horizontal over slope length; the result below is
         ' 90 minus it. For example, L = 4 and dz = 3 give a slope of 5, Asin(0.8) = 53.13 degrees
         ' and a vertical angle of 36.87.
-        ZZZZZZZ_ = ArcSin((RadiiofCurve / MidRoCYYY) * Math.Sin(RadiiofCurve_RAD))
+        ArcSinRad = ArcSin((RadiiofCurve / MidRoCYYY) * Math.Sin(RadiiofCurve_RAD))
 
-        'ZZZZZZZ_ * (180/PI)
+        'ArcSinRad * (180/PI)
 
         Dim ZXZA As Double
 
         ZXZA = 180 / 3.14159265358979
-        ZXZA = ZZZZZZZ_ * ZXZA
+        ZXZA = ArcSinRad * ZXZA
 
         'CALCULATION OF RADIIOFCURVEYYY
 
