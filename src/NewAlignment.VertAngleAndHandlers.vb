@@ -475,16 +475,16 @@ Partial Public Class NewAlignment
 
         'ArcSinRad * (180/PI)
 
-        Dim ZXZA As Double
+        Dim ArcSinDeg As Double
 
-        ZXZA = 180 / 3.14159265358979
-        ZXZA = ArcSinRad * ZXZA
+        ArcSinDeg = 180 / 3.14159265358979
+        ArcSinDeg = ArcSinRad * ArcSinDeg
 
         'CALCULATION OF RADIIOFCURVEYYY
 
         Dim RadiiofCurveYYY As Double
 
-        RadiiofCurveYYY = 180 - MidOrdigData - ZXZA
+        RadiiofCurveYYY = 180 - MidOrdigData - ArcSinDeg
 
         ' The magnitude does not depend on direction, so the sign comes from whether the end point
         ' is lower than the start.
