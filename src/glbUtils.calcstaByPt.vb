@@ -31,7 +31,7 @@ Partial Public Class glbUtils
     ''' coordinates. Z is only copied into that record, and the offset is never part of it.
     ''' </summary>
     Public Function calcstaByPt(ByRef X As Double, ByRef Y As Double, ByRef Z As Double, ByRef which As Integer, Optional ByVal ReturnStationVal As Boolean = False) As Object
-        Dim sphqq As New BSD_Station     'This structure is for return.
+        Dim rtnSta As New BSD_Station     'This structure is for return.
         ' Any runtime error, such as indexing past the last vertex, also lands at l1, which
         ' zeroes the station, slope station and offset.
         On Error GoTo l1
@@ -515,12 +515,12 @@ Partial Public Class glbUtils
             calcstaByPt = 1
             Exit Function
         Else
-            sphqq.hStation = ptStation
-            sphqq.SStation = ptSlopeSta
-            sphqq.x = X
-            sphqq.y = Y
-            sphqq.z = Z
-            calcstaByPt = sphqq
+            rtnSta.hStation = ptStation
+            rtnSta.SStation = ptSlopeSta
+            rtnSta.x = X
+            rtnSta.y = Y
+            rtnSta.z = Z
+            calcstaByPt = rtnSta
         End If
         Exit Function
 l1:
@@ -533,12 +533,12 @@ l1:
             calcstaByPt = 0
             Exit Function
         Else
-            sphqq.hStation = ptStation
-            sphqq.SStation = ptSlopeSta
-            sphqq.x = X
-            sphqq.y = Y
-            sphqq.z = Z
-            calcstaByPt = sphqq
+            rtnSta.hStation = ptStation
+            rtnSta.SStation = ptSlopeSta
+            rtnSta.x = X
+            rtnSta.y = Y
+            rtnSta.z = Z
+            calcstaByPt = rtnSta
             Exit Function
         End If
         Exit Function
