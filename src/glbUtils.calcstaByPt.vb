@@ -39,7 +39,7 @@ Partial Public Class glbUtils
         Dim numpnts, j, k As Integer
         Dim zstart, xstart, ystart, xend, yend, zend, z1, z2 As Double
         Dim sqhp, delta, deltaAhead, vertAng As Double
-        Dim rr, sphq, sthq, angPtLineInt, backAng, fwdPtAng As Object
+        Dim rr, sphq, segLen, angPtLineInt, backAng, fwdPtAng As Object
         Dim bcRadius, arcAng, backslopedist, backPtAng, virtP, ptDelta, arcDist As Object
         Dim stasm, stefm, delAcoB, offC, pterpend1, chordAng, backLen As Double
         Dim turningCrossed As Boolean
@@ -80,14 +80,14 @@ Partial Public Class glbUtils
         xypt1(1) = Y
         xypt1(2) = 0.0
         deltaAhead = 0.0
-        sthq = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
+        segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
         sqhp = Dis3D(xstart, ystart, zstart, xend, yend, zend)
         vertAng = Math.Abs(zstart - zend)
-        If sthq <> 0.0 Then
-            If Math.Abs(vertAng / sthq) > 10000000.0 Then
+        If segLen <> 0.0 Then
+            If Math.Abs(vertAng / segLen) > 10000000.0 Then
                 vertAng = 1.570796326794895
             Else
-                vertAng = Math.Atan(Math.Abs((vertAng / sthq)))
+                vertAng = Math.Atan(Math.Abs((vertAng / segLen)))
             End If
         Else
             vertAng = 0.0
@@ -125,7 +125,7 @@ Partial Public Class glbUtils
 
         'calculate nearest intersection on curve
         If Math.Abs(alignBulg(k)) > 0 Then
-            backLen = sthq
+            backLen = segLen
             xyCur(0) = alignPTs(0, k)
             xyCur(1) = alignPTs(1, k)
             xyCur(2) = 0.0
@@ -171,14 +171,14 @@ Partial Public Class glbUtils
                 xypt1(0) = X
                 xypt1(1) = Y
                 xypt1(2) = 0.0
-                sthq = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
+                segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
                 sqhp = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                 vertAng = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
-                If sthq <> 0.0 Then
-                    If Math.Abs(vertAng / sthq) > 10000000.0 Then
+                If segLen <> 0.0 Then
+                    If Math.Abs(vertAng / segLen) > 10000000.0 Then
                         vertAng = 1.570796326794895
                     Else
-                        vertAng = Math.Atan(Math.Abs((vertAng / sthq)))
+                        vertAng = Math.Atan(Math.Abs((vertAng / segLen)))
                     End If
                 Else
                     vertAng = 0.0
@@ -192,14 +192,14 @@ Partial Public Class glbUtils
                 sphq = Dis2D(xstart, ystart, X, Y)    'Point linear distance
                 angPtLineInt = sphq * Math.Cos(delta) 'point distance from start point
             Else
-                ' Keeps angPtLineInt below sthq so the arc code further down takes its
+                ' Keeps angPtLineInt below segLen so the arc code further down takes its
                 ' within-segment branch, which works from k.
-                angPtLineInt = sthq - 1.0
+                angPtLineInt = segLen - 1.0
             End If
         Else
             If which > 0 Then
                 'calculate nearest intersection
-                If which < numpnts And angPtLineInt > sthq Then
+                If which < numpnts And angPtLineInt > segLen Then
                     xyar(0) = alignPTs(0, which - 1)
                     xyar(1) = alignPTs(1, which - 1)
                     xyar(2) = 0.0
@@ -227,14 +227,14 @@ Partial Public Class glbUtils
                         xypt1(0) = X
                         xypt1(1) = Y
                         xypt1(2) = 0.0
-                        sthq = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
+                        segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
                         sqhp = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                         vertAng = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
-                        If sthq <> 0.0 Then
-                            If Math.Abs(vertAng / sthq) > 10000000.0 Then
+                        If segLen <> 0.0 Then
+                            If Math.Abs(vertAng / segLen) > 10000000.0 Then
                                 vertAng = 1.570796326794895
                             Else
-                                vertAng = Math.Atan(Math.Abs((vertAng / sthq)))
+                                vertAng = Math.Atan(Math.Abs((vertAng / segLen)))
                             End If
                         Else
                             vertAng = 0.0
@@ -280,14 +280,14 @@ Partial Public Class glbUtils
                     xypt1(0) = X
                     xypt1(1) = Y
                     xypt1(2) = 0.0
-                    sthq = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
+                    segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
                     sqhp = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                     vertAng = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
-                    If sthq <> 0.0 Then
-                        If Math.Abs(vertAng / sthq) > 10000000.0 Then
+                    If segLen <> 0.0 Then
+                        If Math.Abs(vertAng / segLen) > 10000000.0 Then
                             vertAng = 1.570796326794895
                         Else
-                            vertAng = Math.Atan(Math.Abs((vertAng / sthq)))
+                            vertAng = Math.Atan(Math.Abs((vertAng / segLen)))
                         End If
                     Else
                         vertAng = 0.0
@@ -397,7 +397,7 @@ Partial Public Class glbUtils
             End If
         Else
             'arc
-            If angPtLineInt > sthq Then
+            If angPtLineInt > segLen Then
                 'check if zeroDistPoint is beyond end of arc segment
                 If which + 1 > numpnts Then
                     GoTo l1
@@ -405,7 +405,7 @@ Partial Public Class glbUtils
                 If which - 1 < 0 Then
                     GoTo l1
                 End If
-                backLen = sthq
+                backLen = segLen
                 xyar(0) = alignPTs(0, which - 1)
                 xyar(1) = alignPTs(1, which - 1)
                 xyar(2) = 0
@@ -461,7 +461,7 @@ Partial Public Class glbUtils
                 If k - 1 < 0 Then
                     GoTo l1
                 End If
-                backLen = sthq
+                backLen = segLen
                 xyar(0) = alignPTs(0, k - 1)
                 xyar(1) = alignPTs(1, k - 1)
                 xyar(2) = 0
