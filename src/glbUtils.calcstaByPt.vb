@@ -38,7 +38,7 @@ Partial Public Class glbUtils
 
         Dim numpnts, j, k As Integer
         Dim zstart, xstart, ystart, xend, yend, zend, z1, z2 As Double
-        Dim sqhp, delta, deltaAhead, vertAng As Double
+        Dim slopeLen, delta, deltaAhead, vertAng As Double
         Dim rr, sphq, segLen, angPtLineInt, backAng, fwdPtAng As Object
         Dim bcRadius, arcAng, backslopedist, backPtAng, virtP, ptDelta, arcDist As Object
         Dim stasm, stefm, delAcoB, offC, pterpend1, chordAng, backLen As Double
@@ -81,7 +81,7 @@ Partial Public Class glbUtils
         xypt1(2) = 0.0
         deltaAhead = 0.0
         segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
-        sqhp = Dis3D(xstart, ystart, zstart, xend, yend, zend)
+        slopeLen = Dis3D(xstart, ystart, zstart, xend, yend, zend)
         vertAng = Math.Abs(zstart - zend)
         If segLen <> 0.0 Then
             If Math.Abs(vertAng / segLen) > 10000000.0 Then
@@ -118,7 +118,7 @@ Partial Public Class glbUtils
         ' restored below when the next segment proves farther from the point.
         Dim d, d1, d2, d3 As Double
         d = CDbl(sphq)
-        d1 = sqhp
+        d1 = slopeLen
         d2 = delta
         d3 = vertAng
         z2 = sphq * Math.Sin(delta)
@@ -172,7 +172,7 @@ Partial Public Class glbUtils
                 xypt1(1) = Y
                 xypt1(2) = 0.0
                 segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
-                sqhp = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
+                slopeLen = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                 vertAng = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                 If segLen <> 0.0 Then
                     If Math.Abs(vertAng / segLen) > 10000000.0 Then
@@ -228,7 +228,7 @@ Partial Public Class glbUtils
                         xypt1(1) = Y
                         xypt1(2) = 0.0
                         segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
-                        sqhp = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
+                        slopeLen = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                         vertAng = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                         If segLen <> 0.0 Then
                             If Math.Abs(vertAng / segLen) > 10000000.0 Then
@@ -281,7 +281,7 @@ Partial Public Class glbUtils
                     xypt1(1) = Y
                     xypt1(2) = 0.0
                     segLen = BSD_Cmath.Dis2D(xstart, ystart, xend, yend)     'Distance between points
-                    sqhp = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
+                    slopeLen = Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                     vertAng = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                     If segLen <> 0.0 Then
                         If Math.Abs(vertAng / segLen) > 10000000.0 Then
@@ -305,7 +305,7 @@ Partial Public Class glbUtils
                         If z2 < 1.0E-08 Then
                             If Math.Abs(z1) >= Math.Abs(z2) Then
                                 sphq = d
-                                sqhp = d1
+                                slopeLen = d1
                                 delta = d2
                                 vertAng = d3
                                 turningCrossed = True
@@ -319,7 +319,7 @@ Partial Public Class glbUtils
                         If z2 > 0.0 Then
                             If Math.Abs(z1) >= Math.Abs(z2) Then
                                 sphq = d
-                                sqhp = d1
+                                slopeLen = d1
                                 delta = d2
                                 vertAng = d3
                             Else
@@ -330,7 +330,7 @@ Partial Public Class glbUtils
                         Else
                             If Math.Abs(z1) >= Math.Abs(z2) Then
                                 sphq = d
-                                sqhp = d1
+                                slopeLen = d1
                                 delta = d2
                                 vertAng = d3
                             Else
