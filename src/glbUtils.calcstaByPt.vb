@@ -39,7 +39,7 @@ Partial Public Class glbUtils
         Dim numpnts, j, k As Integer
         Dim zstart, xstart, ystart, xend, yend, zend, z1, z2 As Double
         Dim slopeLen, delta, deltaAhead, vertAng As Double
-        Dim rr, sphq, segLen, angPtLineInt, backAng, fwdPtAng As Object
+        Dim rr, ptDist, segLen, angPtLineInt, backAng, fwdPtAng As Object
         Dim bcRadius, arcAng, backslopedist, backPtAng, virtP, ptDelta, arcDist As Object
         Dim stasm, stefm, delAcoB, offC, pterpend1, chordAng, backLen As Double
         Dim turningCrossed As Boolean
@@ -100,10 +100,10 @@ Partial Public Class glbUtils
             fwdPtAng += D2R(360)
         End If
         delta = fwdPtAng - backAng
-        sphq = Dis2D(xstart, ystart, X, Y)    'Point linear distance
+        ptDist = Dis2D(xstart, ystart, X, Y)    'Point linear distance
         ' Cosine of delta gives the distance along the segment from its start, and sine (z2
-        ' below) the perpendicular distance. Both use the point's plan distance sphq.
-        angPtLineInt = sphq * Math.Cos(delta) 'point distance from start point
+        ' below) the perpendicular distance. Both use the point's plan distance ptDist.
+        angPtLineInt = ptDist * Math.Cos(delta) 'point distance from start point
         ' deltaAhead, the deflection into the following segment, is only computed when vertex
         ' k+2 is below numpnts. Otherwise it stays zero.
         If (k + 2) < numpnts Then
@@ -117,11 +117,11 @@ Partial Public Class glbUtils
         ' Snapshot of the first segment's distance, 3D length, deflection and slope angle,
         ' restored below when the next segment proves farther from the point.
         Dim d, d1, d2, d3 As Double
-        d = CDbl(sphq)
+        d = CDbl(ptDist)
         d1 = slopeLen
         d2 = delta
         d3 = vertAng
-        z2 = sphq * Math.Sin(delta)
+        z2 = ptDist * Math.Sin(delta)
 
         'calculate nearest intersection on curve
         If Math.Abs(alignBulg(k)) > 0 Then
@@ -189,8 +189,8 @@ Partial Public Class glbUtils
                     fwdPtAng += D2R(360)
                 End If
                 delta = fwdPtAng - backAng
-                sphq = Dis2D(xstart, ystart, X, Y)    'Point linear distance
-                angPtLineInt = sphq * Math.Cos(delta) 'point distance from start point
+                ptDist = Dis2D(xstart, ystart, X, Y)    'Point linear distance
+                angPtLineInt = ptDist * Math.Cos(delta) 'point distance from start point
             Else
                 ' Keeps angPtLineInt below segLen so the arc code further down takes its
                 ' within-segment branch, which works from k.
@@ -245,8 +245,8 @@ Partial Public Class glbUtils
                             fwdPtAng += D2R(360)
                         End If
                         delta = fwdPtAng - backAng
-                        sphq = Dis2D(xstart, ystart, X, Y)    'Point linear distance
-                        angPtLineInt = sphq * Math.Cos(delta) 'point distance from start point
+                        ptDist = Dis2D(xstart, ystart, X, Y)    'Point linear distance
+                        angPtLineInt = ptDist * Math.Cos(delta) 'point distance from start point
                         ' A negative projection on the next segment, after passing the end of
                         ' the previous one, puts the point in the wedge outside the corner. j
                         ' = 1 then gives it the corner vertex's station, and its straight
@@ -298,13 +298,13 @@ Partial Public Class glbUtils
                         fwdPtAng += D2R(360)
                     End If
                     delta = fwdPtAng - backAng
-                    sphq = Dis2D(xstart, ystart, X, Y)    'Point linear distance
-                    angPtLineInt = sphq * Math.Cos(delta) 'point distance from start point
-                    z1 = sphq * Math.Sin(delta)
+                    ptDist = Dis2D(xstart, ystart, X, Y)    'Point linear distance
+                    angPtLineInt = ptDist * Math.Cos(delta) 'point distance from start point
+                    z1 = ptDist * Math.Sin(delta)
                     If deltaAhead > 0.0 Then
                         If z2 < 1.0E-08 Then
                             If Math.Abs(z1) >= Math.Abs(z2) Then
-                                sphq = d
+                                ptDist = d
                                 slopeLen = d1
                                 delta = d2
                                 vertAng = d3
@@ -318,7 +318,7 @@ Partial Public Class glbUtils
                     Else
                         If z2 > 0.0 Then
                             If Math.Abs(z1) >= Math.Abs(z2) Then
-                                sphq = d
+                                ptDist = d
                                 slopeLen = d1
                                 delta = d2
                                 vertAng = d3
@@ -329,7 +329,7 @@ Partial Public Class glbUtils
                             End If
                         Else
                             If Math.Abs(z1) >= Math.Abs(z2) Then
-                                sphq = d
+                                ptDist = d
                                 slopeLen = d1
                                 delta = d2
                                 vertAng = d3
@@ -364,9 +364,9 @@ Partial Public Class glbUtils
                 ptStation = stasm
             Else
                 If turningCrossed Then
-                    ptStation = (sphq * Math.Sin(delta)) + stasm
+                    ptStation = (ptDist * Math.Sin(delta)) + stasm
                 Else
-                    ptStation = (sphq * Math.Cos(delta)) + stasm
+                    ptStation = (ptDist * Math.Cos(delta)) + stasm
                 End If
             End If
             If j = 1 Then
@@ -375,13 +375,13 @@ Partial Public Class glbUtils
                     ptOffset = -ptOffset
                 End If
             Else
-                ptOffset = (sphq * Math.Sin(delta))
+                ptOffset = (ptDist * Math.Sin(delta))
             End If
             If vertAng <> 1.570796326794895 Then
                 ' Turns the horizontal distance along the segment into slope distance.
                 ' Example: a rise of 3 over a plan length of 4 gives a cosine of 0.8, so 8
                 ' along becomes 10.
-                delAcoB = (sphq * Math.Cos(delta)) / Math.Cos(vertAng)
+                delAcoB = (ptDist * Math.Cos(delta)) / Math.Cos(vertAng)
             Else
                 delAcoB = 0.0
             End If
