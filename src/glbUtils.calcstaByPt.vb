@@ -40,7 +40,7 @@ Partial Public Class glbUtils
         Dim zstart, xstart, ystart, xend, yend, zend, z1, z2 As Double
         Dim slopeLen, delta, deltaAhead, vertAng As Double
         Dim rr, ptDist, segLen, angPtLineInt, backAng, fwdPtAng As Object
-        Dim bcRadius, arcAng, backslopedist, backPtAng, virtP, ptDelta, arcDist As Object
+        Dim bulge, arcAng, backslopedist, backPtAng, virtP, ptDelta, arcDist As Object
         Dim stasm, stefm, delAcoB, offC, pterpend1, chordAng, backLen As Double
         Dim turningCrossed As Boolean
         ' numpnts is the highest vertex index, not a count. Zero means at most one vertex is
@@ -133,16 +133,16 @@ Partial Public Class glbUtils
             xyNext(1) = alignPTs(1, k + 1)
             xyNext(2) = 0.0
             chordAng = BSD_Acad_Utilities.AngleFromXAxis(xyCur, xyNext)
-            bcRadius = alignBulg(k)
+            bulge = alignBulg(k)
             ' The bulge is the tangent of a quarter of the swept angle, so the angle is four
             ' times its arctangent. The chord then gives the radius. Example: bulge 1 gives
             ' 180 degrees, and a 10-unit chord gives radius 5 and arc length 5π, about 15.71.
-            arcAng = 4 * Math.Atan(Math.Abs(bcRadius))
+            arcAng = 4 * Math.Atan(Math.Abs(bulge))
             rr = backLen / (2 * Math.Sin(Math.Abs(arcAng * 0.5)))
             ' R2D followed by π/180 brings the angle back to radians, so this is radius times
             ' swept angle, the arc length.
             backslopedist = rr * BSD_Cmath.R2D(Math.Abs(arcAng)) * pi / 180.0
-            If bcRadius > 0.0 Then
+            If bulge > 0.0 Then
                 ' A positive bulge puts the centre left of the chord, turned from the chord's
                 ' normal by half the swept angle, and a negative bulge mirrors it. For a half
                 ' circle the centre falls on the chord midpoint.
@@ -261,8 +261,8 @@ Partial Public Class glbUtils
         'calculate station
         stasm = alignSTAs(k)
         stefm = alignSSTAs(k)
-        bcRadius = alignBulg(k)
-        If bcRadius = 0.0 Then
+        bulge = alignBulg(k)
+        If bulge = 0.0 Then
             'line
             If Math.Abs(deltaAhead) >= 1.5707962953789685 Then
                 If which <> 0 Then
@@ -312,7 +312,7 @@ Partial Public Class glbUtils
                             Else
                                 stasm = alignSTAs(k)
                                 stefm = alignSSTAs(k)
-                                bcRadius = alignBulg(k)
+                                bulge = alignBulg(k)
                             End If
                         End If
                     Else
@@ -325,7 +325,7 @@ Partial Public Class glbUtils
                             Else
                                 stasm = alignSTAs(k)
                                 stefm = alignSSTAs(k)
-                                bcRadius = alignBulg(k)
+                                bulge = alignBulg(k)
                             End If
                         Else
                             If Math.Abs(z1) >= Math.Abs(z2) Then
@@ -417,10 +417,10 @@ Partial Public Class glbUtils
                 xyNext(2) = 0
                 backPtAng = BSD_Acad_Utilities.AngleFromXAxis(xyar, xyCur)
                 chordAng = BSD_Acad_Utilities.AngleFromXAxis(xyCur, xyNext)
-                arcAng = 4 * Math.Atan(Math.Abs(bcRadius))
+                arcAng = 4 * Math.Atan(Math.Abs(bulge))
                 rr = backLen / (2 * Math.Sin(Math.Abs(arcAng * 0.5)))
                 backslopedist = rr * BSD_Cmath.R2D(Math.Abs(arcAng)) * pi / 180.0
-                If bcRadius > 0.0 Then
+                If bulge > 0.0 Then
                     virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
                 Else
                     virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
@@ -440,7 +440,7 @@ Partial Public Class glbUtils
                 ' outside. The rules below turn that into a side depending on which way the
                 ' arc bends.
                 pterpend1 = rr - offC
-                If bcRadius > 0.0 Then
+                If bulge > 0.0 Then
                     If pterpend1 > 0.0 Then
                         ptOffset = -pterpend1
                     Else
@@ -473,10 +473,10 @@ Partial Public Class glbUtils
                 xyNext(2) = 0
                 backPtAng = BSD_Acad_Utilities.AngleFromXAxis(xyar, xyCur)
                 chordAng = BSD_Acad_Utilities.AngleFromXAxis(xyCur, xyNext)
-                arcAng = 4 * Math.Atan(Math.Abs(bcRadius))
+                arcAng = 4 * Math.Atan(Math.Abs(bulge))
                 rr = backLen / (2 * Math.Sin(Math.Abs(arcAng * 0.5)))
                 backslopedist = rr * BSD_Cmath.R2D(Math.Abs(arcAng)) * pi / 180.0
-                If bcRadius > 0.0 Then
+                If bulge > 0.0 Then
                     virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng + D2R(90) - (arcAng * 0.5), rr)
                 Else
                     virtP = BSD_Acad_Utilities.PolarPoint(xyCur, chordAng - D2R(90) + (arcAng * 0.5), rr)
@@ -492,7 +492,7 @@ Partial Public Class glbUtils
                 offC = CDbl(BSD_Cmath.Dis2D(virtP(0), virtP(1), X, Y))
 
                 pterpend1 = rr - offC
-                If bcRadius < 0.0 Then
+                If bulge < 0.0 Then
                     If pterpend1 > 0.0 Then
                         ptOffset = pterpend1
                     Else
