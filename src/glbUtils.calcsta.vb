@@ -13,7 +13,7 @@ Partial Public Class glbUtils
         ' the outputs and reports failure.
         On Error GoTo L1
         Dim h As Integer = 0
-        Dim AT0, AT, GT0, GT, BT0, BT As Double
+        Dim xstart, xend, ystart, yend, zstart, zend As Double
         Dim N, Ang1, Ang2, dx, l, ca, a As Object
         Dim dy, dz, hyp, X_SL, temp_Csta, calc_sta As Double
         Dim Teta1, bulge, curveDelta, radius, arcLen, backAng, ptCenter As Object
@@ -36,32 +36,32 @@ Partial Public Class glbUtils
         ' h is the start vertex of the segment used. For which > 0 the segment ends at which, and
         ' for 0 it is the first segment.
         If which <> 0 Then
-            AT0 = alignPTs(0, which - 1)
-            GT0 = alignPTs(1, which - 1)
-            BT0 = alignPTs(2, which - 1)
-            AT = alignPTs(0, which)
-            GT = alignPTs(1, which)
-            BT = alignPTs(2, which)
+            xstart = alignPTs(0, which - 1)
+            ystart = alignPTs(1, which - 1)
+            zstart = alignPTs(2, which - 1)
+            xend = alignPTs(0, which)
+            yend = alignPTs(1, which)
+            zend = alignPTs(2, which)
             h = which - 1
         Else
-            AT0 = alignPTs(0, which)
-            GT0 = alignPTs(1, which)
-            BT0 = alignPTs(2, which)
-            AT = alignPTs(0, which + 1)
-            GT = alignPTs(1, which + 1)
-            BT = alignPTs(2, which + 1)
+            xstart = alignPTs(0, which)
+            ystart = alignPTs(1, which)
+            zstart = alignPTs(2, which)
+            xend = alignPTs(0, which + 1)
+            yend = alignPTs(1, which + 1)
+            zend = alignPTs(2, which + 1)
             h = which
         End If
 
-        pt1(0) = AT0 : pt1(1) = GT0 : pt1(2) = 0
-        pt2(0) = AT : pt2(1) = GT : pt2(2) = 0
+        pt1(0) = xstart : pt1(1) = ystart : pt1(2) = 0
+        pt2(0) = xend : pt2(1) = yend : pt2(2) = 0
         pt3(0) = X : pt3(1) = Y : pt3(2) = 0
 
-        N = TORRAVIO_Cmath.Dis2D(AT0, GT0, AT, GT)
-        dz = TORRAVIO_Cmath.Dis3D(AT0, GT0, BT0, AT, GT, BT)
+        N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
+        dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, zstart, xend, yend, zend)
         ' tempRad is the grade angle atan(rise/run). A ratio above 1e7 is pinned to π/2, and a
         ' zero plan length gives 0.
-        hyp = Math.Abs(BT0 - BT)
+        hyp = Math.Abs(zstart - zend)
         If (N) <> 0.0 Then
             a = Math.Abs(hyp / N)
             If a > 10000000.0 Then
@@ -78,7 +78,7 @@ Partial Public Class glbUtils
         ' Example: l 10 and delta 30° give 8.66 along and 5 across. Points left of travel come out
         ' negative.
         delta = Ang1 - Ang2
-        l = TORRAVIO_Cmath.Dis2D(AT0, GT0, X, Y)
+        l = TORRAVIO_Cmath.Dis2D(xstart, ystart, X, Y)
         ca = l * Math.Cos(delta)
 
         ''for offset determination adjust station azimuth because it could be radial station to radial station. May not be 90-deg to this azimuth
@@ -131,16 +131,16 @@ Partial Public Class glbUtils
             ' The arc distance to the point's radial is longer than the arc, so the point lies
             ' beyond the curve end and the next segment is used instead.
             If dx > arcLen Then
-                AT0 = alignPTs(0, which)
-                GT0 = alignPTs(1, which)
-                AT = alignPTs(0, which + 1)
-                GT = alignPTs(1, which + 1)
+                xstart = alignPTs(0, which)
+                ystart = alignPTs(1, which)
+                xend = alignPTs(0, which + 1)
+                yend = alignPTs(1, which + 1)
                 h = which
-                pt1(0) = AT0 : pt1(1) = GT0 : pt1(2) = 0
-                pt2(0) = AT : pt2(1) = GT : pt2(2) = 0
+                pt1(0) = xstart : pt1(1) = ystart : pt1(2) = 0
+                pt2(0) = xend : pt2(1) = yend : pt2(2) = 0
                 pt3(0) = X : pt3(1) = Y : pt3(2) = 0
-                N = TORRAVIO_Cmath.Dis2D(AT0, GT0, AT, GT)
-                dz = TORRAVIO_Cmath.Dis3D(AT0, GT0, alignPTs(2, which), AT, GT, alignPTs(2, which + 1))
+                N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
+                dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                 hyp = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                 If (N) <> 0.0 Then
                     a = Math.Abs(hyp / N)
@@ -155,7 +155,7 @@ Partial Public Class glbUtils
                 Ang1 = TORRAVIO_Acad_Utilities.AngleFromXAxis(pt1, pt2)
                 Ang2 = TORRAVIO_Acad_Utilities.AngleFromXAxis(pt1, pt3)
                 delta = Ang1 - Ang2
-                l = TORRAVIO_Cmath.Dis2D(AT0, GT0, X, Y)
+                l = TORRAVIO_Cmath.Dis2D(xstart, ystart, X, Y)
                 ca = l * Math.Cos(delta)
             Else
                 ' Setting ca below N makes the later "ca > N" test fail, so a point within the arc
@@ -182,17 +182,17 @@ Partial Public Class glbUtils
                     backAng = TORRAVIO_Acad_Utilities.AngleFromXAxis(ptBC, ptPC)
                     chordAng = TORRAVIO_Acad_Utilities.AngleFromXAxis(ptPC, ptEC)
                     If which <> 0 Then
-                        AT0 = alignPTs(0, which)
-                        GT0 = alignPTs(1, which)
-                        AT = alignPTs(0, which + 1)
-                        GT = alignPTs(1, which + 1)
+                        xstart = alignPTs(0, which)
+                        ystart = alignPTs(1, which)
+                        xend = alignPTs(0, which + 1)
+                        yend = alignPTs(1, which + 1)
 
                         h = which
-                        pt1(0) = AT0 : pt1(1) = GT0 : pt1(2) = 0
-                        pt2(0) = AT : pt2(1) = GT : pt2(2) = 0
+                        pt1(0) = xstart : pt1(1) = ystart : pt1(2) = 0
+                        pt2(0) = xend : pt2(1) = yend : pt2(2) = 0
                         pt3(0) = X : pt3(1) = Y : pt3(2) = 0
-                        N = TORRAVIO_Cmath.Dis2D(AT0, GT0, AT, GT)
-                        dz = TORRAVIO_Cmath.Dis3D(AT0, GT0, alignPTs(2, which), AT, GT, alignPTs(2, which + 1))
+                        N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
+                        dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                         hyp = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                         If (N) <> 0.0 Then
                             a = Math.Abs(hyp / N)
@@ -207,7 +207,7 @@ Partial Public Class glbUtils
                         Ang1 = TORRAVIO_Acad_Utilities.AngleFromXAxis(pt1, pt2)
                         Ang2 = TORRAVIO_Acad_Utilities.AngleFromXAxis(pt1, pt3)
                         delta = Ang1 - Ang2
-                        l = TORRAVIO_Cmath.Dis2D(AT0, GT0, X, Y)
+                        l = TORRAVIO_Cmath.Dis2D(xstart, ystart, X, Y)
                         ca = l * Math.Cos(delta)
                         If ca < 0 Then i = 1
                     End If
@@ -227,16 +227,16 @@ Partial Public Class glbUtils
                     ' is also measured against segment which..which+1. If that gives an equal or
                     ' larger perpendicular distance, the first-segment values saved before the
                     ' curve test are restored.
-                    AT0 = alignPTs(0, which)
-                    GT0 = alignPTs(1, which)
-                    AT = alignPTs(0, which + 1)
-                    GT = alignPTs(1, which + 1)
+                    xstart = alignPTs(0, which)
+                    ystart = alignPTs(1, which)
+                    xend = alignPTs(0, which + 1)
+                    yend = alignPTs(1, which + 1)
                     h = which
-                    pt1(0) = AT0 : pt1(1) = GT0 : pt1(2) = 0
-                    pt2(0) = AT : pt2(1) = GT : pt2(2) = 0
+                    pt1(0) = xstart : pt1(1) = ystart : pt1(2) = 0
+                    pt2(0) = xend : pt2(1) = yend : pt2(2) = 0
                     pt3(0) = X : pt3(1) = Y : pt3(2) = 0
-                    N = TORRAVIO_Cmath.Dis2D(AT0, GT0, AT, GT)
-                    dz = TORRAVIO_Cmath.Dis3D(AT0, GT0, alignPTs(2, which), AT, GT, alignPTs(2, which + 1))
+                    N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
+                    dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                     hyp = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                     Dim same As Boolean = False
                     If (N) <> 0.0 Then
@@ -252,7 +252,7 @@ Partial Public Class glbUtils
                     Ang1 = TORRAVIO_Acad_Utilities.AngleFromXAxis(pt1, pt2)
                     Ang2 = TORRAVIO_Acad_Utilities.AngleFromXAxis(pt1, pt3)
                     delta = Ang1 - Ang2
-                    l = TORRAVIO_Cmath.Dis2D(AT0, GT0, X, Y)
+                    l = TORRAVIO_Cmath.Dis2D(xstart, ystart, X, Y)
                     ca = l * Math.Cos(delta)
                     dy = l * Math.Sin(delta)
 
