@@ -15,7 +15,7 @@ Partial Public Class glbUtils
         Dim h As Integer = 0
         Dim xstart, xend, ystart, yend, zstart, zend As Double
         Dim N, Ang1, Ang2, dx, l, ca, a As Object
-        Dim dy, dz, hyp, X_SL, temp_Csta, calc_sta As Double
+        Dim dy, dz, deltaz, X_SL, temp_Csta, calc_sta As Double
         Dim Teta1, bulge, curveDelta, radius, arcLen, backAng, ptCenter As Object
         Dim PTter99, chordAng, centerDist, dist, X9 As Double
         Dim tempRad, CheckVal As Double
@@ -61,9 +61,9 @@ Partial Public Class glbUtils
         dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, zstart, xend, yend, zend)
         ' tempRad is the grade angle atan(rise/run). A ratio above 1e7 is pinned to π/2, and a
         ' zero plan length gives 0.
-        hyp = Math.Abs(zstart - zend)
+        deltaz = Math.Abs(zstart - zend)
         If (N) <> 0.0 Then
-            a = Math.Abs(hyp / N)
+            a = Math.Abs(deltaz / N)
             If a > 10000000.0 Then
                 tempRad = 1.570796326794895
             Else
@@ -141,9 +141,9 @@ Partial Public Class glbUtils
                 pt3(0) = X : pt3(1) = Y : pt3(2) = 0
                 N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
                 dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
-                hyp = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
+                deltaz = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                 If (N) <> 0.0 Then
-                    a = Math.Abs(hyp / N)
+                    a = Math.Abs(deltaz / N)
                     If a > 10000000.0 Then
                         tempRad = 1.570796326794895
                     Else
@@ -193,9 +193,9 @@ Partial Public Class glbUtils
                         pt3(0) = X : pt3(1) = Y : pt3(2) = 0
                         N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
                         dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
-                        hyp = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
+                        deltaz = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                         If (N) <> 0.0 Then
-                            a = Math.Abs(hyp / N)
+                            a = Math.Abs(deltaz / N)
                             If a > 10000000.0 Then
                                 tempRad = 1.570796326794895
                             Else
@@ -237,10 +237,10 @@ Partial Public Class glbUtils
                     pt3(0) = X : pt3(1) = Y : pt3(2) = 0
                     N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
                     dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
-                    hyp = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
+                    deltaz = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                     Dim same As Boolean = False
                     If (N) <> 0.0 Then
-                        a = Math.Abs(hyp / N)
+                        a = Math.Abs(deltaz / N)
                         If a > 10000000.0 Then
                             tempRad = 1.570796326794895
                         Else
