@@ -15,7 +15,7 @@ Partial Public Class glbUtils
         Dim h As Integer = 0
         Dim xstart, xend, ystart, yend, zstart, zend As Double
         Dim N, Ang1, Ang2, dx, l, ca, a As Object
-        Dim dy, dz, deltaz, X_SL, temp_Csta, calc_sta As Double
+        Dim dy, slopeLen, deltaz, X_SL, temp_Csta, calc_sta As Double
         Dim Teta1, bulge, curveDelta, radius, arcLen, backAng, ptCenter As Object
         Dim PTter99, chordAng, centerDist, dist, X9 As Double
         Dim tempRad, CheckVal As Double
@@ -58,7 +58,7 @@ Partial Public Class glbUtils
         pt3(0) = X : pt3(1) = Y : pt3(2) = 0
 
         N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
-        dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, zstart, xend, yend, zend)
+        slopeLen = TORRAVIO_Cmath.Dis3D(xstart, ystart, zstart, xend, yend, zend)
         ' tempRad is the grade angle atan(rise/run). A ratio above 1e7 is pinned to π/2, and a
         ' zero plan length gives 0.
         deltaz = Math.Abs(zstart - zend)
@@ -98,7 +98,7 @@ Partial Public Class glbUtils
         ' The first-segment measurements are kept so a later branch can fall back to them. X9 is
         ' the signed perpendicular distance from that segment.
         tempDist = l
-        tempStation = dz
+        tempStation = slopeLen
         tempAngle = delta
         tempCenter = tempRad
         X9 = l * Math.Sin(delta)
@@ -140,7 +140,7 @@ Partial Public Class glbUtils
                 pt2(0) = xend : pt2(1) = yend : pt2(2) = 0
                 pt3(0) = X : pt3(1) = Y : pt3(2) = 0
                 N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
-                dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
+                slopeLen = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                 deltaz = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                 If (N) <> 0.0 Then
                     a = Math.Abs(deltaz / N)
@@ -192,7 +192,7 @@ Partial Public Class glbUtils
                         pt2(0) = xend : pt2(1) = yend : pt2(2) = 0
                         pt3(0) = X : pt3(1) = Y : pt3(2) = 0
                         N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
-                        dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
+                        slopeLen = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                         deltaz = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                         If (N) <> 0.0 Then
                             a = Math.Abs(deltaz / N)
@@ -236,7 +236,7 @@ Partial Public Class glbUtils
                     pt2(0) = xend : pt2(1) = yend : pt2(2) = 0
                     pt3(0) = X : pt3(1) = Y : pt3(2) = 0
                     N = TORRAVIO_Cmath.Dis2D(xstart, ystart, xend, yend)
-                    dz = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
+                    slopeLen = TORRAVIO_Cmath.Dis3D(xstart, ystart, alignPTs(2, which), xend, yend, alignPTs(2, which + 1))
                     deltaz = Math.Abs(alignPTs(2, which) - alignPTs(2, which + 1))
                     Dim same As Boolean = False
                     If (N) <> 0.0 Then
@@ -261,7 +261,7 @@ Partial Public Class glbUtils
                             ''solves for when point is on the second alignment (2-3) near pt 3, but lists the station as 1-2
                             If Math.Abs(dy) >= Math.Abs(X9) Then
                                 l = tempDist
-                                dz = tempStation
+                                slopeLen = tempStation
                                 delta = tempAngle
                                 tempRad = tempCenter
                                 same = True
@@ -274,7 +274,7 @@ Partial Public Class glbUtils
                     Else
                         If Math.Abs(dy) >= Math.Abs(X9) Then
                             l = tempDist
-                            dz = tempStation
+                            slopeLen = tempStation
                             delta = tempAngle
                             tempRad = tempCenter
                         Else
