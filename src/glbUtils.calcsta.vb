@@ -17,7 +17,7 @@ Partial Public Class glbUtils
         Dim N, Ang1, Ang2, dx, l, ca, a As Object
         Dim dy, slopeLen, deltaz, X_SL, temp_Csta, calc_sta As Double
         Dim Teta1, bulge, curveDelta, radius, arcLen, backAng, ptCenter As Object
-        Dim PTter99, chordAng, centerDist, dist, X9 As Double
+        Dim chordLen, chordAng, centerDist, dist, X9 As Double
         Dim tempRad, CheckVal As Double
         Dim pt1(2), pt2(2), pt3(2), pt4(2) As Double
         Dim ptBC(2), ptPC(2), ptEC(2) As Double
@@ -104,7 +104,7 @@ Partial Public Class glbUtils
         X9 = l * Math.Sin(delta)
         If (Math.Abs(alignBulg(h)) > 0) Then
             ''This means the point is on a curve.
-            PTter99 = N
+            chordLen = N
             ptPC(0) = alignPTs(0, h) : ptPC(1) = alignPTs(1, h) : ptPC(2) = 0
             ptEC(0) = alignPTs(0, h + 1) : ptEC(1) = alignPTs(1, h + 1) : ptEC(2) = 0
             chordAng = TORRAVIO_Acad_Utilities.AngleFromXAxis(ptPC, ptEC)
@@ -112,7 +112,7 @@ Partial Public Class glbUtils
             ' The bulge is tan(Δ/4), so Δ = 4·atan|bulge|, and radius = chord/(2·sin(Δ/2)).
             ' Example: bulge 1 on a 100 chord gives Δ = π and radius 50.
             curveDelta = 4 * Math.Atan(Math.Abs(bulge))
-            radius = PTter99 / (2 * Math.Sin(Math.Abs(curveDelta * 0.5)))
+            radius = chordLen / (2 * Math.Sin(Math.Abs(curveDelta * 0.5)))
             ' R2D followed by ·π/180 converts back to radians, so arcLen = R·Δ. Example: 50·π ≈
             ' 157.08.
             arcLen = radius * TORRAVIO_Cmath.R2D(Math.Abs(curveDelta)) * pi / 180
@@ -344,7 +344,7 @@ Partial Public Class glbUtils
                 ' Together with the line above, a vertex must exist on each side of which. At
                 ' either end of the alignment the call fails through L1.
                 If (which - 1) < 0 Then GoTo L1
-                PTter99 = N
+                chordLen = N
 
                 'ptBC = bc
                 ptBC(0) = alignPTs(0, which - 1)
@@ -361,7 +361,7 @@ Partial Public Class glbUtils
                 backAng = TORRAVIO_Acad_Utilities.AngleFromXAxis(ptBC, ptPC)
                 chordAng = TORRAVIO_Acad_Utilities.AngleFromXAxis(ptPC, ptEC)
                 curveDelta = 4 * Math.Atan(Math.Abs(bulge))
-                radius = PTter99 / (2 * Math.Sin(Math.Abs(curveDelta * 0.5)))
+                radius = chordLen / (2 * Math.Sin(Math.Abs(curveDelta * 0.5)))
                 arcLen = radius * TORRAVIO_Cmath.R2D(Math.Abs(curveDelta)) * pi / 180
 
                 If bulge > 0.0 Then
@@ -397,7 +397,7 @@ Partial Public Class glbUtils
                 ' The same end checks apply around h.
                 If (h + 1) > j Then GoTo L1
                 If (h - 1) < 0 Then GoTo L1
-                PTter99 = N
+                chordLen = N
 
                 'ptBC = bc
                 ptBC(0) = alignPTs(0, h - 1)
@@ -414,7 +414,7 @@ Partial Public Class glbUtils
                 backAng = TORRAVIO_Acad_Utilities.AngleFromXAxis(ptBC, ptPC)
                 chordAng = TORRAVIO_Acad_Utilities.AngleFromXAxis(ptPC, ptEC)
                 curveDelta = 4 * Math.Atan(Math.Abs(bulge))
-                radius = PTter99 / (2 * Math.Sin(Math.Abs(curveDelta * 0.5)))
+                radius = chordLen / (2 * Math.Sin(Math.Abs(curveDelta * 0.5)))
                 arcLen = radius * TORRAVIO_Cmath.R2D(Math.Abs(curveDelta)) * pi / 180
 
                 If bulge > 0.0 Then
