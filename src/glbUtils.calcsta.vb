@@ -17,7 +17,7 @@ Partial Public Class glbUtils
         Dim N, Ang1, Ang2, dx, l, ca, a As Object
         Dim dy, slopeLen, deltaz, X_SL, temp_Csta, calc_sta As Double
         Dim Teta1, bulge, curveDelta, radius, arcLen, backAng, ptCenter As Object
-        Dim chordLen, chordAng, centerDist, dist, X9 As Double
+        Dim chordLen, chordAng, centerDist, dist, firstOffset As Double
         Dim tempRad, CheckVal As Double
         Dim pt1(2), pt2(2), pt3(2), pt4(2) As Double
         Dim ptBC(2), ptPC(2), ptEC(2) As Double
@@ -95,13 +95,13 @@ Partial Public Class glbUtils
             tm = TORRAVIO_Cmath.CalcDelta(Ang1, CheckVal, False)
         End If
 
-        ' The first-segment measurements are kept so a later branch can fall back to them. X9 is
+        ' The first-segment measurements are kept so a later branch can fall back to them. firstOffset is
         ' the signed perpendicular distance from that segment.
         tempDist = l
         tempStation = slopeLen
         tempAngle = delta
         tempCenter = tempRad
-        X9 = l * Math.Sin(delta)
+        firstOffset = l * Math.Sin(delta)
         If (Math.Abs(alignBulg(h)) > 0) Then
             ''This means the point is on a curve.
             chordLen = N
@@ -257,9 +257,9 @@ Partial Public Class glbUtils
                     dy = l * Math.Sin(delta)
 
                     If tm > 0 Then ''pt3-4 is radial, meaning bearings 4-5 and 5-6 are different
-                        If X9 < 0.00000001 Then
+                        If firstOffset < 0.00000001 Then
                             ''solves for when point is on the second alignment (2-3) near pt 3, but lists the station as 1-2
-                            If Math.Abs(dy) >= Math.Abs(X9) Then
+                            If Math.Abs(dy) >= Math.Abs(firstOffset) Then
                                 l = tempDist
                                 slopeLen = tempStation
                                 delta = tempAngle
@@ -272,7 +272,7 @@ Partial Public Class glbUtils
                             End If
                         End If
                     Else
-                        If Math.Abs(dy) >= Math.Abs(X9) Then
+                        If Math.Abs(dy) >= Math.Abs(firstOffset) Then
                             l = tempDist
                             slopeLen = tempStation
                             delta = tempAngle
@@ -288,12 +288,12 @@ Partial Public Class glbUtils
                 ''removes the blinking of the selected point when moving along the button edge
                 If i = 1 Then
                     If tm > 0 Then
-                        If X9 > 0 Then
+                        If firstOffset > 0 Then
                             delta = TORRAVIO_Cmath.D2R(90)
                         Else
                         End If
                     Else
-                        If X9 > 0 Then
+                        If firstOffset > 0 Then
                         Else
                             delta = TORRAVIO_Cmath.D2R(90)
                         End If
@@ -308,7 +308,7 @@ Partial Public Class glbUtils
                 ' dy is only set in the near-perpendicular branch above and otherwise stays 0, so
                 ' the subtracting form only applies there. Example: calc_sta 1000, l 20, delta 0.2
                 ' gives 1000 + 19.6 = 1019.6 on the normal path.
-                If X9 > 0 And dy > 0 Then
+                If firstOffset > 0 And dy > 0 Then
                     ptStation = calc_sta - (l * Math.Cos(delta))
                 Else
                     ptStation = (l * Math.Cos(delta)) + calc_sta
@@ -332,7 +332,7 @@ Partial Public Class glbUtils
             End If
             ptSlopeSta = temp_Csta + X_SL
             ''assume backside. Assume point is in the second quad of the circle, if pt is before verticle points on circle then it is assumed to be on the vertical side of the circle.
-            If Ang1 > 4.712364 And Ang1 < 6.283152 And (Ang2 >= 0 And Ang2 < 1.570788) And Math.Abs(dy) <= Math.Abs(X9) Then
+            If Ang1 > 4.712364 And Ang1 < 6.283152 And (Ang2 >= 0 And Ang2 < 1.570788) And Math.Abs(dy) <= Math.Abs(firstOffset) Then
                 ptOffset = l * Math.Sin(-(Ang2 + 6.283152 - Ang1))
             End If
         Else
