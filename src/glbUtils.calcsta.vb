@@ -23,7 +23,7 @@ Partial Public Class glbUtils
         Dim ptBC(2), ptPC(2), ptEC(2) As Double
         Dim i, j As Integer
         Dim tempDist, tempAngle, tempCenter, tempStation As Double
-        Dim pt3_4, pt4_5, nextZ, delta As Double
+        Dim nextX, nextY, nextZ, delta As Double
         Dim tm As Double = 0
 
         ' A single-column alignPTs is treated as not loaded and is re-read before use.
@@ -85,11 +85,11 @@ Partial Public Class glbUtils
         If h + 2 <= j Then
             ' tm is the deflection from this segment to the next one. It stays 0 when no vertex
             ' follows.
-            pt3_4 = alignPTs(0, h + 2)
-            pt4_5 = alignPTs(1, h + 2)
+            nextX = alignPTs(0, h + 2)
+            nextY = alignPTs(1, h + 2)
             nextZ = alignPTs(2, h + 2)
 
-            pt4(0) = pt3_4 : pt4(1) = pt4_5 : pt4(2) = 0
+            pt4(0) = nextX : pt4(1) = nextY : pt4(2) = 0
             CheckVal = TORRAVIO_Acad_Utilities.AngleFromXAxis(pt2, pt4)
 
             tm = TORRAVIO_Cmath.CalcDelta(Ang1, CheckVal, False)
