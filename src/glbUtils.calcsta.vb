@@ -22,7 +22,7 @@ Partial Public Class glbUtils
         Dim pt1(2), pt2(2), pt3(2), pt4(2) As Double
         Dim ptBC(2), ptPC(2), ptEC(2) As Double
         Dim i, j As Integer
-        Dim tempDist, tempAngle, tempCenter, tempStation As Double
+        Dim tempDist, tempAngle, tempCenter, tempSlopeLen As Double
         Dim nextX, nextY, nextZ, delta As Double
         Dim tm As Double = 0
 
@@ -98,7 +98,7 @@ Partial Public Class glbUtils
         ' The first-segment measurements are kept so a later branch can fall back to them. firstOffset is
         ' the signed perpendicular distance from that segment.
         tempDist = l
-        tempStation = slopeLen
+        tempSlopeLen = slopeLen
         tempAngle = delta
         tempCenter = tempRad
         firstOffset = l * Math.Sin(delta)
@@ -261,7 +261,7 @@ Partial Public Class glbUtils
                             ''solves for when point is on the second alignment (2-3) near pt 3, but lists the station as 1-2
                             If Math.Abs(dy) >= Math.Abs(firstOffset) Then
                                 l = tempDist
-                                slopeLen = tempStation
+                                slopeLen = tempSlopeLen
                                 delta = tempAngle
                                 tempRad = tempCenter
                                 same = True
@@ -274,7 +274,7 @@ Partial Public Class glbUtils
                     Else
                         If Math.Abs(dy) >= Math.Abs(firstOffset) Then
                             l = tempDist
-                            slopeLen = tempStation
+                            slopeLen = tempSlopeLen
                             delta = tempAngle
                             tempRad = tempCenter
                         Else
