@@ -22,7 +22,7 @@ Partial Public Class glbUtils
         Dim pt1(2), pt2(2), pt3(2), pt4(2) As Double
         Dim ptBC(2), ptPC(2), ptEC(2) As Double
         Dim i, j As Integer
-        Dim tempDist, tempAngle, tempCenter, tempSlopeLen As Double
+        Dim tempDist, tempAngle, tempGrade, tempSlopeLen As Double
         Dim nextX, nextY, nextZ, delta As Double
         Dim tm As Double = 0
 
@@ -100,7 +100,7 @@ Partial Public Class glbUtils
         tempDist = l
         tempSlopeLen = slopeLen
         tempAngle = delta
-        tempCenter = tempRad
+        tempGrade = tempRad
         firstOffset = l * Math.Sin(delta)
         If (Math.Abs(alignBulg(h)) > 0) Then
             ''This means the point is on a curve.
@@ -263,7 +263,7 @@ Partial Public Class glbUtils
                                 l = tempDist
                                 slopeLen = tempSlopeLen
                                 delta = tempAngle
-                                tempRad = tempCenter
+                                tempRad = tempGrade
                                 same = True
                             Else
                                 calc_sta = alignSTAs(h)
@@ -276,7 +276,7 @@ Partial Public Class glbUtils
                             l = tempDist
                             slopeLen = tempSlopeLen
                             delta = tempAngle
-                            tempRad = tempCenter
+                            tempRad = tempGrade
                         Else
                             calc_sta = alignSTAs(h)
                             X_SL = alignSSTAs(h)
