@@ -63,7 +63,7 @@ Partial Public Class glbDraw
         Dim retPt As Object
 
         Dim bubbleSymbolIndex As Integer
-        Dim Symbols(), sss As String
+        Dim Symbols(), SymName As String
         Dim holdSymFile, holdSym As String
         Dim symdims As String
         Dim XDataType(3) As Short
@@ -459,7 +459,7 @@ Partial Public Class glbDraw
             ' name, with ".dwg" added at insertion.
             If Len(SymbolFile) > 1 Then
                 Symbols = Split(SymbolFile, "|")
-                sss = Symbols(0)
+                SymName = Symbols(0)
                 holdSym = Symbols(1)
                 symdims = Symbols(3)
             End If
@@ -478,7 +478,7 @@ Partial Public Class glbDraw
                 pntarr(1) = retPt(1) + YDist * SF / 2
             End If
             pntarr(2) = 0
-            InsertPSSymbol(sss & ".dwg", pntarr, SF * symScale, holdSym, XDataType, XDataValue, "")
+            InsertPSSymbol(SymName & ".dwg", pntarr, SF * symScale, holdSym, XDataType, XDataValue, "")
 
             txt = Format$(Ang, AngleStr)
             ' "%%d" is the AutoCAD control code for the degree sign, so 12.345 with "##0.00" shows
