@@ -474,9 +474,7 @@ Partial Public Class glbDraw
 					' The first "d" or "D" that directly follows a digit becomes "%%d", the
 					' AutoCAD degree symbol. For example, 45d30' becomes 45%%d30'.
 					If System.Text.RegularExpressions.Regex.IsMatch(CStr(bnStext), "[0-9][dD]") Then
-						Dim sCalc As Object = bnStext
-
-						bnStext = New System.Text.RegularExpressions.Regex("(?<=[0-9])[dD]").Replace(CType(sCalc, String), "%%d", 1)
+						bnStext = New System.Text.RegularExpressions.Regex("(?<=[0-9])[dD]").Replace(CStr(bnStext), "%%d", 1)
 					End If
 					If bIncludeDEFCOL = False Then
 						If InStr(1, bnStext, "STA", CompareMethod.Text) = 0 Then
