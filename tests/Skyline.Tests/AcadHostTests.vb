@@ -29,7 +29,7 @@ Public Class AcadHostTests
 
     ' Tags entities the way Skyline does (registers the application, writes app + three values).
     Private Shared Function Tag(app As String, ParamArray ids As ObjectId()) As Boolean
-        Return Global.Skyline.BSD_Acad_Utilities.SetXdata_NET(New Short() {1001, 1000, 1000, 1000}, New Object() {app, "1", "T", "130130"}, New ObjectIdCollection(ids))
+        Return Global.Skyline.BSD_Acad_Utilities.SetXdata_NET(New Short() {DxfCode.ExtendedDataRegAppName, DxfCode.ExtendedDataAsciiString, DxfCode.ExtendedDataAsciiString, DxfCode.ExtendedDataAsciiString}, New Object() {app, "1", "T", "130130"}, New ObjectIdCollection(ids))
     End Function
 
     Private Shared Function LastLine() As String
@@ -88,8 +88,8 @@ Public Class AcadHostTests
         Global.Skyline.BSD_Acad_Utilities.AddRegAppTableRec(LdApp)
         Dim doc = Core.Application.DocumentManager.MdiActiveDocument
         Using tr = doc.TransactionManager.StartTransaction()
-            tr.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer(New TypedValue(1001, LdApp), New TypedValue(1000, "1"),
-                New TypedValue(1000, "T"), New TypedValue(1000, "130130"), New TypedValue(1000, "Creek crossing"))
+            tr.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer(New TypedValue(DxfCode.ExtendedDataRegAppName, LdApp), New TypedValue(DxfCode.ExtendedDataAsciiString, "1"),
+                New TypedValue(DxfCode.ExtendedDataAsciiString, "T"), New TypedValue(DxfCode.ExtendedDataAsciiString, "130130"), New TypedValue(DxfCode.ExtendedDataAsciiString, "Creek crossing"))
             tr.Commit()
         End Using
 

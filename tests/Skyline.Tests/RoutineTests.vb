@@ -229,7 +229,7 @@ Public Class RoutineTests
                 rat.Add(r)
                 tr.AddNewlyCreatedDBObject(r, True)
             End If
-            tr.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer({New TypedValue(1001, app)}.Concat(If(values.Length = 0, {"1"}, values).Select(Function(v) New TypedValue(1000, v))).ToArray())
+            tr.GetObject(id, OpenMode.ForWrite).XData = New ResultBuffer({New TypedValue(DxfCode.ExtendedDataRegAppName, app)}.Concat(If(values.Length = 0, {"1"}, values).Select(Function(v) New TypedValue(DxfCode.ExtendedDataAsciiString, v))).ToArray())
             tr.Commit()
         End Using
     End Sub
