@@ -102,7 +102,7 @@ Public Class CenterlineTests
 
     Private Shared Sub CloseDb()
         Dim db = CType(G("globalDbs"), ADODB.Connection)
-        If db.State <> 0 Then db.Close()
+        If db.State <> ADODB.ObjectStateEnum.adStateClosed Then db.Close()
     End Sub
 
     Private Shared Function Ctl(Of T As Control)(owner As Control, name As String) As T

@@ -57,7 +57,7 @@ Public Class DataTests
         MakeSeed(Path.Combine(_dir, "Skyline.mdb"))
         ' The string classMain.InitSkyline builds for an Access seed (it appends "\" to DbaseDir).
         _cs = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/\Skyline.mdb;Persist Security Info=False;"
-        If Db.State <> 0 Then Db.Close()
+        If Db.State <> ADODB.ObjectStateEnum.adStateClosed Then Db.Close()
         G("ConnectionType") = Skyline.BSD_DataTypes.ConnectionType.MSAccess
         G("AlignDB") = _cs
         G("SeedDB") = _cs
@@ -66,7 +66,7 @@ Public Class DataTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Db.State <> 0 Then Db.Close()
+        If Db.State <> ADODB.ObjectStateEnum.adStateClosed Then Db.Close()
         G("DwgDB") = ""
         G("AlignDB") = ""
         G("SeedDB") = ""
@@ -77,7 +77,7 @@ Public Class DataTests
     End Sub
 
     Private Function Rs(sql As String) As ADODB.Recordset
-        If Db.State = 0 Then Db.Open(CStr(G("DwgDB")))
+        If Db.State = ADODB.ObjectStateEnum.adStateClosed Then Db.Open(CStr(G("DwgDB")))
         Dim r As New ADODB.Recordset
         r.Open(sql, Db, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
         Return r

@@ -97,7 +97,7 @@ Public Class SheetSettingsTests
 
     Private Shared Sub CloseDb()
         Dim db = CType(G("globalDbs"), ADODB.Connection)
-        If db.State <> 0 Then db.Close()
+        If db.State <> ADODB.ObjectStateEnum.adStateClosed Then db.Close()
     End Sub
 
     ' Closes each message box shown while it runs with the given answer, and keeps its strings.

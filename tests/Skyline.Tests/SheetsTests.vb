@@ -87,7 +87,7 @@ Public Class SheetsTests
 
     Private Shared Sub CloseDb()
         Dim db = CType(G("globalDbs"), ADODB.Connection)
-        If db.State <> 0 Then db.Close()
+        If db.State <> ADODB.ObjectStateEnum.adStateClosed Then db.Close()
     End Sub
 
     Private Shared Function Open() As Skyline.frmSymbols

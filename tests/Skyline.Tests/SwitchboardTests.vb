@@ -77,7 +77,7 @@ Public Class SwitchboardTests
 
     Private Shared Sub CloseDb()
         Dim db = CType(G("globalDbs"), ADODB.Connection)
-        If db.State <> 0 Then db.Close()
+        If db.State <> ADODB.ObjectStateEnum.adStateClosed Then db.Close()
     End Sub
 
     Private Shared Function Opened(Of T As Form)() As T
