@@ -29,8 +29,7 @@ Public Class SheetsTests
     Public Sub New()
         Directory.CreateDirectory(_dir)
         _file = DataTests.MakeSeed(Path.Combine(_dir, "Skyline.mdb"))
-        Dim border = Path.Combine(_dir, "PLANBORDER.dwg")
-        System.IO.File.WriteAllText(border, "")
+        System.IO.File.WriteAllText(Path.Combine(_dir, "PLANBORDER.dwg"), "")
         Exec("INSERT INTO [Project] (ProjID, Name, Description, Units, ProjType, Path) VALUES (1, 'Line 1', 'first line', 0, 1, '')",
              "INSERT INTO [Alignment] (AID, ProjID, Name, Description, Handle, EType, Beg_Station, Active) VALUES (1, 1, 'CL-1', 'main', 'A1', 'AcDb2dPolyline', 0, -1)",
              "INSERT INTO [Point] (AID, Type, Station, EQStation, slopestation, StaDisplay, desc, Code, x, Y, z, offset, Bulge) VALUES " &
