@@ -10,7 +10,7 @@ Public Class SheetSettingsTests
     Implements IDisposable
 
     Private Shared ReadOnly SkylineAsm As Assembly = GetType(Skyline.frmSymbols).Assembly
-    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "skyline_g4_" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly _dir As String = Path.Combine(Path.GetTempPath(), "skyline_sheetsettings_" & Guid.NewGuid().ToString("N"))
     Private ReadOnly _file As String
     Private ReadOnly _cs As String
 
