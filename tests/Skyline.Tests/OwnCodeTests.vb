@@ -1,7 +1,7 @@
 Imports System.Reflection
 Imports Autodesk.AutoCAD.Geometry
 
-' The own code the first commit lacked or called in another form: the Json export of imported rows, the designers'
+' Own code: the Json export of imported rows, the designers'
 ' resources, and AcadUtil's Point2d angle.
 Public Class OwnCodeTests
 
