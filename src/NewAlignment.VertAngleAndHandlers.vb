@@ -434,35 +434,35 @@ Partial Public Class NewAlignment
         LengthofChord = Math.Pow(Math.Abs(tpt1), 2) + Math.Pow(Math.Abs(tpt2), 2)
         LengthofChord = Math.Sqrt(LengthofChord)
 
-        Dim RadiiofCurve As Double
+        Dim LegHor As Double
 
         tpt1 = EndPT(0) - StartPT(0)
         tpt2 = EndPT(1) - StartPT(1)
-        RadiiofCurve = Math.Pow(Math.Abs(tpt1), 2) + Math.Pow(Math.Abs(tpt2), 2)
-        RadiiofCurve = Math.Sqrt(RadiiofCurve)
+        LegHor = Math.Pow(Math.Abs(tpt1), 2) + Math.Pow(Math.Abs(tpt2), 2)
+        LegHor = Math.Sqrt(LegHor)
 
-        ' With a fixed 90 degree angle the cosine term is nearly zero, so MidRoCYYY becomes the
+        ' With a fixed 90 degree angle the cosine term is nearly zero, so LegAB becomes the
         ' slope length Sqrt(L^2 + dz^2).
-        Dim MidOrdigData As Double = 90
+        Dim AngHor As Double = 90
 
-        'DEVELOPMENT OF THE MIDORDINATE DIFFERENCE
-        Dim CalcDiffMO As Double
-        CalcDiffMO = EndPT(2) - StartPT(2)
+        'DEVELOPMENT OF THE ELEVATION DIFFERENCE
+        Dim LegVert As Double
+        LegVert = EndPT(2) - StartPT(2)
 
-        'CALCULATION OF THE RADIIOFCURVE ANGLES
+        'CALCULATION OF THE ANGLE IN RADIANS
 
-        Dim RadiiofCurve_RAD As Double
-        Dim RadiiofCurveXXX As Double
+        Dim TheRad As Double
+        Dim CosTerm As Double
 
-        RadiiofCurve_RAD = MidOrdigData / 180 * 3.14159265358979
-        RadiiofCurveXXX = 2 * RadiiofCurve * CalcDiffMO *
-                        System.Math.Cos(RadiiofCurve_RAD)
+        TheRad = AngHor / 180 * 3.14159265358979
+        CosTerm = 2 * LegHor * LegVert *
+                        System.Math.Cos(TheRad)
 
-        'CALCULATING OF RADIIOFCURVEYYY
+        'CALCULATING OF THE SLOPE LENGTH
 
-        Dim MidRoCYYY As Double
+        Dim LegAB As Double
 
-        MidRoCYYY = Math.Sqrt(Math.Pow(RadiiofCurve, 2) + Math.Pow(CalcDiffMO, 2) - RadiiofCurveXXX)
+        LegAB = Math.Sqrt(Math.Pow(LegHor, 2) + Math.Pow(LegVert, 2) - CosTerm)
 
         'CALCULATION OF ARCSIN
 
@@ -471,7 +471,7 @@ Partial Public Class NewAlignment
         ' The value is the angle whose sine is horizontal over slope length; the result below is
         ' 90 minus it. For example, L = 4 and dz = 3 give a slope of 5, Asin(0.8) = 53.13 degrees
         ' and a vertical angle of 36.87.
-        ArcSinRad = ArcSin((RadiiofCurve / MidRoCYYY) * Math.Sin(RadiiofCurve_RAD))
+        ArcSinRad = ArcSin((LegHor / LegAB) * Math.Sin(TheRad))
 
         'ArcSinRad * (180/PI)
 
@@ -480,18 +480,18 @@ Partial Public Class NewAlignment
         ArcSinDeg = 180 / 3.14159265358979
         ArcSinDeg = ArcSinRad * ArcSinDeg
 
-        'CALCULATION OF RADIIOFCURVEYYY
+        'CALCULATION OF THE VERTICAL ANGLE
 
-        Dim RadiiofCurveYYY As Double
+        Dim VertAng As Double
 
-        RadiiofCurveYYY = 180 - MidOrdigData - ArcSinDeg
+        VertAng = 180 - AngHor - ArcSinDeg
 
         ' The magnitude does not depend on direction, so the sign comes from whether the end point
         ' is lower than the start.
         If EndPT(2) < StartPT(2) Then
-            CalcVertAngle = -Math.Round(RadiiofCurveYYY, 8)
+            CalcVertAngle = -Math.Round(VertAng, 8)
         Else
-            CalcVertAngle = Math.Round(RadiiofCurveYYY, 8)
+            CalcVertAngle = Math.Round(VertAng, 8)
         End If
 
 
