@@ -59,10 +59,12 @@ Public Class classMain
                     Else
                         ' get the region
                         Dim cloudregion As Integer = GetSetting("AlignmentDB", "Startup", "cloudregion", 0)
+                        Dim clouduser As String = GetSetting("AlignmentDB", "Startup", "clouduser", "")
+                        Dim cloudpassword As String = GetSetting("AlignmentDB", "Startup", "cloudpassword", "")
                         If cloudregion = 0 Then
-                            AlignDB = "Provider=SQLNCLI10;Data Source=db-west.cloud.example;Initial Catalog=" & clouddbname & ";User ID=YOUR_CLOUD_USER;Password=YOUR_CLOUD_PASSWORD;Encrypt=yes;"
+                            AlignDB = "Provider=SQLNCLI10;Data Source=db-west.cloud.example;Initial Catalog=" & clouddbname & ";User ID=" & clouduser & ";Password=" & cloudpassword & ";Encrypt=yes;"
                         Else
-                            AlignDB = "Provider=SQLNCLI11;Data Source=203.0.113.10;Initial Catalog=" & clouddbname & ";User ID=YOUR_CLOUD_USER;Password=YOUR_CLOUD_PASSWORD;Encrypt=yes;"
+                            AlignDB = "Provider=SQLNCLI11;Data Source=203.0.113.10;Initial Catalog=" & clouddbname & ";User ID=" & clouduser & ";Password=" & cloudpassword & ";Encrypt=yes;"
 
                         End If
                     End If

@@ -142,6 +142,28 @@ Public Class SwitchboardTests
         Assert.False(sm.CboProj.Enabled)
         Assert.False(Button(sm, "New Project").Enabled)
     End Sub
+    ' The cloud start signs in to the cloud database with the account its settings hold.
+    <Fact>
+    Public Sub Start_CloudConnection_UsesTheAccountInTheSettings()
+        File.Copy(_file, Path.Combine(_dir, "linecloud.db"))
+        Environment.SetEnvironmentVariable("SKYLINE_SQL_DIR", _dir)
+        SaveSetting("AlignmentDB", "Startup", "ConType", CInt(Skyline.BSD_DataTypes.ConnectionType.SQLServer).ToString())
+        SaveSetting("AlignmentDB", "Startup", "couldconnection", "True")
+        SaveSetting("AlignmentDB", "Startup", "clouddbname", "linecloud")
+        SaveSetting("AlignmentDB", "Startup", "clouduser", "fieldcrew")
+        SaveSetting("AlignmentDB", "Startup", "cloudpassword", "pw1")
+        G("DwgDB") = "" : G("SeedDB") = ""
+        Try
+            Call New Skyline.classMain().InitSkyline()
+        Finally
+            SaveSetting("AlignmentDB", "Startup", "couldconnection", "False")
+            SaveSetting("AlignmentDB", "Startup", "ConType", CInt(Skyline.BSD_DataTypes.ConnectionType.MSAccess).ToString())
+            Environment.SetEnvironmentVariable("SKYLINE_SQL_DIR", Nothing)
+        End Try
+        Assert.Contains(";User ID=fieldcrew;Password=pw1;", CStr(G("SeedDB")))
+        Assert.Equal("15.1.0", G("CheckedVersion"))
+        Assert.NotNull(Opened(Of Skyline.SkylineMain)())
+    End Sub
 
     <Fact>
     Public Sub CheckOut_UnlocksProjects_PickLoadsProjectAndCenterline()
