@@ -378,7 +378,7 @@ L0:
                 If cbToEdge.Checked = True Then
                     .Fields.Item("Overlap").Value = -1
                 Else
-                    If tbOverlap.Text <> "" And tbOverlap.Text > 0 Then
+                    If tbOverlap.Text <> "" AndAlso tbOverlap.Text > 0 Then
                         .Fields.Item("Overlap").Value = CDbl(tbOverlap.Text)
                     Else
                         .Fields.Item("Overlap").Value = 0

@@ -589,6 +589,22 @@ Public Class GroupTests
     End Sub
 
     <Fact>
+    Public Sub NewGroup_EmptiedOverlapBoxWritesNoOverlap()
+        Dim sm = Switchboard()
+        Click(sm, "New Group")
+        Dim ng = Opened(Of Skyline.NewGroup)()
+        Ctl(Of TextEdit)(ng, "tbScale").Text = "20"
+        Ctl(Of CheckEdit)(ng, "cbToEdge").Checked = False
+        ' The user empties the overlap box and presses OK while still in it.
+        Dim overlap = Ctl(Of SpinEdit)(ng, "tbOverlap")
+        overlap.Focus()
+        overlap.Controls(0).Text = ""
+        Assert.Equal("", overlap.Text)
+        Ctl(Of SimpleButton)(ng, "cmdOK").PerformClick()
+        Assert.Equal(0.0, CDbl(Rows("SELECT Overlap FROM [Group]").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub GroupForms_ErrorPaths_ZeroDrawAreaClosesTheForm_NoParcelsWriteNoPlatGroup_CancelReturnsToTheSwitchboard()
         Exec("UPDATE [Border] SET LenDrawArea = 0")
         Dim sm = Switchboard()
