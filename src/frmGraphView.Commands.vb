@@ -20,7 +20,7 @@ Partial Public Class frmGraphView
         Try
             ' Every required field must be non-empty. The first empty one shows its message and
             ' nothing is written. Any exception from here on, including a non-numeric ID, is
-            ' caught below without a message.
+            ' caught below and its message shown.
             If tbName.Text = "" Then
                 MsgBox("Invalid Name!", MsgBoxStyle.Information, "Graph View Settings Update")
                 Exit Sub
@@ -193,12 +193,13 @@ Partial Public Class frmGraphView
             If globalDbs.State = 1 Then globalDbs.Close()
 
             formActivate(lstGView.FocusedRowHandle)
-        Catch ex As Exception
+        Catch ex As System.Exception
             If globalRst.State = ADODB.ObjectStateEnum.adStateOpen Then
                 If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
                 globalRst.Close()
             End If
             If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
+            MsgBox(ex.Message)
         End Try
     End Sub
 

@@ -277,6 +277,12 @@ Public Class SheetSettingsTests
         C(Of TextEdit)(f, "tbMax").Text = "40"
         ' The Y axis box takes the number of divisions the spacing splits the range into.
         C(Of ComboBoxEdit)(f, "cboYAxis").Text = "10"
+        ' No graph view in the list yet: Update has no row to write and says why.
+        Using box As New Answering()
+            Click(f, "cmdUpdate")
+            Assert.Contains("Either BOF or EOF is True", box.Messages.Single())
+        End Using
+        Assert.Equal(0L, CLng(Scalar("SELECT COUNT(*) FROM GVTable")))
         Click(f, "cmdAdd")
         Assert.Equal({"DOC", "FT_DOC", "Station", "Depth", "40", "10"}, Rows("SELECT Name, Feature, StationCol, DataCol, RangeMax, YAxis FROM GVTable").Single().Select(Function(v) CStr(v)))
         Assert.Equal(1, gv.DataRowCount)
