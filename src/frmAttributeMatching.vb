@@ -226,7 +226,7 @@ Public Class frmAttributeMatching
                 tlkeywordrowindex = GrdTBElements.SelectedRows(0).Index
                 Dim cboelement As DevExpress.XtraEditors.LookUpEdit = TryCast(sender, DevExpress.XtraEditors.LookUpEdit)
                 Dim taginput As String
-                taginput = cboelement.SelectedText
+                taginput = cboelement.Text
                 ' Rebinding the grids below can raise this handler again, and isbusy stops it from
                 ' re-entering.
                 If isbusy = True Then Exit Sub
