@@ -268,7 +268,8 @@ nextst:
         Dim d As Long
         Dim dmax As Double = 100000
         Dim X1, Y1, X2, Y2 As Double
-        ' -1 is returned when there are fewer than two vertices or no segment lies within 100000.
+        ' -1 is returned when there are fewer than two vertices or no segment with the point's
+        ' perpendicular foot on it lies within 100000.
         which = -1
         d = UBound(alignPTs, 2)
         If (d > 0) Then
@@ -280,7 +281,7 @@ nextst:
                 Y2 = alignPTs(1, i + 1)
                 dis = DistancePointLine(PtX, PtY, X1, Y1, X2, Y2)
                 dislst(i) = dis
-                If dis < dmax Then
+                If dis >= 0 And dis < dmax Then
                     which = i
                     dmax = dis
                 End If

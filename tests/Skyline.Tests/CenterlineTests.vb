@@ -52,7 +52,7 @@ Public Class CenterlineTests
         Next
         CloseDb()
         G("DwgDB") = "" : G("AlignDB") = "" : G("SeedDB") = ""
-        G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L
+        G("ProjectID") = -1L : G("alignID") = 0L : G("GroupID") = 0L : G("UnitSF") = 1.0
         ClearSettings()
         Try
             Directory.Delete(_dir, True)
@@ -222,6 +222,18 @@ Public Class CenterlineTests
              "INSERT INTO [Group] (GroupID, AID, Gr_name, Gr_Description, scale, BorderID, statype, Overlap, Perp2Line) VALUES (1, 1, 'G-1', 'first', '50', 0, 0, 0, 0)")
         Return Picked()
     End Function
+
+    ' The fixture's vertices from index first on, put straight into the centerline arrays with stations stored at sf times
+    ' the drawing length; bulge b on the arc.
+    Private Shared Sub Loaded(Optional b As Double = 0.41421356237309503, Optional sf As Double = 1, Optional first As Integer = 0)
+        Dim y = If(b < 0, -1, 1)
+        Dim xs = {0.0, 100, 150, 150}, ys = {0.0, 0, 50 * y, 150 * y}, stas = {0.0, 100, ArcEnd, EndSta}, bs = {0.0, b, 0, 0}
+        Dim pts(2, 3 - first) As Double, st(3 - first) As Double, bulg(3 - first) As Double
+        For i = 0 To 3 - first
+            pts(0, i) = xs(first + i) : pts(1, i) = ys(first + i) : st(i) = stas(first + i) * sf : bulg(i) = bs(first + i)
+        Next
+        G("alignPTs") = pts : G("alignSTAs") = st : G("alignSSTAs") = st.Clone() : G("alignBulg") = bulg : G("UnitSF") = sf
+    End Sub
 
     ' Behind the gate with the project, centerline 1 and group 1 picked on the switchboard.
     Private Shared Function Picked() As Skyline.SkylineMain
@@ -721,6 +733,15 @@ Public Class CenterlineTests
         Assert.Equal("END STA.", CStr(last(1)))
         Assert.Equal(ArcEnd, CDbl(last(0)), 6)
         Assert.Equal(ArcEnd, CDbl(Rows("SELECT Length FROM [Alignment]")(0)(0)), 6)
+    End Sub
+
+    ' The segment nearest a point is one its perpendicular foot falls on: (50,-10) lies before the arc's chord and the
+    ' last leg, and (160,100) past the first leg and the arc's chord.
+    <Fact>
+    Public Sub NearestSegment_IsOneThePointsFootFallsOn()
+        Loaded()
+        Assert.Equal(0L, New Skyline.glbUtils().calcdis2Seg(50, -10))
+        Assert.Equal(2L, New Skyline.glbUtils().calcdis2Seg(160, 100))
     End Sub
 
     ' The station type goes to the group of the centerline chosen on the form, not of the one preselected.
