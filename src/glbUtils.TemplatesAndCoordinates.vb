@@ -282,8 +282,8 @@ Partial Public Class glbUtils
                             ang = 4 * Math.Atan(Math.Abs(alignBulg(i)))
 
                             ' Radius is half the chord over the sine of half the included angle.
-                            ' For bulge 1 this is half the chord.
-                            lawxa = cip * 0.5 / Math.Sin(2 * Math.Atan(Math.Abs(alignBulg(i))))
+                            ' For bulge 1 this is half the chord. UnitSF brings it to station units.
+                            lawxa = cip * UnitSF * 0.5 / Math.Sin(2 * Math.Atan(Math.Abs(alignBulg(i))))
 
                             ' The point is located by working back from the end vertex over the
                             ' remaining station.

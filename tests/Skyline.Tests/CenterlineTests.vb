@@ -744,6 +744,17 @@ Public Class CenterlineTests
         Assert.Equal(2L, New Skyline.glbUtils().calcdis2Seg(160, 100))
     End Sub
 
+    ' With stations stored at twice the drawing length, the station halfway round the arc still lands on it, 45 degrees
+    ' round from the P.C.
+    <Fact>
+    Public Sub StationOnTheArc_LandsOnItWhateverTheUnitScale()
+        Loaded(sf:=2)
+        Dim sta = 2 * (100 + 12.5 * Math.PI)
+        Dim x = 100 + 50 * Math.Sin(Math.PI / 4), y = 50 - 50 * Math.Cos(Math.PI / 4)
+        Dim p = New Skyline.glbUtils().calc_XYFromHSta(sta)
+        Near(x, y, New Point3d(p.x, p.y, 0))
+    End Sub
+
     ' The station type goes to the group of the centerline chosen on the form, not of the one preselected.
     <Fact>
     Public Sub EditCenterline_ChosenCenterlinesGroupGetsTheStationType()
