@@ -85,9 +85,9 @@ Partial Public Class glbUtils
                                 ' The included angle is four times the arctangent of the bulge,
                                 ' and the radius is half the chord over the sine of half that
                                 ' angle. For bulge 1, theta = pi (a half circle) and radius =
-                                ' chord / 2.
+                                ' chord / 2. UnitSF brings the radius to station units.
                                 Dim theta As Double = 4 * Math.Atan(Math.Abs(alignBulg(i)))
-                                Dim radius As Double = chord * 0.5 / Math.Sin(2 * Math.Atan(Math.Abs(alignBulg(i))))
+                                Dim radius As Double = chord * UnitSF * 0.5 / Math.Sin(2 * Math.Atan(Math.Abs(alignBulg(i))))
                                 ' The point is placed back from the segment's end vertex. Arcangle
                                 ' is the arc still remaining to that vertex, and distance is the
                                 ' chord from the point to the end vertex.

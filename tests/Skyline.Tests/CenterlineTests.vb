@@ -753,6 +753,8 @@ Public Class CenterlineTests
         Dim x = 100 + 50 * Math.Sin(Math.PI / 4), y = 50 - 50 * Math.Cos(Math.PI / 4)
         Dim p = New Skyline.glbUtils().calc_XYFromHSta(sta)
         Near(x, y, New Point3d(p.x, p.y, 0))
+        Call New Skyline.glbUtils().calc_ptFromHSta(sta)
+        Near(x, y, New Point3d(CDbl(G("ptCalcX")), CDbl(G("ptCalcY")), 0))
     End Sub
 
     ' The station type goes to the group of the centerline chosen on the form, not of the one preselected.
