@@ -55,7 +55,7 @@ Partial Public Class glbUtils
                             ' of 1 gives 4*Atan(1) = pi, a half circle, and for a chord of 100
                             ' the radius is 100 / (2*Sin(pi/2)) = 50.
                             bulg = 4 * Atan(Abs(alignBulg(i)))
-                            radius = (d / (2 * Sin(Abs(bulg * 0.5))))
+                            radius = (d * UnitSF / (2 * Sin(Abs(bulg * 0.5))))
                             delta = (alignSTAs(i + 1) - stSta)
                             ' Arc length over radius gives the central angle of the kept arc.
                             ' 25 of arc on radius 50 gives 0.5 rad, a chord of 2*50*Sin(0.25)
@@ -113,7 +113,7 @@ Partial Public Class glbUtils
                             ang = BSD_Acad_Utilities.AngleFromXAxis(topt1, topt2)
                             If i < n Then a = BSD_Acad_Utilities.AngleFromXAxis(topt2, topt3)
                             bulg = 4 * Atan(Abs(alignBulg(i - 1)))
-                            radius = (d / (2 * Sin(Abs(bulg * 0.5))))
+                            radius = (d * UnitSF / (2 * Sin(Abs(bulg * 0.5))))
                             delta = (endsta - alignSTAs(i - 1))
                             dbulgh = (delta / radius)
                             chnglength = (2 * radius * Sin(dbulgh * 0.5)) / UnitSF

@@ -755,6 +755,14 @@ Public Class CenterlineTests
         Near(x, y, New Point3d(p.x, p.y, 0))
         Call New Skyline.glbUtils().calc_ptFromHSta(sta)
         Near(x, y, New Point3d(CDbl(G("ptCalcX")), CDbl(G("ptCalcY")), 0))
+        ' A sheet cut there, from its start and to its end; the arc left after the start cut sweeps 45 degrees.
+        Call New Skyline.glbUtils().calc_endpt(sta, 2 * EndSta)
+        Dim cut = CType(G("shtAlignPts"), Double(,))
+        Near(x, y, New Point3d(cut(0, 0), cut(1, 0), 0))
+        Assert.Equal(Math.Tan(Math.PI / 16), CType(G("shtAlignBulge"), Double())(0), 6)
+        Call New Skyline.glbUtils().calc_endpt(0, sta)
+        cut = CType(G("shtAlignPts"), Double(,))
+        Near(x, y, New Point3d(cut(0, 2), cut(1, 2), 0))
     End Sub
 
     ' The station type goes to the group of the centerline chosen on the form, not of the one preselected.
