@@ -444,13 +444,13 @@ Partial Public Class glbUtils
                     If pterpend1 > 0.0 Then
                         ptOffset = -pterpend1
                     Else
-                        ptOffset = pterpend1
+                        ptOffset = Math.Abs(pterpend1)
                     End If
                 Else
                     If pterpend1 < 0.0 Then
                         ptOffset = pterpend1
                     Else
-                        ptOffset = -pterpend1
+                        ptOffset = pterpend1
                     End If
                 End If
             Else

@@ -765,6 +765,18 @@ Public Class CenterlineTests
         Near(x, y, New Point3d(cut(0, 2), cut(1, 2), 0))
     End Sub
 
+    ' The station and offset of a point (negative on the left) on or past an arc: past its end, outside the left-turning
+    ' arc is to the right, and inside the right-turning one too.
+    <Fact>
+    Public Sub PointOnOrPastAnArc_GetsItsStationAndSide()
+        Loaded()
+        Call New Skyline.glbUtils().calcstaByPt(160, 60, 0, 1)
+        Assert.Equal(Math.Sqrt(3700) - 50, CDbl(G("ptOffset")), 5)
+        Loaded(-Math.Tan(Math.PI / 8))
+        Call New Skyline.glbUtils().calcstaByPt(145, -60, 0, 1)
+        Assert.Equal(50 - Math.Sqrt(2125), CDbl(G("ptOffset")), 5)
+    End Sub
+
     ' The station type goes to the group of the centerline chosen on the form, not of the one preselected.
     <Fact>
     Public Sub EditCenterline_ChosenCenterlinesGroupGetsTheStationType()
