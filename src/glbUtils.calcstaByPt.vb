@@ -454,17 +454,17 @@ Partial Public Class glbUtils
                     End If
                 End If
             Else
-                ' Same range rule as above, here around vertex k.
+                ' Same end-of-range rule as above, here around vertex k. The vertex before k is
+                ' read only when there is one.
                 If k + 1 > numpnts Then
                     GoTo l1
                 End If
-                If k - 1 < 0 Then
-                    GoTo l1
-                End If
                 backLen = segLen
-                xyar(0) = alignPTs(0, k - 1)
-                xyar(1) = alignPTs(1, k - 1)
-                xyar(2) = 0
+                If k > 0 Then
+                    xyar(0) = alignPTs(0, k - 1)
+                    xyar(1) = alignPTs(1, k - 1)
+                    xyar(2) = 0
+                End If
                 xyCur(0) = alignPTs(0, k)
                 xyCur(1) = alignPTs(1, k)
                 xyCur(2) = 0

@@ -765,10 +765,15 @@ Public Class CenterlineTests
         Near(x, y, New Point3d(cut(0, 2), cut(1, 2), 0))
     End Sub
 
-    ' The station and offset of a point (negative on the left) on or past an arc: past its end, outside the left-turning
-    ' arc is to the right, and inside the right-turning one too.
+    ' The station and offset of a point (negative on the left) on or past an arc: 10 inside an arc that starts the
+    ' centerline, 45 degrees round it; past its end, outside the left-turning arc is to the right, and inside the
+    ' right-turning one too.
     <Fact>
     Public Sub PointOnOrPastAnArc_GetsItsStationAndSide()
+        Loaded(first:=1)
+        Call New Skyline.glbUtils().calcstaByPt(100 + 40 * Math.Sin(Math.PI / 4), 50 - 40 * Math.Cos(Math.PI / 4), 0, 0)
+        Assert.Equal(100 + 12.5 * Math.PI, CDbl(G("ptStation")), 5)
+        Assert.Equal(-10.0, CDbl(G("ptOffset")), 5)
         Loaded()
         Call New Skyline.glbUtils().calcstaByPt(160, 60, 0, 1)
         Assert.Equal(Math.Sqrt(3700) - 50, CDbl(G("ptOffset")), 5)
