@@ -9,10 +9,10 @@ Partial Public Module AcadUtil
             Dim col As Autodesk.AutoCAD.ApplicationServices.DocumentCollection = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager
 
             For Each doc As Document In col
-                ' DWGTITLED and DBMOD are read through Application.GetSystemVariable on every
-                ' pass; the value 0 means untitled or unmodified.
-                Dim dwgname2 As Object = Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DWGTITLED")
-                Dim dbmod As Integer = Convert.ToInt32(Autodesk.AutoCAD.ApplicationServices.Core.Application.GetSystemVariable("DBMOD"))
+                ' DWGTITLED and DBMOD are read from each document on every pass; the value 0
+                ' means untitled or unmodified.
+                Dim dwgname2 As Object = CType(doc.GetAcadDocument, Autodesk.AutoCAD.Interop.AcadDocument).GetVariable("DWGTITLED")
+                Dim dbmod As Integer = Convert.ToInt32(CType(doc.GetAcadDocument, Autodesk.AutoCAD.Interop.AcadDocument).GetVariable("DBMOD"))
 
                 ' The match ignores case, so dwgname must otherwise equal doc.Name exactly. Only
                 ' the first matching document is closed.
