@@ -158,6 +158,7 @@ Public Class BSD_Survey
         rsAttributes.Open(strAttSQL, globalDbs, 1, 3)
         rsCodes.Open(strCodeSQL, globalDbs, 1, 3)
         rsMenu.Open(strMenuSQL, globalDbs, 1, 3)
+        strAtt = rsAttributes
 
         Dim i As Integer
         Dim i2 As Integer

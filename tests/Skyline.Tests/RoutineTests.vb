@@ -440,6 +440,18 @@ Public Class RoutineTests
     End Sub
 
     <Fact>
+    Public Sub ReadFCLFile_AddsTheFixedMenuAndTextAttributesOfEachCode()
+        Dim file = Path.Combine(_dir, "codes.fcl")
+        System.IO.File.WriteAllLines(file, {"PROCEDURE NewFeatureCode", "DESCRIPTION Tree", "MATCH ""TREE""",
+            ";<-- ATTRIBUTE MENU", ";<--   ""Type"":=""Menu""", ";<--   ""Name"":=""SPECIES""", ";<--   ""MenuItem"":=""Oak""|||", ";<-- END",
+            ";<-- ATTRIBUTE TEXT", ";<--   ""Type"":=""Text""", ";<--   ""Name"":=""TAG""", ";<--   ""Required"":=""No""", ";<--   ""LENGTH"":=""80""", ";<-- END", "END"})
+        Call New Skyline.BSD_Survey().readFCLFile(file)
+        Assert.Equal({"Code", "Easting", "Elevation", "IMPORTID", "Northing", "Point_ID", "Point_No", "SPECIES", "TAG"},
+                     Rows("SELECT Attribute FROM [Attribute] WHERE Code = 'TREE' ORDER BY Attribute").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Assert.Equal({"Oak"}, Rows("SELECT [Value] FROM [MenuItems] WHERE Code = 'TREE' AND Attribute = 'SPECIES'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+    End Sub
+
+    <Fact>
     Public Sub ReadFXLFile_AddsThePointAndLineFeatureDefinitions()
         _pick = Path.Combine(_dir, "lib.fxl")
         System.IO.File.WriteAllText(_pick, "<?xml version=""1.0""?><FeatureCodeLibrary><FeatureDefinitions>" &
