@@ -182,7 +182,7 @@ changeError:
                 Dim leftToRightText = CType(US.GetSettings("AlignmentDB", "RouteAnnot", "LeftToRight", True, "<DEFAULT>", "<NA>"), Boolean)
                 Dim onlyDisplayPIs = CType(US.GetSettings("AlignmentDB", "RouteAnnot", "OnlyDisplayedPIs", False, "<DEFAULT>", "<NA>"), Boolean)
                 Dim piPrefix As String = CType(US.GetSettings("AlignmentDB", "RouteAnnot", "PIprefix", "PI", "<DEFAULT>", "<NA>"), String)
-                Dim sF As Double = CType(US.GetSettings("AligmentDB", "RouteAnnot", "ScaleFactor", 20, "<DEFAULT>", "<NA>"), Double)
+                Dim sF As Double = CType(US.GetSettings("AlignmentDB", "RouteAnnot", "ScaleFactor", 20, "<DEFAULT>", "<NA>"), Double)
                 Dim tsID = CType(US.GetSettings("AlignmentDB", "RouteAnnot", "TextStyleID", -1, "<DEFAULT>", "<NA>"), Integer)
 
                 Dim txtS = GetTextStyle(tsID)

@@ -617,6 +617,35 @@ Public Class RoutineTests
         Assert.Equal({"100", "150", "212", "E", "E", "N 45%%d E"}, texts.OrderBy(Function(t) t, StringComparer.Ordinal).ToArray())
         Assert.Contains(_boxes, Function(b) b.Contains("Annotate Alignment"))
     End Sub
+
+    ' A scale factor saved under AlignmentDB, RouteAnnot sizes the labels: 40 gives twice the height of the default 20.
+    <Fact>
+    Public Sub AnnotateRoute_SizesTheLabelsByTheSavedScaleFactor()
+        Switchboard()
+        Dim doc = Core.Application.DocumentManager.MdiActiveDocument
+        Dim heights = Function()
+                          Dim hs As New List(Of Double)
+                          Using tr = doc.TransactionManager.StartTransaction()
+                              For Each id As ObjectId In CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(doc.Database), OpenMode.ForRead), BlockTableRecord)
+                                  Dim t = TryCast(tr.GetObject(id, OpenMode.ForRead), DBText)
+                                  If t IsNot Nothing Then hs.Add(t.Height)
+                              Next
+                          End Using
+                          Return hs
+                      End Function
+        Assert.True(New Skyline.glbUtils().AnnotateRoute())
+        Dim byDefault = heights()
+        Assert.NotEmpty(byDefault)
+        SaveSetting("AlignmentDB", "RouteAnnot", "ScaleFactor", "40")
+        Try
+            Assert.True(New Skyline.glbUtils().AnnotateRoute())
+        Finally
+            DeleteSetting("AlignmentDB", "RouteAnnot", "ScaleFactor")
+        End Try
+        Dim after = heights()
+        Assert.Equal(2 * byDefault.Count, after.Count)
+        Assert.All(after.Skip(byDefault.Count), Sub(h) Assert.Equal(2 * byDefault(0), h, 6))
+    End Sub
     ' The crossing rules: the MELVOVO_LD_052412 tag overrides the layer's code and description, each crossing of one
     ' entity is a row at its own station, and a polyline above elevation 0 is a Type 21 crossing.
     <Fact>
