@@ -67,6 +67,7 @@ Public Class clsMain
     ''' Returns the affected-row count, or 0 if opening or executing fails.
     ''' </summary>
     Shared Function ExecuteQuery(sqlstr As String, Optional forseed As Boolean = False) As Object
+        sqlstr = ProcessQuery(sqlstr)
         Dim retv = 0
         Dim connection As OleDbConnection = Nothing
         Try

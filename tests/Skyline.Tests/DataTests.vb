@@ -109,6 +109,34 @@ Public Class DataTests
         Assert.Equal(False, us.GetSettings("AlignmentDB", "Tests", key & "b", True))
     End Sub
 
+    ' A SQL Server seed (SKYLINE_SQL_DIR/<catalog>.db): the defaults row goes in with the Boolean as SQL Server takes it.
+    <Fact>
+    Public Sub InsertDefaultWritesTheBooleanAsSqlServerTakesIt()
+        System.IO.File.Copy(Path.Combine(_dir, "Skyline.mdb"), Path.Combine(_dir, "SkyTest.db"))
+        Dim oldDir = Environment.GetEnvironmentVariable("SKYLINE_SQL_DIR")
+        Environment.SetEnvironmentVariable("SKYLINE_SQL_DIR", _dir)
+        G("ConnectionType") = Skyline.BSD_DataTypes.ConnectionType.SQLServer
+        G("AlignDB") = "Provider=SQLNCLI11;Data Source=server;Initial Catalog=SkyTest;Integrated Security=SSPI;"
+        Try
+            Dim up = Activator.CreateInstance(SkylineAsm.GetType("Skyline.clsDataBaseDefaultsUpdate", True))
+            up.GetType().GetMethod("InsertDefault").Invoke(up, {"Sheets", "Adjustment", "10", "SkylinePlat", "", "", True})
+        Finally
+            G("ConnectionType") = Skyline.BSD_DataTypes.ConnectionType.MSAccess
+            G("AlignDB") = _cs
+            Environment.SetEnvironmentVariable("SKYLINE_SQL_DIR", oldDir)
+        End Try
+        Using cn As New SqliteConnection("Data Source=" & Path.Combine(_dir, "SkyTest.db"))
+            cn.Open()
+            Using cmd = cn.CreateCommand()
+                cmd.CommandText = "SELECT [Value], [IsBoolean] + 0 FROM [Defaults] WHERE [Category] = 'Sheets' AND [Setting] = 'Adjustment'"
+                Using r = cmd.ExecuteReader()
+                    Assert.True(r.Read())
+                    Assert.Equal({"10", "1"}, {CStr(r(0)), CStr(r(1))})
+                End Using
+            End Using
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AddNewThenUpdateLeavesTheAutonumberInTheKeyField()
         ' As NewProject.FileBasedProject adds a project, then NewAlignment a centerline of it.
