@@ -18,9 +18,9 @@ Partial Public Class glbUtils
         Dim rstmat As New Recordset, StrX As String, rcnt As Integer
 
         ThisDrawing.ActiveSpace = AcActiveSpace.acModelSpace
-        ' From here every failing statement is skipped and the next one runs, so a failed lookup
-        ' leaves X, Y, Z and the station values from the previous step in place.
-        On Error Resume Next
+        ' From here a failing statement stops the update at L0, which reports the error and
+        ' returns the number of material records already updated.
+        On Error GoTo L0
 
         '' *****************************************
         '' add a temporary layer/lwpolyline
@@ -185,6 +185,14 @@ Partial Public Class glbUtils
         rstmat = Nothing
 
         ' Returns the number of material records processed.
+        Return (rcnt)
+L0:
+        MsgBox("Error updating the material locations!" & vbLf & Err.Description, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, "Error")
+        On Error Resume Next
+        tr.Dispose()
+        acLwPoly.Delete()
+        rstmat.Close()
+        DBtrans.Close()
         Return (rcnt)
 
     End Function
