@@ -235,10 +235,14 @@ Namespace ADODB
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(Index As Object) As Field
+        ' rs!Name = value writes the field's value, as ADO's default member does.
+        Default Public Property Item(Index As Object) As Object
             Get
                 Return Fields(Index)
             End Get
+            Set(value As Object)
+                Fields(Index).Value = value
+            End Set
         End Property
 
         Private Sub Flush()

@@ -449,6 +449,7 @@ Public Class RoutineTests
         Assert.Equal({"Code", "Easting", "Elevation", "IMPORTID", "Northing", "Point_ID", "Point_No", "SPECIES", "TAG"},
                      Rows("SELECT Attribute FROM [Attribute] WHERE Code = 'TREE' ORDER BY Attribute").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
         Assert.Equal({"Oak"}, Rows("SELECT [Value] FROM [MenuItems] WHERE Code = 'TREE' AND Attribute = 'SPECIES'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Assert.Equal({"8 SPECIES Menu", "9 TAG Text255"}, Rows("SELECT [Column] || ' ' || Attribute || ' ' || Dictionary FROM [Attribute] WHERE Code = 'TREE' AND [Column] > 7 ORDER BY [Column]").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
     End Sub
 
     <Fact>
