@@ -179,7 +179,12 @@ CREATE TABLE [Material] (
   [beglat] DOUBLE,
   [beglng] DOUBLE,
   [endlat] DOUBLE,
-  [endlng] DOUBLE);
+  [endlng] DOUBLE,
+  [x] DOUBLE,
+  [y] DOUBLE,
+  [z] DOUBLE,
+  [lat] DOUBLE,
+  [long] DOUBLE);
 CREATE TABLE [Border] (
   [BID] INTEGER PRIMARY KEY AUTOINCREMENT,
   [BorderName] TEXT(255) COLLATE NOCASE,
