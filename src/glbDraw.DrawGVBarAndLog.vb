@@ -142,6 +142,9 @@ Partial Public Class glbDraw
                     If pt2(1) > tht Then
                         dpt3(1) = pt2(1) + tht
                         boxClr = True
+                    Else
+                        dpt3(1) = pt2(1)
+                        boxClr = False
                     End If
                 Else
                     dpt3(1) = pt2(1)

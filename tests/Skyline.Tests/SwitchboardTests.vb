@@ -547,6 +547,23 @@ Public Class SwitchboardTests
         run()
     End Sub
 
+    ' A bar view capped at its band (1 high at 1:10, so 10 units): a reading of 30 over it is raised by the band's height and
+    ' drawn red; the next, 5, stands at its own height in its layer's colour. Each bar runs down to the band's base at 0.
+    <Fact>
+    Public Sub BarViewCappedAtItsBand_OnlyBarsOverTheBandAreRaisedAndRed()
+        AcadHost.HostSession.NewSession()
+        G("GroupScale") = 10.0 : G("glbShtMinEl") = 0.0 : G("shtProfStPt") = New Double() {0, 0, 0}
+        G("shtProfPts") = New Double(,) {{0, 50}, {30, 5}}
+        Dim gv(29, 0) As Object
+        gv(10, 0) = 0.01 : gv(13, 0) = 0.08 : gv(14, 0) = "10" : gv(18, 0) = "BARTEXT" : gv(19, 0) = 0.1 : gv(21, 0) = 1.0 : gv(22, 0) = 0.0
+        Dim drw As New Skyline.glbDraw
+        drw.DrawGVBar("BARS", 0, 0, gv, 0, 1, 0, maxdatm:=True, titletext:="Depth")
+        Dim doc = CType(G("ThisDrawing"), Autodesk.AutoCAD.Interop.AcadDocument)
+        Dim bars = CType(doc.PaperSpace, IEnumerable).OfType(Of Autodesk.AutoCAD.Interop.Common.AcadPolyline)().Where(Function(p) p.Layer = "BARS").ToList()
+        Assert.Equal({"40 0", "5 0"}, bars.Select(Function(b) CType(b.Coordinates, Double())(1) & " " & CType(b.Coordinates, Double())(4)))
+        Assert.Equal({"acRed", "acByLayer"}, bars.Select(Function(b) b.color.ToString()))
+    End Sub
+
     ' The border page: the seeded border deleted, one added with its template drawing and draw area; New Group then
     ' cuts the centerline by that draw area, and Sheets draws each sheet's border and plan view with it.
     <Fact>
