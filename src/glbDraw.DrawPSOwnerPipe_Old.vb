@@ -384,7 +384,9 @@ Partial Public Class glbDraw
 
                             ' Lines are drawn from last to first, each 1.5 text heights above the
                             ' previous one. The first line therefore ends up on top and the last
-                            ' sits at the segment centre.
+                            ' sits at the segment centre. The first line drawn sets the circle's
+                            ' extents, and each line drawn after it widens them and raises their top.
+                            Dim bFirstLine As Boolean = True
                             For i2 As Integer = ctotstr.Count - 1 To 0 Step -1
                                 If i2 = 0 Then
                                     ' Slots left empty by the split are skipped without moving
@@ -397,10 +399,16 @@ Partial Public Class glbDraw
 
                                     Dim upper_sta_ext3 As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
                                     Dim upper_sta_ext As Extents3d = upper_sta_ext3.Value
-                                    minpt = upper_sta_ext.MinPoint
                                     Dim upper_sta_ext3_max As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
                                     Dim upper_sta_ext_max As Extents3d = upper_sta_ext3_max.Value
-                                    maxpt = upper_sta_ext_max.MaxPoint
+                                    If bFirstLine Then
+                                        minpt = upper_sta_ext.MinPoint
+                                        maxpt = upper_sta_ext_max.MaxPoint
+                                    Else
+                                        minpt = BSD_Acad_Utilities.SetXAtPoint(minpt, Math.Min(minpt.X, upper_sta_ext.MinPoint.X))
+                                        maxpt = BSD_Acad_Utilities.SetXAtPoint(maxpt, Math.Max(maxpt.X, upper_sta_ext_max.MaxPoint.X))
+                                        maxpt = BSD_Acad_Utilities.SetYAtPoint(maxpt, upper_sta_ext_max.MaxPoint.Y)
+                                    End If
                                 Else
                                     If IsNothing(ctotstr(i2)) = True Then
                                         Continue For
@@ -414,17 +422,18 @@ Partial Public Class glbDraw
                                     Dim upper_sta_ext3 As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
                                     Dim upper_sta_ext As Extents3d = upper_sta_ext3.Value
                                     Dim textmax As Point3d = upper_sta_ext.MaxPoint
+                                    If bFirstLine Then
+                                        minpt = upper_sta_ext.MinPoint
+                                        maxpt = textmax
+                                    End If
                                     If textmax.X > maxpt.X Then
                                         Dim upper_sta_ext3_max As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
                                         Dim upper_sta_ext_max As Extents3d = upper_sta_ext3_max.Value
                                         Dim upper_sta2_ptmax As Point3d = upper_sta_ext_max.MaxPoint
                                         maxpt = BSD_Acad_Utilities.SetXAtPoint(maxpt, upper_sta2_ptmax.X)
                                     End If
-                                    Dim upper_sta_ext3_min As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
-                                    Dim upper_sta_ext_min As Extents3d = upper_sta_ext3_min.Value
-                                    Dim upper_sta2_ptmin As Point3d = upper_sta_ext_min.MinPoint
-
-                                    minpt = BSD_Acad_Utilities.SetYAtPoint(minpt, upper_sta2_ptmin.Y)
+                                    ' Each line is drawn above the one before, so its top is the top so far.
+                                    maxpt = BSD_Acad_Utilities.SetYAtPoint(maxpt, textmax.Y)
                                     Dim upper_sta_ext3min As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
                                     Dim upper_sta_extmin As Extents3d = upper_sta_ext3min.Value
                                     Dim textminX As Point3d = upper_sta_extmin.MinPoint
@@ -438,6 +447,7 @@ Partial Public Class glbDraw
                                     End If
 
                                 End If
+                                bFirstLine = False
 
                                 AddText = BSD_Acad_Utilities.PolarPoint(AddText, BSD_Cmath.D2R(90), (CDbl(TextStyle.Height) * 1.5 * SF))
 

@@ -117,6 +117,45 @@ Public Class SheetsTests
         Return Double.Parse(at.Substring(0, at.IndexOf(","c)), Globalization.CultureInfo.InvariantCulture)
     End Function
 
+    ' The points of an echoed entity, as x, y pairs.
+    Private Shared Function Pts(line As String) As List(Of Double())
+        Return System.Text.RegularExpressions.Regex.Matches(line, "\((-?[\d.]+),(-?[\d.]+)").Cast(Of System.Text.RegularExpressions.Match)().
+            Select(Function(m) {Double.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture), Double.Parse(m.Groups(2).Value, Globalization.CultureInfo.InvariantCulture)}).ToList()
+    End Function
+
+    ' The ownership band of sheet 1 (0 to 100 at 1:10) over one parcel from 0+00 to 0+10 owned by owner, its stations in
+    ' the Stations style; settings are the band's settings, as key, value. The band's settings are also kept in the
+    ' registry, which outlives the test's database, so none are left there before or after.
+    Private Sub DrawOwnerBand(owner As String, ParamArray settings() As String)
+        Exec("INSERT INTO [Property] (PARCEL_ID, OwnerName, ShowPlanView) VALUES (1, '" & owner & "', 0)",
+             "INSERT INTO [PropLocation] (PARCEL_ID, AID, Station1, Station2, EQStation1, EQStation2, SlopeStation1, SlopeStation2) VALUES (1, 1, 0, 10, 0, 10, 0, 10)")
+        Dim forget = Sub()
+                         For Each section In {"PropertyBand", "PropertyStations"}
+                             Try
+                                 DeleteSetting("AlignmentDB", section)
+                             Catch
+                             End Try
+                         Next
+                     End Sub
+        forget()
+        Try
+            Dim us As New Skyline.BSD_Settings
+            us.SaveSettings("AlignmentDB", "PropertyStations", "OwnershipStationTextStyle", "1")
+            For s = 0 To settings.Length - 1 Step 2
+                us.SaveSettings("AlignmentDB", "PropertyBand", settings(s), settings(s + 1))
+            Next
+            Dim sheets As New DataTable
+            For Each col In {"Beg_Sta", "End_Sta", "Beg_StaEQ", "End_StaEQ", "SheetNo", "Scale"}
+                sheets.Columns.Add(col, GetType(Double))
+            Next
+            HostSession.ClearHistory()
+            Dim drw As New Skyline.glbDraw
+            drw.DrawPSOwnerPipe_Old(0, 0, 10, 0, 1, sheets.Rows.Add(0, 100, 0, 100, 1, 10))
+        Finally
+            forget()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub CreateUpdateSheetsDrawsTheChosenBandsOfEachSheet()
         ' A second fence and a sign just past 0+50 fold into its label.
@@ -309,5 +348,19 @@ Public Class SheetsTests
         Assert.Empty(f.RunErrors)
         Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,1.75,0)-(11,1.75,0)"))
         Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,2.25,0)-(11,2.25,0)"))
+    End Sub
+
+    ' An owner name wider than its parcel wraps onto two level lines, the first on top; its circle takes in both lines.
+    <Fact>
+    Public Sub OwnershipBandCircleTakesInEveryLineOfAWrappedName()
+        Exec("INSERT INTO [TSYMTable] (TSYMID, Name, ProjID, Class, Height, Heightacad, Angle, Font, Fontacad, Width, Widthacad, Color, Style, Oblique, Layer, Justification) " &
+             "VALUES (2, 'Owners', 1, 0, 0.08, 0.08, 0, 'romans.shx', 'romans.shx', 1, 1, '7', 'Owners', 0, 'OWNERTEXT', 'BottomLeft')")
+        DrawOwnerBand("JOHN SMITH AND MARY JONES", "NoLines", "1", "Line1", "OwnerName", "OwnershipTextStyle1", "2", "Circle1", "True", "WrapOwnerName", "True")
+        Dim texts = HostSession.History.Where(Function(l) l.StartsWith("TEXT")).ToList()
+        Dim top = Pts(texts.Single(Function(l) l.Contains("'JOHN SMITH'")))(0), low = Pts(texts.Single(Function(l) l.Contains("'AND MARY JONES'")))(0)
+        Dim ys = Pts(HostSession.History.Single(Function(l) l.Contains("layer=OwnerBandCircle"))).Select(Function(p) p(1)).ToList()
+        Assert.True(top(1) > low(1))
+        Assert.InRange(top(1), ys.Min(), ys.Max())
+        Assert.InRange(low(1), ys.Min(), ys.Max())
     End Sub
 End Class
