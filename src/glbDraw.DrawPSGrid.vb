@@ -11,8 +11,8 @@ Partial Public Class glbDraw
     ''' labels, the station grid and labels, the match-line stations and the optional equation
     ''' markers. X and Y locate the sheet border, dist is the band width in paper units, and i is
     ''' the sheet index written into every entity's XData. numerrs is raised when the vertical
-    ''' spacing leaves one major interval or fewer. Any exception is caught and dropped, so entities
-    ''' added before it stay in the drawing.
+    ''' spacing leaves one major interval or fewer. Any exception is caught and written to the
+    ''' error log, and entities added before it stay in the drawing.
     ''' </summary>
     Public Function DrawPSGrid(ByRef X As Double, ByRef Y As Double, ByRef dist As Double, ByRef i As Integer, ByRef SF As Double, ByVal sht As DataRow, ByRef numerrs As Long)
         Dim p7 As Object
@@ -1054,6 +1054,7 @@ Partial Public Class glbDraw
             eqList = Nothing
 
         Catch ex As System.Exception
+            Call glbu1.Write_Error_Log("Error drawing Profile Grid band. Error data: " & ex.Message, 0, 0)
         End Try
 
     End Function

@@ -123,6 +123,21 @@ Public Class SheetsTests
             Select(Function(m) {Double.Parse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture), Double.Parse(m.Groups(2).Value, Globalization.CultureInfo.InvariantCulture)}).ToList()
     End Function
 
+    ' The error log's entries.
+    Private Function Logged() As List(Of String)
+        Dim l As New List(Of String)
+        Using cn As New SqliteConnection("Data Source=" & _file), cmd = cn.CreateCommand()
+            cn.Open()
+            cmd.CommandText = "SELECT [Error] FROM [ErrorLog]"
+            Using r = cmd.ExecuteReader()
+                While r.Read()
+                    l.Add(r.GetString(0))
+                End While
+            End Using
+        End Using
+        Return l
+    End Function
+
     ' The ownership band of sheet 1 (0 to 100 at 1:10) over one parcel from 0+00 to 0+10 owned by owner, its stations in
     ' the Stations style; settings are the band's settings, as key, value. The band's settings are also kept in the
     ' registry, which outlives the test's database, so none are left there before or after.
@@ -348,6 +363,21 @@ Public Class SheetsTests
         Assert.Empty(f.RunErrors)
         Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,1.75,0)-(11,1.75,0)"))
         Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,2.25,0)-(11,2.25,0)"))
+    End Sub
+
+    ' A profile grid that cannot be drawn, here for a switch that is neither on nor off, is written to the error log.
+    <Fact>
+    Public Sub ProfileGridThatCannotBeDrawnIsWrittenToTheErrorLog()
+        Dim us As New Skyline.BSD_Settings
+        us.SaveSettings("AlignmentDB", "ProfExtract", "CBMLProfileEQ", "maybe")
+        Try
+            Dim f = Open()
+            DrawOnly(f, "CbProfileDraw")
+            C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+            Assert.Contains(Logged(), Function(e) e.StartsWith("Error drawing Profile Grid band") AndAlso e.Contains("maybe"))
+        Finally
+            DeleteSetting("AlignmentDB", "ProfExtract", "CBMLProfileEQ")
+        End Try
     End Sub
 
     ' An owner name wider than its parcel wraps onto two level lines, the first on top; its circle takes in both lines.
