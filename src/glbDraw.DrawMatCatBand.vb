@@ -11,8 +11,8 @@ Partial Public Class glbDraw
 
         Dim objText1 As AcadText
 
-        ' Every Exit Try below, and any exception, ends the drawing with no error shown, because
-        ' the Catch at the end is empty. Entities already added stay in paper space.
+        ' Every Exit Try below ends the drawing, and any exception ends it with its message shown
+        ' by the Catch at the end. Entities already added stay in paper space.
         Try
 
             Dim VertGap As Double
@@ -1547,7 +1547,7 @@ Partial Public Class glbDraw
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, vbInformation + vbOKOnly, "Event Feature Band")
         End Try
 
     End Function
