@@ -295,6 +295,9 @@ Partial Public Class glbDraw
                                 'here we commit the transaction (issues to update)
 
                                 tr.Commit()
+                                ' The temporary text is gone, so the Catch below has nothing left
+                                ' to erase.
+                                ent = Nothing
                             End Using
                         End Using
                         ' This is the average character width used to estimate wrapped line

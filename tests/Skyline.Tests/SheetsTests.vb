@@ -431,4 +431,14 @@ Public Class SheetsTests
         Assert.InRange(top(1), ys.Min(), ys.Max())
         Assert.InRange(low(1), ys.Min(), ys.Max())
     End Sub
+
+    ' A second band row whose bubble radius is no number stops the band after the first row's name was measured: the
+    ' error is written to the error log, not thrown.
+    <Fact>
+    Public Sub OwnershipBandThatFailsAfterMeasuringANameIsWrittenToTheErrorLog()
+        Dim err = Record.Exception(Sub() DrawOwnerBand("JOHN SMITH", "NoLines", "2", "Line1", "OwnerName", "Line2", "OwnerName",
+                                                       "OwnershipTextStyle1", "1", "OwnershipTextStyle2", "1", "BubbleRadius2", "wide"))
+        Assert.Null(err)
+        Assert.Contains(Logged(), Function(e) e.StartsWith("Error drawing Ownership band") AndAlso e.Contains("wide"))
+    End Sub
 End Class
