@@ -455,7 +455,7 @@ Partial Public Class glbDraw
                                 AddText = BSD_Acad_Utilities.PolarPoint(AddText, BSD_Cmath.D2R(90), (CDbl(TextStyle.Height) * 1.5 * SF))
 
                             Next
-                            If bDrawCircle = True Then BSD_Acad_Utilities.DrawPlineCircle(minpt, maxpt, circleLayer, rb, Nothing, ctotstr.Count, False, 1)
+                            If bDrawCircle = True Then BSD_Acad_Utilities.DrawPlineCircle(minpt, maxpt, circleLayer, rb, Nothing, "", False, ctotstr.Count)
 
                         Else
                             ' Names that fit, or are not wrapped, are drawn as one line at the

@@ -430,6 +430,8 @@ Public Class SheetsTests
         Assert.True(top(1) > low(1))
         Assert.InRange(top(1), ys.Min(), ys.Max())
         Assert.InRange(low(1), ys.Min(), ys.Max())
+        ' Its margin is half a line high, not half the two lines' height.
+        Assert.True(ys.Max() - ys.Min() < 2.5 * (top(1) - low(1)))
     End Sub
 
     ' A second band row whose bubble radius is no number stops the band after the first row's name was measured: the
