@@ -188,7 +188,7 @@ Public Class CenterlineTests
     End Sub
 
     ' Closes each message box shown while it runs (Mono's MessageBoxForm) and keeps its caption and texts.
-    Private NotInheritable Class MessageBoxCloser
+    Friend NotInheritable Class MessageBoxCloser
         Implements IDisposable
         Public ReadOnly Messages As New List(Of String)
         Private ReadOnly _timer As New Timer With {.Interval = 100}

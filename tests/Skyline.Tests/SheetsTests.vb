@@ -171,28 +171,6 @@ Public Class SheetsTests
         End Try
     End Sub
 
-    ' Closes each message box shown while it runs (Mono's MessageBoxForm) and keeps its caption and texts.
-    Private NotInheritable Class MessageBoxCloser
-        Implements IDisposable
-        Public ReadOnly Messages As New List(Of String)
-        Private ReadOnly _timer As New Timer With {.Interval = 100}
-        Public Sub New()
-            AddHandler _timer.Tick, AddressOf Tick
-            _timer.Start()
-        End Sub
-        Private Sub Tick(sender As Object, e As EventArgs)
-            For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
-                Dim texts = f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).
-                    Where(Function(fi) fi.FieldType Is GetType(String)).Select(Function(fi) CStr(fi.GetValue(f)))
-                Messages.Add(f.Text & "|" & String.Join("|", texts))
-                f.Close()
-            Next
-        End Sub
-        Public Sub Dispose() Implements IDisposable.Dispose
-            _timer.Dispose()
-        End Sub
-    End Class
-
     <Fact>
     Public Sub CreateUpdateSheetsDrawsTheChosenBandsOfEachSheet()
         ' A second fence and a sign just past 0+50 fold into its label.
@@ -409,7 +387,7 @@ Public Class SheetsTests
         us.SaveSettings("AlignmentDB", "MatTable1", "BubbleGap", "wide")
         Dim drw As New Skyline.glbDraw
         Try
-            Using closer As New MessageBoxCloser()
+            Using closer As New CenterlineTests.MessageBoxCloser()
                 drw.DrawMatCatBand(New Double(2) {}, True, "PIPE", "MATTEXT", 0.1, 1, 1.0, False, 0.08, 0S, 0S, New Double(2) {}, 0.0, 1S, 0.02, 1, True, New Double(2) {}, New Double(2) {}, 10.0, Nothing)
                 Assert.Contains(closer.Messages, Function(m) m.StartsWith("Event Feature Band|") AndAlso m.Contains("wide"))
             End Using
