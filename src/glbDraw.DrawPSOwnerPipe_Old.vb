@@ -435,6 +435,11 @@ Partial Public Class glbDraw
                                         Dim upper_sta2_ptmax As Point3d = upper_sta_ext_max.MaxPoint
                                         maxpt = BSD_Acad_Utilities.SetXAtPoint(maxpt, upper_sta2_ptmax.X)
                                     End If
+                                    Dim upper_sta_ext3_min As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
+                                    Dim upper_sta_ext_min As Extents3d = upper_sta_ext3_min.Value
+                                    Dim upper_sta2_ptmin As Point3d = upper_sta_ext_min.MinPoint
+
+                                    minpt = BSD_Acad_Utilities.SetYAtPoint(minpt, Math.Min(minpt.Y, upper_sta2_ptmin.Y))
                                     ' Each line is drawn above the one before, so its top is the top so far.
                                     maxpt = BSD_Acad_Utilities.SetYAtPoint(maxpt, textmax.Y)
                                     Dim upper_sta_ext3min As System.Nullable(Of Extents3d) = DirectCast(oText, Autodesk.AutoCAD.GraphicsInterface.Drawable).Bounds
