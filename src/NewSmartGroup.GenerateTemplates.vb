@@ -119,7 +119,7 @@ Partial Public Class NewSmartGroup
             If cbToEdge.Checked = True Then
                 .Fields("Overlap").value = -1
             Else
-                If CDbl(tbOverlap.Text) > 0 Then .Fields("Overlap").value = CDbl(tbOverlap.Text)
+                If tbOverlap.Text <> "" AndAlso CDbl(tbOverlap.Text) > 0 Then .Fields("Overlap").value = CDbl(tbOverlap.Text)
             End If
 
             .Fields("Perp2Line").value = cbMLPerp.Checked ' used for guiding point

@@ -230,13 +230,22 @@ Public Class GroupTests
         Click(sm, "New Smart Group")
         Dim sg = Opened(Of Skyline.NewSmartGroup)()
         Ctl(Of TextEdit)(sg, "tbScale").Text = "20"
+        ' Without viewports to the edge, the overlap box is emptied and left so: the group gets no overlap.
+        Ctl(Of CheckEdit)(sg, "cbToEdge").Checked = False
+        Ctl(Of SpinEdit)(sg, "tbOverlap").Focus()
+        Ctl(Of SpinEdit)(sg, "tbOverlap").Controls(0).Text = ""
         HostSession.ClearHistory()
-        Using boxes As New Boxes()
-            Ctl(Of SimpleButton)(sg, "cmdGenerateTemp").PerformClick()
-            Application.DoEvents()
-            Assert.Equal(1, boxes.Texts.Count)
-            Assert.Contains("Create new smart group done!", boxes.Texts(0))
-        End Using
+        Try
+            Using boxes As New Boxes()
+                Ctl(Of SimpleButton)(sg, "cmdGenerateTemp").PerformClick()
+                Application.DoEvents()
+                Assert.Equal(1, boxes.Texts.Count)
+                Assert.Contains("Create new smart group done!", boxes.Texts(0))
+            End Using
+        Finally
+            SaveSetting("AlignmentDB", "SheetExtract", "ToEdgeOption", "True")
+            SaveSetting("AlignmentDB", "SheetExtract", "Overlap", "0.00")
+        End Try
         ' A temporary template (its frame 30 x 10 at scale 20, route piece, edges) per sheet, each erased again; the status form ran to the centerline's length.
         Dim h = HostSession.History
         Assert.Contains(h, Function(l) l.EndsWith("(0,-100) (600,-100) (600,100) (0,100)"))
