@@ -422,7 +422,7 @@ End Sub
                     ' unset.
                     .Fields.Item("Overlap").Value = -1
                 Else
-                    If CDbl(tbOverlap.Text) > 0 Then .Fields.Item("Overlap").Value = CDbl(tbOverlap.Text)
+                    If tbOverlap.Text <> "" AndAlso CDbl(tbOverlap.Text) > 0 Then .Fields.Item("Overlap").Value = CDbl(tbOverlap.Text)
                 End If
                 .Fields.Item("Perp2Line").Value = CBool(cbMLPerp.Checked)
                 .Fields.Item("GR_Type").Value = 20

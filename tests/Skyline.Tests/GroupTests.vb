@@ -304,12 +304,21 @@ Public Class GroupTests
         Assert.Equal("Checked", lst.GetRowCellDisplayText(0, "Selected"))
         lst.SetRowCellValue(1, "Selected", 1)
         Ctl(Of TextEdit)(vg, "tbScale").Text = "20"
-        Using boxes As New Boxes()
-            Ctl(Of SimpleButton)(vg, "cmdGenerateTemp").PerformClick()
-            Application.DoEvents()
-            Assert.Equal(1, boxes.Texts.Count)
-            Assert.Contains("Create new vertical group done!", boxes.Texts(0))
-        End Using
+        ' Without viewports to the edge, the overlap box is emptied and left so: the group gets no overlap.
+        Ctl(Of CheckEdit)(vg, "cbToEdge").Checked = False
+        Ctl(Of SpinEdit)(vg, "tbOverlap").Focus()
+        Ctl(Of SpinEdit)(vg, "tbOverlap").Controls(0).Text = ""
+        Try
+            Using boxes As New Boxes()
+                Ctl(Of SimpleButton)(vg, "cmdGenerateTemp").PerformClick()
+                Application.DoEvents()
+                Assert.Equal(1, boxes.Texts.Count)
+                Assert.Contains("Create new vertical group done!", boxes.Texts(0))
+            End Using
+        Finally
+            SaveSetting("AlignmentDB", "SheetExtract", "ToEdgeOption", "True")
+            SaveSetting("AlignmentDB", "SheetExtract", "Overlap", "0.00")
+        End Try
 
         Dim grp = Rows("SELECT * FROM [Group]")
         Assert.Equal(1, grp.Rows.Count)
