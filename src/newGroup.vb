@@ -565,7 +565,7 @@ L0:
                     RS.Fields.Item("dwgno").Value = Trim(tbDwgNoPrefix.Text) & Format(CInt(tmpDwgNo) + i * CInt(DWGIncr), frm)
                 End If
                 RS.Fields.Item("VOffset").Value = 0.0
-                If Not IsNothing(tbDir.Text) Then
+                If tbDir.Text <> "" Then
                     ' BuiltFile joins the directory and the drawing name with a backslash, and no
                     ' extension is added.
                     RS.Fields.Item("BuiltFile").Value = tbDir.Text + "\" + RS.Fields.Item("DWGName").Value

@@ -216,6 +216,8 @@ Public Class GroupTests
         Assert.Equal({600.0, 1200.0, 1300.0}, sheets.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("End_Sta"))))
         Assert.Equal("SHT001", sheets.Rows(0)("DWGName"))
         Assert.Equal("P1-003", sheets.Rows(2)("dwgno"))
+        ' No output folder was chosen, so no sheet has a built file.
+        Assert.All(sheets.Rows.Cast(Of DataRow), Sub(r) Assert.True(IsDBNull(r("BuiltFile"))))
         Assert.Equal("1", GetSetting("AlignmentDB", "SheetExtract", "Border"))
         ' Closed after the write: the switchboard is back with the new group chosen.
         Assert.Null(Opened(Of Skyline.NewGroup)())
