@@ -237,7 +237,7 @@ Partial Public Class AddPointFeature
                 rs.Close()
             End If
         Catch ex As Exception
-            rs.Close()
+            If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
             MsgBox(ex.Message, MsgBoxStyle.ApplicationModal + MsgBoxStyle.OkOnly)
             If globalDbs.State = ADODB.ObjectStateEnum.adStateOpen Then globalDbs.Close()
         End Try

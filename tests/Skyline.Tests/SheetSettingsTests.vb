@@ -475,6 +475,19 @@ Public Class SheetSettingsTests
     End Sub
 
     <Fact>
+    Public Sub AddFeature_UnreadableMenuListShowsItsErrorAndTheRestOfTheFormLoads()
+        ' A project database without a MenuItems table: the menu attribute's list cannot be read.
+        SeedValveTable()
+        Exec("DROP TABLE [MenuItems]")
+        Dim sm = Switchboard()
+        Using box As New Answering()
+            Dim f = OpenAddFeature(sm)
+            Assert.Contains("MenuItems", box.Messages.Single())
+            Assert.True(C(Of Control)(f, "cboAttribute1").Visible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WetTypes_AddUpdateDeletePickAndClose()
         Dim sm = Switchboard()
         SwitchboardButton(sm, "Wet Types")
