@@ -278,9 +278,9 @@ Err_Renamed:
     End Sub
 
     Private Sub tbinches_Leave(sender As Object, e As EventArgs) Handles tbinches.Leave
-        ' An inch value of zero or less is reset to 10.00 so the division below has a nonzero
-        ' divisor.
-        If tbinches.Text > 0.0# Then
+        ' An inch value that is not a number, or is zero or less, is reset to 10.00 so the
+        ' division below has a nonzero divisor.
+        If IsNumeric(tbinches.Text) AndAlso tbinches.Text > 0.0# Then
             dNos = totLF / (CDbl(tbinches.Text) * CDbl(tbScale.Text))
             iNos = Fix(dNos)
             If (dNos - iNos > 0.0#) Then

@@ -296,6 +296,21 @@ Public Class GroupTests
         Assert.Equal({"SHT00001", "P1-00003"}, {CStr(sheets.Rows(0)("DWGName")), CStr(sheets.Rows(2)("dwgno"))})
     End Sub
 
+    ' The user empties the inches box and leaves it: the length is reset to 10 and the sheets recounted.
+    <Fact>
+    Public Sub NewSmartGroup_EmptiedInchesBoxIsResetOnLeave()
+        Dim sm = Switchboard()
+        Click(sm, "New Smart Group")
+        Dim f = Opened(Of Skyline.NewSmartGroup)()
+        Ctl(Of TextEdit)(f, "tbScale").Text = "20"
+        Dim inches = Ctl(Of SpinEdit)(f, "tbinches")
+        inches.Focus()
+        inches.Controls(0).Text = ""
+        GetType(Control).GetMethod("OnLeave", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(inches, {EventArgs.Empty})
+        Assert.Equal(10D, inches.Value)
+        Assert.Equal("7", Ctl(Of Control)(f, "lblNoShts").Text)
+    End Sub
+
     <Fact>
     Public Sub NewVerticalGroup_WritesOneGroupWithSheetsOnEachChosenCenterline()
         Dim sm = Switchboard()
