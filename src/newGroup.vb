@@ -674,7 +674,7 @@ L0:
     End Sub
     Private Sub tbinches_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbinches.Leave
 
-        If tbinches.Text > 0 Then
+        If IsNumeric(tbinches.Text) AndAlso tbinches.Text > 0 Then
             dNos = totLF / (tbinches.Text * tbScale.Text)
             iNos = Fix(dNos)
 
@@ -684,7 +684,7 @@ L0:
 
             lblNoShts.Text = Format(iNos, "###0")
         Else
-            ' A zero or negative length per sheet is replaced by 10.00 before counting.
+            ' A zero, negative or non-numeric length per sheet is replaced by 10.00 before counting.
             tbinches.Text = "10.00"
 
             dNos = totLF / (tbinches.Text * tbScale.Text)

@@ -298,17 +298,20 @@ Public Class GroupTests
 
     ' The user empties the inches box and leaves it: the length is reset to 10 and the sheets recounted.
     <Fact>
-    Public Sub NewSmartGroup_EmptiedInchesBoxIsResetOnLeave()
+    Public Sub GroupForms_EmptiedInchesBoxIsResetOnLeave()
         Dim sm = Switchboard()
-        Click(sm, "New Smart Group")
-        Dim f = Opened(Of Skyline.NewSmartGroup)()
-        Ctl(Of TextEdit)(f, "tbScale").Text = "20"
-        Dim inches = Ctl(Of SpinEdit)(f, "tbinches")
-        inches.Focus()
-        inches.Controls(0).Text = ""
-        GetType(Control).GetMethod("OnLeave", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(inches, {EventArgs.Empty})
-        Assert.Equal(10D, inches.Value)
-        Assert.Equal("7", Ctl(Of Control)(f, "lblNoShts").Text)
+        For Each caption In {"New Group", "New Smart Group"}
+            Click(sm, caption)
+            Dim f = Opened(Of Form)()
+            Ctl(Of TextEdit)(f, "tbScale").Text = "20"
+            Dim inches = Ctl(Of SpinEdit)(f, "tbinches")
+            inches.Focus()
+            inches.Controls(0).Text = ""
+            GetType(Control).GetMethod("OnLeave", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(inches, {EventArgs.Empty})
+            Assert.Equal(10D, inches.Value)
+            Assert.Equal("7", Ctl(Of Control)(f, "lblNoShts").Text)
+            f.Close()
+        Next
     End Sub
 
     <Fact>
