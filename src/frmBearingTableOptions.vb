@@ -192,19 +192,19 @@ Public Class frmBearingTableOptions
     End Function
 
     ''' <summary>
-    ''' This runs on uncheck as well as check, so both rows are cleared whichever way the choice
-    ''' moves. Only a checked state writes "Unlimited".
+    ''' This runs on uncheck as well as check, so the mode row is cleared whichever way the choice
+    ''' moves. Only a checked state resets the line count, clears its row and writes "Unlimited".
     ''' </summary>
     Private Sub radunlimitedlines_CheckedChanged(sender As Object, e As EventArgs) Handles radunlimitedlines.CheckedChanged
         If _loaded Then
             ' This can fire the line-count handler and store "5". The delete of
             ' SegmentTableMaxLinesNumber just below then removes that row, so unlimited mode keeps
             ' no count row.
-            nummaxlines.Value = 5
+            If radunlimitedlines.Checked = True Then nummaxlines.Value = 5
             Dim dataupdate As New clsDataBaseDefaultsUpdate
             Dim sqlQuery As String = "DELETE from {0}[Defaults] WHERE Category = '{1}' and Name = 'SkylinePlat' and setting = '{2}'"
             ExecuteQuery(String.Format(sqlQuery, platSchemaName, "PlatOptions", "SegmentTableMaxLines"), False)
-            ExecuteQuery(String.Format(sqlQuery, platSchemaName, "PlatOptions", "SegmentTableMaxLinesNumber"), False)
+            If radunlimitedlines.Checked = True Then ExecuteQuery(String.Format(sqlQuery, platSchemaName, "PlatOptions", "SegmentTableMaxLinesNumber"), False)
             If radunlimitedlines.Checked = True Then
                 dataupdate.InsertDefault("PlatOptions", "SegmentTableMaxLines", "Unlimited", "SkylinePlat", System.Environment.UserName, "TEXT", False)
             End If

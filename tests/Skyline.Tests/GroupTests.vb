@@ -420,8 +420,9 @@ Public Class GroupTests
         Ctl(Of LookUpEdit)(sm, "cboBorder").EditValue = 1L
         Click(sm, "Bearing Table Settings")
         Dim bt = Opened(Of Skyline.frmBearingTableOptions)()
-        Ctl(Of RadioButton)(bt, "radmaxlines").Checked = True
+        ' The line count is typed first, then Max. Lines is picked: the count is kept.
         Ctl(Of NumericUpDown)(bt, "nummaxlines").Value = 12
+        Ctl(Of RadioButton)(bt, "radmaxlines").Checked = True
         Ctl(Of LookUpEdit)(bt, "cboitemstyle").EditValue = 2
         Assert.Equal("MaxLines", PlatOption("SegmentTableMaxLines"))
         Assert.Equal("12", PlatOption("SegmentTableMaxLinesNumber"))
