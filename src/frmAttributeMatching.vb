@@ -155,6 +155,8 @@ Public Class frmAttributeMatching
 
 
                     db.InsertDefault("TemplateLabels", "LabelData", Globals.DwgAttributes.Item(x).Name & "|" & Globals.DwgAttributes.Item(x).TableSource & "|" & Globals.DwgAttributes.Item(x).FieldSource & "|" & Globals.DwgAttributes.Item(x).IsUsed, "SkylinePlat", "", "", False)
+                    rs.Close()
+                    conn.Close()
                     Exit For
                 End If
             Next
@@ -182,6 +184,8 @@ Public Class frmAttributeMatching
                     Globals.DwgAttributes.Item(x).IsUsed = True
 
                     db.InsertDefault("TemplateLabels", "LabelData", Globals.DwgAttributes.Item(x).Name & "|" & Globals.DwgAttributes.Item(x).TableSource & "|" & Globals.DwgAttributes.Item(x).FieldSource & "|" & Globals.DwgAttributes.Item(x).IsUsed, "SkylinePlat", "", "", False)
+                    rs.Close()
+                    conn.Close()
                     Exit For
                 End If
             Next
