@@ -448,7 +448,8 @@ Public Class BSD_ManageImportedData
             End If
 
         Catch ex As Exception
-
+            Cursor.Current = Cursors.Default
+            MsgBox(ex.Message)
         End Try
 
     End Sub

@@ -763,6 +763,10 @@ Public Class SwitchboardTests
             Assert.Contains("""PT"":""P1""", json)
             Assert.Contains("""PT"":""P3""", json)
             Assert.DoesNotContain("Q1", json)
+            Using New FileDialogAnswer(Path.Combine(_dir, "gone", "import.json"))
+                Member(Of DevExpress.XtraBars.BarButtonItem)(md, "BarButtonItem2").PerformClick()
+            End Using
+            Assert.Contains("gone", closer.Messages.Last())
             SelectImport(view, 1)
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
             Assert.Equal(0L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 1")))
