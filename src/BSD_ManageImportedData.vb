@@ -237,7 +237,7 @@ Public Class BSD_ManageImportedData
                 ElseIf field(0).ToUpper = "IMPORT-NOCODE" Then
                     importID = GridImportV.GetRowCellValue(myrow(i), "IMPORTID")
                     strsql1 = "DELETE FROM [IMPORT-NOCODE] WHERE ([IMPORT-NOCODE].[ProjId] =" & ProjectID & ") AND ([IMPORT-NOCODE].[IMPORTID]= " & importID & ")"
-                    strsql2 = "Update [IMPORT] Set REFTABLE = """" WHERE ([IMPORT].[ProjId] =" & ProjectID & " AND [IMPORT].[IMPORTID]= " & importID & ")"
+                    strsql2 = "Update [IMPORT] Set REFTABLE = '' WHERE ([IMPORT].[ProjId] =" & ProjectID & " AND [IMPORT].[IMPORTID]= " & importID & ")"
                     globalDbs.Execute(strsql1)
                     globalDbs.Execute(strsql2)
                 Else
@@ -245,7 +245,7 @@ Public Class BSD_ManageImportedData
                     strsql = "DELETE FROM " & QuoteIdentifier(field(0).ToUpper) & " WHERE (" & QuoteIdentifier(field(0).ToUpper) & ".Projid = " & ProjectID & ") AND (" & QuoteIdentifier(field(0).ToUpper) & ".ImportID = " & importID & ")"
                     globalDbs.Execute(strsql)
 
-                    strsql = "Update [IMPORT] Set REFTABLE = """" WHERE ([IMPORT].[ProjId] =" & ProjectID & " AND [IMPORT].[IMPORTID]= " & importID & ")"
+                    strsql = "Update [IMPORT] Set REFTABLE = '' WHERE ([IMPORT].[ProjId] =" & ProjectID & " AND [IMPORT].[IMPORTID]= " & importID & ")"
                     globalDbs.Execute(strsql)
                 End If
 
