@@ -501,9 +501,13 @@ Public Class BSD_ManageImportedData
                     ref = reftable
 
                     ' These updates match ImportID only, with no ProjID condition, unlike the
-                    ' deletes.
-                    strsql = "Update " & QuoteIdentifier(reftable) & " Set [Active] = " & actval & " Where ([ImportID] = " & importID & ")"
-                    globalDbs.Execute(strsql)
+                    ' deletes. A row with no REFTABLE has only its IMPORT row, as in DeleteSelected.
+                    If reftable = "" Or reftable = "Null" Then
+                        ref = field(0).ToUpper
+                    Else
+                        strsql = "Update " & QuoteIdentifier(reftable) & " Set [Active] = " & actval & " Where ([ImportID] = " & importID & ")"
+                        globalDbs.Execute(strsql)
+                    End If
                     strsql1 = "Update IMPORT Set [Active] = " & actval & " Where ([IMPORTID] = " & importID & ")"
                     globalDbs.Execute(strsql1)
                 Else
@@ -523,7 +527,7 @@ Public Class BSD_ManageImportedData
 
         Next i
         ' ref holds the table of the last row processed; in the IMPORT view that is the row's
-        ' REFTABLE value, so the grid shows that table afterwards.
+        ' REFTABLE value (IMPORT when it has none), so the grid shows that table afterwards.
         RefreshSCTable(ref)
 
         MsgBox("Change Active status done. Please rescan sub code to reflect the changes. " & field(0).ToUpper & "!", MsgBoxStyle.Information)

@@ -893,6 +893,11 @@ Public Class SwitchboardTests
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnDeleteSelection").PerformClick()
             Assert.Equal(5L, CLng(Scalar("SELECT count(*) FROM IMPORT")))
 
+            ' A row with no REFTABLE toggles its IMPORT row alone, and the grid stays on IMPORT.
+            SelectImport(view, 4)
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
+            Assert.Equal(0L, CLng(Scalar("SELECT Active FROM IMPORT WHERE IMPORTID = 4")))
+
             SelectImport(view, 5)
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
             Assert.Equal(0L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 5")))
@@ -909,7 +914,7 @@ Public Class SwitchboardTests
             Assert.Equal("2,5", CStr(Scalar("SELECT group_concat(IMPORTID) FROM (SELECT IMPORTID FROM IMPORT ORDER BY IMPORTID)")))
             Assert.Equal("2,5", CStr(Scalar("SELECT group_concat(ImportID) FROM (SELECT ImportID FROM SC_TREE ORDER BY ImportID)")))
             Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [IMPORT-NOCODE]")))
-            Assert.Equal({"No Item Selected!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Delete records done in IMPORT!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+            Assert.Equal({"No Item Selected!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Delete records done in IMPORT!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
         End Using
     End Sub
     ' NewProject's OK: a name already in the seed or a missing description keeps it off; a seed held open
