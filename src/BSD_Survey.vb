@@ -532,7 +532,9 @@ Public Class BSD_Survey
                     End If
 
                     ' The second field, upper-cased, picks the record kind. Unknown kinds fall
-                    ' through to Case Else and are ignored.
+                    ' through to Case Else and are ignored. Only a "required" field sets the
+                    ' required flag of the attribute on this line.
+                    boolRequired = False
                     Select Case strArcLine
 
                         Case "DICTIONARY"

@@ -430,6 +430,15 @@ Public Class RoutineTests
         Assert.Contains("Telco", before)
     End Sub
 
+    ' An optional text and a date after a required menu are not required.
+    <Fact>
+    Public Sub ReadTrimbleFile_RequiredOnlyWhereTheLineSaysSo()
+        _pick = Path.Combine(_dir, "pole.txt")
+        System.IO.File.WriteAllLines(_pick, {"""POLE"",POINT,""Pole""", """OWNER"",MENU,required", """Power""", """TAG"",TEXT,20,optional", """SET"",DATE,auto,DMY,manual"})
+        Run(Switchboard(), "Read Trimble File")
+        Assert.Equal({"OWNER True", "TAG False", "SET False"}, Rows("SELECT Attribute, Required FROM [Attribute] WHERE [Column] > 7 ORDER BY [Column]").Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CBool(r(1))))
+    End Sub
+
     <Fact>
     Public Sub ReadTrimbleFile_EndsAMenuListAtTheEndOfTheFile()
         _pick = Path.Combine(_dir, "tree.txt")
