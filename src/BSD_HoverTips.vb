@@ -28,12 +28,13 @@ Public Class BSD_HoverTips
         Dim ed As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
 
         ' Add to monitor pointer to hover over objects.
+        ed.TurnForcedPickOn()
         AddHandler ed.PointMonitor, AddressOf ed_PointMonitor
     End Sub
     <Autodesk.AutoCAD.Runtime.CommandMethod("StopLDHover")>
     Public Shared Sub StopLDMonitor()
         Dim ed As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
-        ed.TurnForcedPickOn()
+        ed.TurnForcedPickOff()
         RemoveHandler ed.PointMonitor, AddressOf ed_PointMonitor
     End Sub
     ''' <summary>

@@ -94,6 +94,7 @@ Public Class AcadHostTests
         End Using
 
         Assert.True(HostSession.RunLine("StartLDHover"))
+        Assert.True(doc.Editor.ForcedPick)
         HostSession.RunLine("5,0")
         Assert.Contains("BSD Linear Description:", HostSession.LastToolTip)
         Assert.Contains("Creek crossing", HostSession.LastToolTip)
@@ -101,6 +102,7 @@ Public Class AcadHostTests
         Assert.Equal("", HostSession.LastToolTip)
 
         Assert.True(HostSession.RunLine("StopLDHover"))
+        Assert.False(doc.Editor.ForcedPick)
         HostSession.RunLine("5,0")
         Assert.Equal("", HostSession.LastToolTip)
     End Sub
