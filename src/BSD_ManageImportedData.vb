@@ -77,7 +77,7 @@ Public Class BSD_ManageImportedData
         strTable = lsttables.SelectedItem.ToString
         ' field(0) is the table name only because the list text is built as name, five spaces,
         ' then record count.
-        Dim field() As String = strTable.Split("     ")
+        Dim field() As String = strTable.Split({"     "}, StringSplitOptions.None)
 
         RefreshSCTable(field(0))
     End Sub
@@ -202,7 +202,7 @@ Public Class BSD_ManageImportedData
         Dim myrow() As Integer
         myrow = GridImportV.GetSelectedRows()
         Dim strTable As String = lsttables.SelectedItem.ToString
-        field = strTable.Split("     ")
+        field = strTable.Split({"     "}, StringSplitOptions.None)
 
         For i As Integer = 0 To h - 1
             Try
@@ -477,7 +477,7 @@ Public Class BSD_ManageImportedData
         Dim reftable As String
         myrow = GridImportV.GetSelectedRows()
         Dim strTable As String = lsttables.SelectedItem.ToString
-        field = strTable.Split("     ")
+        field = strTable.Split({"     "}, StringSplitOptions.None)
 
         For i As Integer = 0 To h - 1
             Try

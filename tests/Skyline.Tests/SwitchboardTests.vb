@@ -917,6 +917,25 @@ Public Class SwitchboardTests
             Assert.Equal({"No Item Selected!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Delete records done in IMPORT!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
         End Using
     End Sub
+    ' A table whose code has a space (SC_ELC POLE) is shown and its rows deleted under its whole name.
+    <Fact>
+    Public Sub ManageImportedData_TableNameWithASpace()
+        Exec("CREATE TABLE [SC_ELC POLE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
+             "INSERT INTO [SC_ELC POLE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1)")
+        Dim sm = BehindTheGate()
+        PickProjectAndCenterline(sm)
+        Using closer As New MessageBoxCloser()
+            Click(Button(sm, "Manage Imported Data"))
+            Dim md = Opened(Of Skyline.BSD_ManageImportedData)()
+            Dim list = Member(Of ListBoxControl)(md, "lsttables")
+            list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("SC_ELC POLE"))
+            Dim view = Member(Of DevExpress.XtraGrid.Views.Grid.GridView)(md, "GridImportV")
+            Assert.Equal(2, view.RowCount)
+            SelectImport(view, 1)
+            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnDeleteSelection").PerformClick()
+            Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM [SC_ELC POLE]")))
+        End Using
+    End Sub
     ' NewProject's OK: a name already in the seed or a missing description keeps it off; a seed held open
     ' elsewhere stops the save with nothing written.
     <Fact>
