@@ -278,7 +278,8 @@ Partial Public Class glbDraw
         MinW = 1
 
         '=== Set the station text style
-        If StaTxtSty > 0 Then StaStyle = GetTextStyle(StaTxtSty)
+        ' With none chosen (-1) this is GetTextStyle's default style, which the weld styles below fall back on.
+        StaStyle = GetTextStyle(StaTxtSty)
         If Not IsNothing(StaStyle) Then
             wName = StaStyle.Name
             wLayer = StaStyle.Layer

@@ -396,6 +396,22 @@ Public Class SheetsTests
         End Try
     End Sub
 
+    ' With no station style chosen for the weld band, sheet 1's weld is labelled with its station in the default text style.
+    <Fact>
+    Public Sub WeldBandWithNoChosenStylesLabelsItsWelds()
+        Exec("CREATE TABLE [SC_WELD] ([POINT_NO] TEXT(255), [Code] TEXT(255), [ProjId] LONG, [A] TEXT(255), [B] TEXT(255), [C] TEXT(255))",
+             "INSERT INTO [SC_WELD] VALUES ('7', 'FN', 1, 'W7', 'J7', 'H7')",
+             "INSERT INTO [defpoints] (pnt, PID, Layer, ProjID) SELECT '7', PID, 'FN', 1 FROM [Point] WHERE desc = 'FENCE'")
+        Dim f = Open()
+        DrawOnly(f, "CbWeldBandsDraw")
+        f.Sheets.Rows(1)("Draw") = False
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Empty(f.RunErrors)
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'0+50' at (6,0,0) h=0.08"))
+    End Sub
+
     ' An owner name wider than its parcel wraps onto two level lines, the first on top; its circle takes in both lines.
     <Fact>
     Public Sub OwnershipBandCircleTakesInEveryLineOfAWrappedName()
