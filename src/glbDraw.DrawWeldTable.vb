@@ -51,10 +51,9 @@ Partial Public Class glbDraw
         Dim workpath As String
         Dim NumWTEq1 As Integer
         Dim nStyle As Integer
-        ' This starts as a new instance, so the Else branch below runs only when GetTextStyle
-        ' returns Nothing. With nStyle at or below zero, the blank values of this instance are
-        ' used.
-        Dim TextstyleDefaults As TORRAVIO_TextStyle = New TORRAVIO_TextStyle
+        ' This stays Nothing when nStyle is at or below zero, so the Else branch below then sets
+        ' up the WELDTABLETEXT style.
+        Dim TextstyleDefaults As TORRAVIO_TextStyle
         Dim textstyleName As String
         Dim textstylelayer As String
         Dim textstylecolor As String

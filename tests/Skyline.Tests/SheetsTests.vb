@@ -396,9 +396,10 @@ Public Class SheetsTests
         End Try
     End Sub
 
-    ' With no station style chosen for the weld band, sheet 1's weld is labelled with its station in the default text style.
+    ' With no text styles chosen, the weld band labels sheet 1's weld with its station in the default text style, and the
+    ' weld table writes in its own WELDTABLETEXT style.
     <Fact>
-    Public Sub WeldBandWithNoChosenStylesLabelsItsWelds()
+    Public Sub WeldBandAndTableWithNoChosenStylesUseTheirDefaultStyles()
         Exec("CREATE TABLE [SC_WELD] ([POINT_NO] TEXT(255), [Code] TEXT(255), [ProjId] LONG, [A] TEXT(255), [B] TEXT(255), [C] TEXT(255))",
              "INSERT INTO [SC_WELD] VALUES ('7', 'FN', 1, 'W7', 'J7', 'H7')",
              "INSERT INTO [defpoints] (pnt, PID, Layer, ProjID) SELECT '7', PID, 'FN', 1 FROM [Point] WHERE desc = 'FENCE'")
@@ -410,6 +411,8 @@ Public Class SheetsTests
 
         Assert.Empty(f.RunErrors)
         Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'0+50' at (6,0,0) h=0.08"))
+        ' The weld table after it sets up its own style.
+        Assert.Equal("WELDTABLETEXT", CType(G("ThisDrawing"), Autodesk.AutoCAD.Interop.AcadDocument).ActiveTextStyle.Name)
     End Sub
 
     ' An owner name wider than its parcel wraps onto two level lines, the first on top; its circle takes in both lines.
