@@ -66,8 +66,8 @@ Partial Public Class glbDraw
 
         Dim AcadTextStyle2 As AcadTextStyle, StyleName As String
         Dim TextFont As String, TextChars As Integer, ActiveBOMText As String, BOMTextStyleLayer As String
-        ' 0.08 remains the text height only in the Else branch below, where no BSD_TextStyle is
-        ' present.
+        ' 0.08 remains the text height only in the Else branch below, where no text style is
+        ' chosen.
         Dim BOMTextStyleHT As Double = 0.08, BOMTextStyleWidth As Double
         Dim BOMTextStyleAngle, BOMTextStyleOffset As Double
         Dim BOMTextStyleWrap As Boolean
@@ -91,15 +91,15 @@ Partial Public Class glbDraw
             texttoAttachFont = US.GetSettings("AlignmentDB", "SheetExtract", "BOMTableFont", "Romans", "<DEFAULT>", "<NA>")
 
             ' Only positive row numbers are looked up. Otherwise Ab keeps the new BSD_TextStyle
-            ' from its declaration, and the first branch below still runs with that object's
-            ' values.
+            ' from its declaration, read only for its Oblique of 0, and the Else branch below sets
+            ' up BOMTABLETEXT.
             If rownum > 0 Then
                 Ab = GetTextStyle(rownum)
             End If
 
             prevTextStyle = ThisDrawing.GetVariable("textstyle")
             'Ab is either default material bom text style or actual text style used in AutoCAD drawing
-            If Not IsNothing(Ab) Then
+            If rownum > 0 Then
                 StyleName = Ab.Name
                 BOMTextStyleLayer = Ab.Layer
                 ' TextFont carries the style's colour, which SetTextStyleColor applies to the BOM

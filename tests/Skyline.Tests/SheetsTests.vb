@@ -254,6 +254,24 @@ Public Class SheetsTests
         End Try
     End Sub
 
+    ' With no text style chosen for the BOM table, its rows are written in the table's own BOMTABLETEXT style.
+    <Fact>
+    Public Sub BOMTableWithNoChosenStyleWritesItsRows()
+        Exec("INSERT INTO [MatDesc] (MatDesc, MatCategory, ProjID, BOMOrder) VALUES ('PIPE', 'PIPE', 1, 1)",
+             "INSERT INTO [MatBySheet] (SID, AID, MatDesc, MatItem, MatNum, Qty) VALUES (1, 1, 'PIPE', '1', 'P1', 12)")
+        Dim f = Open()
+        DrawOnly(f, "CbEventFeaturesDraw")
+        C(Of CheckEdit)(f, "Cbbom").Checked = True
+        f.Sheets.Rows(1)("Draw") = False
+        HostSession.ClearHistory()
+        Using closer As New CenterlineTests.MessageBoxCloser()
+            C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+            Assert.Empty(closer.Messages)
+        End Using
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'12'"))
+        Assert.Equal("BOMTABLETEXT", CType(G("ThisDrawing"), Autodesk.AutoCAD.Interop.AcadDocument).ActiveTextStyle.Name)
+    End Sub
+
     ' A station style that wraps breaks a label longer than its MaxChar at the spaces into lines of at most MaxChar.
     <Fact>
     Public Sub ALongStationLabelWrapsAtTheStylesMaxChar()
