@@ -166,10 +166,11 @@ Partial Public Class glbDraw
 
         If perp Then
 
-            ' Without a set length, the midpoint is moved onto the station point before turning;
-            ' with one, the ends already sit around it.
+            ' Without a set length, the midpoint is moved onto the station point before turning,
+            ' and ML1 is then its first end, for the marker; with one, the ends already sit around it.
             If MLength = 0 Then
                 lin.Move(ptt, v)
+                ML1 = BSD_Acad_Utilities.PolarPoint(v, ro, -lin.Length / 2)
             End If
 
             lin.Rotate(v, dX)

@@ -433,6 +433,22 @@ Public Class SheetsTests
         Assert.Equal("WELDTABLETEXT", CType(G("ThisDrawing"), Autodesk.AutoCAD.Interop.AcadDocument).ActiveTextStyle.Name)
     End Sub
 
+    ' A matchline turned square to the centerline with no set length takes its marker block along to its first end.
+    <Fact>
+    Public Sub PerpendicularMatchlineOfNoSetLengthTakesItsMarkerToItsEnd()
+        Dim doc = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        G("ThisDrawing") = doc
+        Call New Skyline.glbUtils().readAlign(1)
+        doc.Blocks.Add(New Double() {0, 0, 0}, "MLMARK")
+        Dim lin = doc.PaperSpace.AddLightWeightPolyline(New Double() {3, 1, 3, 3})
+        Dim txt = doc.PaperSpace.AddText("MATCHLINE", New Double() {3, 1, 0}, 0.1)
+        Dim mark = doc.PaperSpace.InsertBlock(New Double() {8, 8, 0}, "MLMARK", 1, 1, 1, 0)
+        Call New Skyline.glbDraw().PerpML(50.0, lin, txt, 1.0, True, 0, Nothing, mark, Nothing, 0.0, True, False)
+        Dim ins = CType(mark.InsertionPoint, Double()), first = CType(lin.Coordinate(0), Double())
+        Assert.Equal(first(0), ins(0), 6)
+        Assert.Equal(first(1), ins(1), 6)
+    End Sub
+
     ' An owner name wider than its parcel wraps onto two level lines, the first on top; its circle takes in both lines.
     <Fact>
     Public Sub OwnershipBandCircleTakesInEveryLineOfAWrappedName()
