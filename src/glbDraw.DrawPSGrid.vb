@@ -871,8 +871,8 @@ Partial Public Class glbDraw
                     End If
                     If horiStep = True Then
                         ' The half-step line behind the new line is skipped, and the loop ends,
-                        ' once the raw station passes End_StaEq.
-                        If itemp_Sta > EndStaEQ Then Exit For
+                        ' once the raw station passes End_Sta.
+                        If itemp_Sta > sht("End_Sta") Then Exit For
                         If bViewportScale Then
                             p3 = BSD_Acad_Utilities.PolarPoint(p6, dirAngle + D2R(180), hsc * 0.5)
                             p4 = BSD_Acad_Utilities.PolarPoint(p7, dirAngle + D2R(180), hsc * 0.5)

@@ -383,6 +383,25 @@ Public Class SheetsTests
         Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,2.25,0)-(11,2.25,0)"))
     End Sub
 
+    ' On a sheet whose stations an equation lowers (0 to 100 shown as 0 to 50), the grid still draws a station line every
+    ' 20 to the sheet's end.
+    <Fact>
+    Public Sub ProfileGridRunsToTheEndOfASheetWithAnEquation()
+        Exec("UPDATE [Border] SET HeightProfBnd = 2.3, YDistProfBnd = 0", "UPDATE [Sheet] SET End_StaEQ = 50 WHERE SID = 1")
+        Dim us As New Skyline.BSD_Settings
+        us.SaveSettings("AlignmentDB", "ProfExtract", "HSpace", "20")
+        Dim f = Open()
+        DrawOnly(f, "CbProfileDraw")
+        C(Of CheckEdit)(f, "cbShowHorGrid").Checked = True
+        f.Sheets.Rows(1)("Draw") = False
+        HostSession.ClearHistory()
+        C(Of SimpleButton)(f, "CmdExecute").PerformClick()
+
+        Assert.Empty(f.RunErrors)
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'0+80'"))
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (2,0,0)-(2,2.3,0)"))
+    End Sub
+
     ' A profile grid that cannot be drawn, here for a switch that is neither on nor off, is written to the error log.
     <Fact>
     Public Sub ProfileGridThatCannotBeDrawnIsWrittenToTheErrorLog()
