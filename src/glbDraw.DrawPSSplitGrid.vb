@@ -908,8 +908,8 @@ Partial Public Class glbDraw
 
                 ' Minor station line halfway between the major lines
                 If bshowmicro Then
-                    ' The loop ends as soon as CurSta passes the sheet's End_StaEq.
-                    If CurSta > endStaEq Then Exit For
+                    ' The loop ends as soon as CurSta passes the sheet's End_Sta.
+                    If CurSta > sht("End_Sta") Then Exit For
 
                     If bViewportScale Then
                         microPt1 = BSD_Acad_Utilities.PolarPoint(staLinePt1, staDir + D2R(180), ProfHspace * 0.5)
@@ -930,8 +930,8 @@ Partial Public Class glbDraw
             ' Minor station line after the last major line
             If bshowmicro Then
                 ' One more half-station line is drawn beyond the last major line when it still
-                ' falls before End_StaEq.
-                If CurSta + ProfHspace * 0.5 < endStaEq Then
+                ' falls before End_Sta.
+                If CurSta + ProfHspace * 0.5 < sht("End_Sta") Then
                     If bViewportScale Then
                         microPt1 = BSD_Acad_Utilities.PolarPoint(staLinePt1, staDir, ProfHspace * 0.5)
                         microPt2 = BSD_Acad_Utilities.PolarPoint(staLinePt2, staDir, ProfHspace * 0.5)

@@ -383,8 +383,8 @@ Public Class SheetsTests
         Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (1,2.25,0)-(11,2.25,0)"))
     End Sub
 
-    ' On a sheet whose stations an equation lowers (0 to 100 shown as 0 to 50), the grid still draws a station line every
-    ' 20 to the sheet's end.
+    ' On a sheet whose stations an equation lowers (0 to 100 shown as 0 to 50), the grid, and the split grid drawn for the
+    ' same sheet, still draw a station line every 20 to the sheet's end.
     <Fact>
     Public Sub ProfileGridRunsToTheEndOfASheetWithAnEquation()
         Exec("UPDATE [Border] SET HeightProfBnd = 2.3, YDistProfBnd = 0", "UPDATE [Sheet] SET End_StaEQ = 50 WHERE SID = 1")
@@ -400,6 +400,10 @@ Public Class SheetsTests
         Assert.Empty(f.RunErrors)
         Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'0+80'"))
         Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (2,0,0)-(2,2.3,0)"))
+        HostSession.ClearHistory()
+        Call New Skyline.glbDraw().DrawPSSplitGrid(0, 0, 10, 0, 10, 0, 100, 0, 1, f.Sheets.Rows(0))
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("TEXT") AndAlso l.Contains("'0+80'"))
+        Assert.Single(HostSession.History, Function(l) l.StartsWith("LINE") AndAlso l.EndsWith(" (-43,0,0)-(-43,2.3,0)"))
     End Sub
 
     ' A profile grid that cannot be drawn, here for a switch that is neither on nor off, is written to the error log.
