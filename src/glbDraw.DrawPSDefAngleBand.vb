@@ -97,9 +97,11 @@ Partial Public Class glbDraw
         XDataType(2) = 1000
         XDataValue(2) = alignID
         XDataType(3) = 1000
-        ' The caller's i is stored here before the loop below reuses it as its counter. After the
+        ' The caller's i, the sheet's index in the group, is stored here and in GrpBeg (for the
+        ' group begin and end shifts) before the loop below reuses it as its counter. After the
         ' loop, the caller's i is LastDefAngle + 1.
         XDataValue(3) = i
+        GrpBeg = i
 
         ThisDrawing = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.GetAcadDocument()
         ' Opening a connection that is already open raises an error, so the open depends on its
