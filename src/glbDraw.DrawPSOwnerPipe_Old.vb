@@ -525,7 +525,7 @@ Partial Public Class glbDraw
                             End If
                             stasegstart = BSD_Acad_Utilities.ShiftYAtPoint(stasegstart, txtheight * SF)
                             stasegstart = BSD_Acad_Utilities.ShiftXAtPoint(stasegstart, -(CDbl(ownTextStyleObj.Offset) * SF))
-                            oText = BSD_Acad_Utilities.DrawText(stasegstart, ownsta, False, ownTextStyleObj, SF, rb, BSD_Cmath.D2R(90), ownerTextAlignmentPt)
+                            oText = BSD_Acad_Utilities.DrawText(stasegstart, ownsta, False, ownTextStyleObj, SF, rb, BSD_Cmath.D2R(90), acadTextAlignmentPt)
                             oText = Nothing
 
                         End If
