@@ -181,6 +181,7 @@ Partial Public Class glbUtils
 			SS = ThisDrawing.SelectionSets.Item("ssCrossing")
 			SS.Clear()
 		End If
+		On Error GoTo errout
 		ssBug = Convert3Dto2D() 'BugFix
 		SS.Select(AcSelect.acSelectionSetAll, , , flags, values)
 
@@ -391,8 +392,12 @@ Partial Public Class glbUtils
 									minx = 0
 									Dim slopedetectx As Boolean = False
 									If xingPline IsNot Nothing Then
+										' An arc or spline that ConvertXingLayertoPolyline cannot convert leaves
+										' xingPline empty, with no vertex to read.
+										On Error Resume Next
 										Dim ptbegin = xingPline.GetPoint2dAt(0)
 										Dim ptend = xingPline.GetPoint2dAt(xingPline.NumberOfVertices - 1)
+										On Error GoTo errout
 
 										Dim ptdefangle1(2) As Double
 										Dim ptdefangle2(2) As Double
@@ -497,7 +502,9 @@ Partial Public Class glbUtils
 											Crossing_Rs.Fields("long").Value = dbpty.Longitude
 										End If
 										' Z comes from the entity's elevation, not from the
-										' intersection point.
+										' intersection point. A line, arc, spline or 3D polyline has no
+										' Elevation, so its Z is left empty.
+										On Error Resume Next
 										Crossing_Rs.Fields("Z").Value = BseItm.Elevation
 										'Can we overwrite with XDATA?
 										Err.Clear()
@@ -582,6 +589,7 @@ Partial Public Class glbUtils
 
 											End If
 										End If
+										On Error GoTo errout
 
 										' Polylines with a non-zero elevation get Type 21.
 										' Everything else gets CrosAttrib (2).
@@ -635,7 +643,10 @@ Partial Public Class glbUtils
 										Crossing_Rs.Fields("Event_ID").Value = PLinesDB_Rs.Fields("Event_ID").Value
 										Crossing_Rs.Update()
 
+										' Only a polyline made from a 3D polyline is in the drawing to erase.
+										On Error Resume Next
 										ErasePolyline(xingPline)
+										On Error GoTo errout
 
 									End If
 
@@ -681,8 +692,8 @@ ExitForScan:
 
 
 		Exit Function
-' Reached on cancel or when the status form is closed. glbExit tells cancel apart from the other
-' case and is reset to 0.
+' Reached on cancel, when the status form is closed, or on an error during the scan. glbExit tells
+' cancel apart from the other cases and is reset to 0.
 errout:
 		ThisDrawing.Regen(AcRegenType.acActiveViewport)
 		ThisDrawing.SelectionSets.Item("ssCrossing").Delete()

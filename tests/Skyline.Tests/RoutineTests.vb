@@ -766,4 +766,14 @@ Public Class RoutineTests
         Dim pts = Rows("SELECT Code FROM [Point] WHERE AID = 1 AND Type <> 0 ORDER BY Station")
         Assert.Equal({"VALVE", Nothing}, pts.Rows.Cast(Of DataRow)().Select(Function(r) If(IsDBNull(r(0)), Nothing, CStr(r(0)))).ToArray())
     End Sub
+
+    ' A failure on the way (here a layer's base width that is not a number) ends the crossing scan with its error,
+    ' not with success.
+    <Fact>
+    Public Sub ScanCrossings2D_AFailureOnTheWayIsNotReportedAsSuccess()
+        Exec("UPDATE [Layer] SET BaseWidth = '20 ft'")
+        Add(New Line(New Point3d(50, -10, 0), New Point3d(50, 10, 0)), "ROADS")
+        Run(Switchboard(), "Scan Crossings 2D")
+        Assert.Contains(_boxes, Function(b) b.Contains("Scan error 0 crossings imported"))
+    End Sub
 End Class
