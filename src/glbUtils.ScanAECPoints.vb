@@ -109,6 +109,7 @@ Partial Public Class glbUtils
             ss1 = ThisDrawing.SelectionSets.Item("ss")
             ss1.Clear()
         End If
+        On Error GoTo L0
 
         ' This selects every entity whose subclass matches one of the three point subclasses. If
         ' none match, everything in the drawing is selected instead. The EntityName test in the
@@ -404,6 +405,19 @@ Partial Public Class glbUtils
         ' invalidLayerCnt is local, so this reset only clears the value before the function
         ' returns.
         invalidLayerCnt = 0
+        Return Nothing
+        ' A failing record update, PID read or xdata write ends the scan here as an error, so the
+        ' point is not counted as imported.
+L0:
+        ThisDrawing.SelectionSets.Item("ss").Delete()
+        If globalRst.EditMode <> EditModeEnum.adEditNone Then globalRst.CancelUpdate()
+        If pointRst.EditMode <> EditModeEnum.adEditNone Then pointRst.CancelUpdate()
+        globalRst.Close()
+        pointRst.Close()
+        StatForm.Close()
+        If ReplaceScan = False Then
+            MsgBox("Scan error! " & pointCount & " points imported! " & invalidLayerCnt & " Ingored By Layer Settings", MsgBoxStyle.Critical, "Scan AEC points")
+        End If
         Return Nothing
     End Function
 
