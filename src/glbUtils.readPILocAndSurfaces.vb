@@ -17,7 +17,8 @@ Partial Public Class glbUtils
 
     ''' <summary>
     ''' Fills PITableLst as (field, row): index 0 holds fields 0 to 13 of the query, and index 1
-    ''' holds the row. A station pair of "0","0" reads the whole alignment.
+    ''' holds the row. A station pair of "0","0" reads the whole alignment. Returns 1 on success and 0
+    ''' on any error.
     ''' </summary>
     Public Function readPILoc(ByRef PITableLst As Object, Optional ByRef fromstation As String = "0", Optional ByRef tostation As String = "0", Optional ByRef ShowDisplayedOnly As Boolean = False) As Short
 
@@ -29,7 +30,7 @@ Partial Public Class glbUtils
         Dim StartPID As String
         Dim StartPIDSQL As String
         Dim rstStartPID As New ADODB.Recordset
-        On Error Resume Next
+        On Error GoTo FuncError
         Indx = 0
         If ShowDisplayedOnly = True Then
             Extrasql = " And [StaDisplay] = 1 "
@@ -64,9 +65,12 @@ Partial Public Class glbUtils
         StartPID = rstStartPID.Fields(0).Value + 1
         rstStartPID.Close()
         rst.Open(strsql, Db, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockOptimistic)
-        ' Going to the last record first makes RecordCount complete before it sizes the array.
+        ' Going to the last record first makes RecordCount complete before it sizes the array. With
+        ' no point in the range both moves fail, and the array is sized to no rows.
+        On Error Resume Next
         rst.MoveLast()
         rst.MoveFirst()
+        On Error GoTo FuncError
 
         ReDim PITableLst(13, rst.RecordCount - 1)
         While Not rst.EOF
@@ -94,7 +98,12 @@ Partial Public Class glbUtils
             Db.Close()
         End If
         Db = Nothing
-
+        Return 1
+FuncError:
+        If rstStartPID.State = ADODB.ObjectStateEnum.adStateOpen Then rstStartPID.Close()
+        If rst.State = ADODB.ObjectStateEnum.adStateOpen Then rst.Close()
+        If Db.State = 1 Then Db.Close()
+        Return 0
     End Function
 
     ''' <summary>

@@ -776,4 +776,15 @@ Public Class RoutineTests
         Run(Switchboard(), "Scan Crossings 2D")
         Assert.Contains(_boxes, Function(b) b.Contains("Scan error 0 crossings imported"))
     End Sub
+
+    ' readPILoc gives 1 when it has read the centerline's PIs, and 0 when it cannot open the database.
+    <Fact>
+    Public Sub ReadPILoc_TellsAFailedReadFromARead()
+        G("alignID") = 1L
+        Dim lst As Object = Nothing
+        Assert.Equal(1S, New Skyline.glbUtils().readPILoc(lst))
+        Assert.Equal(1, UBound(lst, 2))
+        G("DwgDB") = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/missing.mdb"
+        Assert.Equal(0S, New Skyline.glbUtils().readPILoc(lst))
+    End Sub
 End Class
