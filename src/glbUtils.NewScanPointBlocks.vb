@@ -134,6 +134,7 @@ Partial Public Class glbUtils
                 ss1.Clear()
 
             End If
+        On Error GoTo SimpleScanned
 
         ' The filter list holds the six fixed names plus any SC_ names. Blocks that match none of
         ' the six fixed names go to the final Else, where only the layer decides.
@@ -1331,7 +1332,11 @@ Partial Public Class glbUtils
                                 ElseIf Atts(x).tagstring = ("DESC") Then
                                     PntCodeAtt = Atts(x).TextString
                                 ElseIf Atts(x).tagstring = ("ELEV") Then
+                                    ' An ELEV text that is not a number leaves the insertion
+                                    ' point's Z.
+                                    On Error Resume Next
                                     PntElevZ = Atts(x).TextString
+                                    On Error GoTo SimpleScanned
                                 ElseIf Atts(x).tagstring = ("POINT") Then
                                     PntNumAtt = Atts(x).TextString
 
@@ -1475,11 +1480,13 @@ Block_Find_Stop:
 
         Exit Function
 
-' Reached only from the stop check in the loop. A closed form with the default Abort reports an
-' error, and any other answer reports a cancel. glbExit 1 with Abort shows no message. Every path
-' except the first clears glbExit.
+' Reached from the stop check in the loop, or on an error once the selection set is made. A closed
+' form or an error with the default Abort reports an error, and any other answer reports a cancel.
+' glbExit 1 with Abort shows no message. Every path except the first clears glbExit.
 SimpleScanned:
         ThisDrawing.SelectionSets.Item("ss").Delete()
+        If ptRec.EditMode <> EditModeEnum.adEditNone Then ptRec.CancelUpdate()
+        If defpoints.EditMode <> EditModeEnum.adEditNone Then defpoints.CancelUpdate()
         ptRec.Close()
         defpoints.Close()
         If (glbExit = 0) And ans = MsgBoxResult.Abort Then

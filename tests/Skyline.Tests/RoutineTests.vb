@@ -787,4 +787,15 @@ Public Class RoutineTests
         G("DwgDB") = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/missing.mdb"
         Assert.Equal(0S, New Skyline.glbUtils().readPILoc(lst))
     End Sub
+
+    ' A point row the database refuses (as a locked database does) ends the point block scan as a scan error, not a
+    ' success, and writes no defpoints row for another point's PID.
+    <Fact>
+    Public Sub ScanPointBlocks_APointTheDatabaseRefusesEndsTheScanAsAnError()
+        Exec("CREATE TRIGGER [refuse] BEFORE INSERT ON [Point] BEGIN SELECT RAISE(ABORT, 'Could not update; currently locked.'); END")
+        AddBlock("POINT", 90, -3, "SURVEY", {"POINT", "DESC", "ELEV"}, {"17", "FENCE", "12.5"})
+        Run(Switchboard(), "Scan Point Blocks")
+        Assert.Contains(_boxes, Function(b) b.Contains("Scan error! 0 points imported!"))
+        Assert.Empty(Rows("SELECT * FROM [defpoints]").Rows)
+    End Sub
 End Class
