@@ -110,11 +110,13 @@ DbErrorHandler: 'error
 
         Try
 
-            selSet = ThisDrawing.SelectionSets.Add("SS1")
-            If Err.Number <> 0 Then
+            ' Add throws when a set named SS1 is left over; that set is deleted and added again.
+            Try
+                selSet = ThisDrawing.SelectionSets.Add("SS1")
+            Catch
                 ThisDrawing.SelectionSets.Item("SS1").Delete()
                 selSet = ThisDrawing.SelectionSets.Add("SS1")
-            End If
+            End Try
 
             ' Group code 0 filters by entity type, so by default only block references are picked.
             SelectObjType(0) = 0

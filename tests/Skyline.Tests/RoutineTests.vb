@@ -595,6 +595,17 @@ Public Class RoutineTests
         Assert.False(Erased(plain))
     End Sub
 
+    ' A selection set named SS1 left over from an earlier run is replaced, and the tagged block is still erased.
+    <Fact>
+    Public Sub DeleteSymbols_ReplacesALeftoverSelectionSet()
+        Dim mine = AddBlock("SYM", 10, 0, "SYMBOLS", {}, {})
+        Tag(mine, "AD_SHT0324041")
+        Dim sm = Switchboard()
+        Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(Core.Application.DocumentManager.MdiActiveDocument).SelectionSets.Add("SS1")
+        Run(sm, "Delete Symbols")
+        Assert.True(Erased(mine))
+    End Sub
+
     <Fact>
     Public Sub DeleteTemplates_ErasesTaggedEntitiesOnTheTemplateLayer()
         Dim tmpl = Add(New Line(New Point3d(0, 0, 0), New Point3d(5, 5, 0)), "TEMPLATE")
