@@ -223,7 +223,7 @@ nextst:
         d = UBound(alignPTs, 2)
         If (d > 0) Then
             ReDim dislst(d)
-            For i As Long = 0 To d - 1
+            For i As Long = 0 To d
                 Easting = alignPTs(0, i)
                 Northing = alignPTs(1, i)
                 dis = TORRAVIO_Cmath.Dis2D(Easting, Northing, PtX, PtY)

@@ -129,8 +129,8 @@ Partial Public Class glbUtils
             Teta1 = TORRAVIO_Cmath.CalcDelta(Ang1, Ang2, False)
             dx = radius * Math.Abs(Teta1)
             ' The arc distance to the point's radial is longer than the arc, so the point lies
-            ' beyond the curve end and the next segment is used instead.
-            If dx > arcLen Then
+            ' beyond the curve end and the next segment, when there is one, is used instead.
+            If dx > arcLen And which < j Then
                 xstart = alignPTs(0, which)
                 ystart = alignPTs(1, which)
                 xend = alignPTs(0, which + 1)

@@ -293,6 +293,18 @@ Public Class RoutineTests
         Assert.Single(Rows("SELECT * FROM [defpoints]").Rows)
     End Sub
 
+    ' A point by the last vertex of a centerline that turns back is stationed on the last segment, not the first.
+    <Fact>
+    Public Sub ScanPoints_APointByTheLastVertexIsStationedOnTheLastSegment()
+        Exec("DELETE FROM [Point]",
+             "INSERT INTO [Point] (AID, Type, Station, EQStation, SlopeStation, StaDisplay, x, Y, z, Bulge) VALUES (1, 0, 0, 0, 0, 1, 0, 0, 0, 0), (1, 0, 100, 100, 100, 1, 100, 0, 0, 0), (1, 0, 200, 200, 200, 1, 100, 100, 0, 0), (1, 0, 300, 300, 300, 1, 0, 100, 0, 0)")
+        Add(New DBPoint(New Point3d(5, 90, 0)), "MARKERS")
+        Run(Switchboard(), "Scan Points")
+        Dim pt = Rows("SELECT Station, offset FROM [Point] WHERE Type = 3").Rows(0)
+        Assert.Equal(295.0, CDbl(pt("Station")), 3)
+        Assert.Equal(10.0, Math.Abs(CDbl(pt("offset"))), 3)
+    End Sub
+
     <Fact>
     Public Sub ScanPointBlocks_WritesPointBlocksWithTheirAttributes()
         AddBlock("POINT", 90, -3, "SURVEY", {"POINT", "DESC", "ELEV"}, {"17", "FENCE", "12.5"})
