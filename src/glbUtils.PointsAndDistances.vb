@@ -248,7 +248,7 @@ nextst:
         d = UBound(tempAlignPTs, 2)
         If (d > 0) Then
             ReDim dislst(d)
-            For i As Long = 0 To d - 1
+            For i As Long = 0 To d
                 Easting = tempAlignPTs(0, i)
                 Northing = tempAlignPTs(1, i)
                 dis = TORRAVIO_Cmath.Dis2D(Easting, Northing, PtX, PtY)
