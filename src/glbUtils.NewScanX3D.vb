@@ -90,9 +90,9 @@ Partial Public Class glbUtils
         Pt(2) = 0
         UseDef = False
 
-        ' Up to the selection set, errors jump to err_. From the next On Error Resume Next onward,
-        ' a failing statement is skipped and the loop carries on. Cancelling still reaches err_
-        ' through the explicit GoTo.
+        ' Errors jump to err_, which reports a scan error. Resume Next is set only around the
+        ' selection set's Add and around the statements below that are expected to fail. Cancelling
+        ' also reaches err_ through the explicit GoTo.
         On Error GoTo err_
         strdate = Format(Now, "MM/dd/yyyy HH:mm")
 
@@ -165,6 +165,7 @@ Partial Public Class glbUtils
             curSelSet = ThisDrawing.SelectionSets.Item("ss3DXings")
             curSelSet.Clear()
         End If
+        On Error GoTo err_
         curSelSet.Select(AcSelect.acSelectionSetAll, , , filterType, filterData)
         Dim LastPrint As Object
 
@@ -370,8 +371,12 @@ Partial Public Class glbUtils
                                 'copy lines into a temp array.
                                 Dim p2dBeg(2) As Double
                                 Dim p2dEnd(2) As Double
+                                ' An arc or spline that ConvertXingLayertoPolyline cannot convert leaves
+                                ' taperPoly empty, with no vertex to read.
+                                On Error Resume Next
                                 tpInPt1 = taperPoly.GetPoint2dAt(0)
                                 tpInPt2 = taperPoly.GetPoint2dAt(taperPoly.NumberOfVertices - 1)
+                                On Error GoTo err_
                                 p2dBeg(0) = tpInPt1.X
                                 p2dBeg(1) = tpInPt1.Y
                                 p2dEnd(0) = tpInPt2.X
@@ -517,6 +522,9 @@ Partial Public Class glbUtils
                                         .Fields("lat").Value = tmpPt.latitude
                                         .Fields("long").Value = tmpPt.Longitude
                                     End If
+                                    ' A line, arc, spline or 3D polyline has no Elevation, so its Z is left
+                                    ' empty.
+                                    On Error Resume Next
                                     .Fields("Z").Value = em.Elevation
                                     Err.Clear()
 
@@ -599,6 +607,7 @@ Partial Public Class glbUtils
                                             End If
                                         End If
                                     End If
+                                    On Error GoTo err_
 
                                     ' Polylines with a non-zero elevation are stored as type 21;
                                     ' everything else is type 2.
@@ -693,9 +702,10 @@ L5:
         ThisDrawing.SetVariable("ltscale", ltscale)
         ThisDrawing.Regen(AcRegenType.acActiveViewport)
         Exit Function
-' This is both the error path and the cancel path. Resume Next lets every cleanup step run even
-' when an object was never created.
+' This is both the error path and the cancel path. GoTo -1 ends the error being handled, so that
+' Resume Next lets every cleanup step run even when an object was never created.
 err_:
+        On Error GoTo -1
         On Error Resume Next
         ThisDrawing.SetVariable("ltscale", ltscale)
         ThisDrawing.Regen(AcRegenType.acActiveViewport)

@@ -790,14 +790,18 @@ Public Class RoutineTests
         Assert.Equal({"VALVE", Nothing}, pts.Rows.Cast(Of DataRow)().Select(Function(r) If(IsDBNull(r(0)), Nothing, CStr(r(0)))).ToArray())
     End Sub
 
-    ' A failure on the way (here a layer's base width that is not a number) ends the crossing scan with its error,
+    ' A failure on the way (here a layer's base width that is not a number) ends each crossing scan with its error,
     ' not with success.
     <Fact>
-    Public Sub ScanCrossings2D_AFailureOnTheWayIsNotReportedAsSuccess()
+    Public Sub CrossingScans_AFailureOnTheWayIsNotReportedAsSuccess()
         Exec("UPDATE [Layer] SET BaseWidth = '20 ft'")
         Add(New Line(New Point3d(50, -10, 0), New Point3d(50, 10, 0)), "ROADS")
-        Run(Switchboard(), "Scan Crossings 2D")
-        Assert.Contains(_boxes, Function(b) b.Contains("Scan error 0 crossings imported"))
+        Dim sm = Switchboard()
+        For Each job In {"Scan Crossings 2D", "Scan Crossings 3D"}
+            _boxes.Clear()
+            Run(sm, job)
+            Assert.Contains(_boxes, Function(b) b.Contains("Scan error") AndAlso b.Contains("0 crossings imported"))
+        Next
     End Sub
 
     ' readPILoc gives 1 when it has read the centerline's PIs, and 0 when it cannot open the database.
