@@ -226,7 +226,7 @@ changeError:
                 For n = 0 To maxPoint - 1
                     ' Points with a zero display flag in row 3 are skipped when only displayed PIs
                     ' are wanted, and point numbering leaves out the first point.
-                    If (onlyDisplayPIs AndAlso alignPTs(3, n) = 0) OrElse (annoType = AnnotationType.Number AndAlso (n = 0 OrElse n = maxPoint - 1)) Then GoTo nextNum
+                    If (onlyDisplayPIs AndAlso alignPTs(3, n) = 0) OrElse (annoType = AnnotationType.Number AndAlso n = 0) Then GoTo nextNum
                     bsln = New Point3d(alignPTs(0, n), alignPTs(1, n), 0)
                     eP1 = New Point3d(alignPTs(0, n + 1), alignPTs(1, n + 1), 0)
                     dis = Dis2D(bsln.X, bsln.Y, eP1.X, eP1.Y)

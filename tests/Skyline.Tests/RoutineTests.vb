@@ -651,6 +651,25 @@ Public Class RoutineTests
         Assert.Contains(_boxes, Function(b) b.Contains("Annotate Alignment"))
     End Sub
 
+    ' Numbering labels each PI between the centerline's ends, the last one too.
+    <Fact>
+    Public Sub AnnotateRoute_NumbersEachPI()
+        Exec("DELETE FROM [Point]",
+             "INSERT INTO [Point] (AID, Type, Station, StaDisplay, x, Y, z, Bulge) VALUES (1, 0, 0, 1, 0, 0, 0, 0), (1, 0, 100, 1, 100, 0, 0, 0), (1, 0, 250, 1, 250, 0, 0, 0), (1, 0, 462.13, 1, 400, 150, 0, 0)")
+        Switchboard()
+        SaveSetting("AlignmentDB", "RouteAnnot", "AnnoType", "6")
+        Try
+            Assert.True(New Skyline.glbUtils().AnnotateRoute())
+        Finally
+            DeleteSetting("AlignmentDB", "RouteAnnot", "AnnoType")
+        End Try
+        Dim doc = Core.Application.DocumentManager.MdiActiveDocument
+        Using tr = doc.TransactionManager.StartTransaction()
+            Dim ms = CType(tr.GetObject(SymbolUtilityServices.GetBlockModelSpaceId(doc.Database), OpenMode.ForRead), BlockTableRecord)
+            Assert.Equal({"PI1", "PI2"}, ms.Cast(Of ObjectId)().Select(Function(id) TryCast(tr.GetObject(id, OpenMode.ForRead), DBText)).Where(Function(t) t IsNot Nothing).Select(Function(t) t.TextString).OrderBy(Function(t) t).ToArray())
+        End Using
+    End Sub
+
     ' A scale factor saved under AlignmentDB, RouteAnnot sizes the labels: 40 gives twice the height of the default 20.
     <Fact>
     Public Sub AnnotateRoute_SizesTheLabelsByTheSavedScaleFactor()
