@@ -731,14 +731,14 @@ Public Class SwitchboardTests
         view.SelectRow(Enumerable.Range(0, view.RowCount).Single(Function(h) CInt(view.GetRowCellValue(h, "ImportID")) = id))
     End Sub
 
-    ' Manage Imported Data: the Import/SC_ tables with the project's row counts, one table shown, the
-    ' Active toggle and the deletes written through to the table and to IMPORT.
+    ' Manage Imported Data: the Import/SC_ tables with the project's row counts, one table (its code holding a
+    ' space) shown, the Active toggle and the deletes written through to the table and to IMPORT.
     <Fact>
     Public Sub ManageImportedData_ListsShowsTogglesAndDeletes()
-        Exec("CREATE TABLE [SC_TREE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
-             "INSERT INTO [Code] (Code, ProjID, EntityType) VALUES ('Tree', 1, 'Point')",
-             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active, FileName) VALUES (1, 1, 'P1', 'SC_TREE', -1, 'survey.txt'), (2, 1, 'P2', 'SC_TREE', -1, 'survey.txt'), (3, 1, 'P3', 'IMPORT-NOCODE', -1, 'more.txt'), (4, 2, 'Q1', '', -1, 'survey.txt')",
-             "INSERT INTO [SC_TREE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1)",
+        Exec("CREATE TABLE [SC_OAK TREE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
+             "INSERT INTO [Code] (Code, ProjID, EntityType) VALUES ('Oak Tree', 1, 'Point')",
+             "INSERT INTO [IMPORT] (IMPORTID, ProjID, PT, REFTABLE, Active, FileName) VALUES (1, 1, 'P1', 'SC_OAK TREE', -1, 'survey.txt'), (2, 1, 'P2', 'SC_OAK TREE', -1, 'survey.txt'), (3, 1, 'P3', 'IMPORT-NOCODE', -1, 'more.txt'), (4, 2, 'Q1', '', -1, 'survey.txt')",
+             "INSERT INTO [SC_OAK TREE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1)",
              "INSERT INTO [IMPORT-NOCODE] (IMPORTID, ProjID, PT) VALUES (3, 1, 'P3')")
         Dim sm = BehindTheGate()
         PickProjectAndCenterline(sm)
@@ -746,8 +746,8 @@ Public Class SwitchboardTests
             Click(Button(sm, "Manage Imported Data"))
             Dim md = Opened(Of Skyline.BSD_ManageImportedData)()
             Dim list = Member(Of ListBoxControl)(md, "lsttables")
-            Assert.Equal({"IMPORT     3", "IMPORT-NOCODE     1", "SC_TREE     2"}, list.Items.Cast(Of Object)().Select(Function(i) i.ToString()).OrderBy(Function(x) x).ToArray())
-            list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("SC_TREE"))
+            Assert.Equal({"IMPORT     3", "IMPORT-NOCODE     1", "SC_OAK TREE     2"}, list.Items.Cast(Of Object)().Select(Function(i) i.ToString()).OrderBy(Function(x) x).ToArray())
+            list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("SC_OAK TREE"))
             Dim view = Member(Of DevExpress.XtraGrid.Views.Grid.GridView)(md, "GridImportV")
             Assert.Equal(2, view.RowCount)
 
@@ -769,19 +769,19 @@ Public Class SwitchboardTests
             Assert.Contains("gone", closer.Messages.Last())
             SelectImport(view, 1)
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
-            Assert.Equal(0L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 1")))
+            Assert.Equal(0L, CLng(Scalar("SELECT Active FROM [SC_OAK TREE] WHERE ImportID = 1")))
             Assert.Equal(0L, CLng(Scalar("SELECT Active FROM IMPORT WHERE IMPORTID = 1")))
-            Assert.Equal(-1L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 2")))
+            Assert.Equal(-1L, CLng(Scalar("SELECT Active FROM [SC_OAK TREE] WHERE ImportID = 2")))
 
             SelectImport(view, 2)
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnDeleteSelection").PerformClick()
-            Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM SC_TREE")))
+            Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM [SC_OAK TREE]")))
             Assert.Equal("", CStr(Scalar("SELECT REFTABLE FROM IMPORT WHERE IMPORTID = 2")))
             Assert.Equal(1, view.RowCount)
 
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "BtnDeleteAll").PerformClick()
             Assert.False(md.Visible)
-            Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM SC_TREE")))
+            Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [SC_OAK TREE]")))
             Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [IMPORT-NOCODE]")))
             Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM IMPORT")))
         End Using
@@ -915,25 +915,6 @@ Public Class SwitchboardTests
             Assert.Equal("2,5", CStr(Scalar("SELECT group_concat(ImportID) FROM (SELECT ImportID FROM SC_TREE ORDER BY ImportID)")))
             Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [IMPORT-NOCODE]")))
             Assert.Equal({"No Item Selected!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Delete records done in IMPORT!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
-        End Using
-    End Sub
-    ' A table whose code has a space (SC_ELC POLE) is shown and its rows deleted under its whole name.
-    <Fact>
-    Public Sub ManageImportedData_TableNameWithASpace()
-        Exec("CREATE TABLE [SC_ELC POLE] ([ImportID] LONG, [ProjID] LONG, [PT] TEXT(255), [Active] YESNO DEFAULT 0)",
-             "INSERT INTO [SC_ELC POLE] (ImportID, ProjID, PT, Active) VALUES (1, 1, 'P1', -1), (2, 1, 'P2', -1)")
-        Dim sm = BehindTheGate()
-        PickProjectAndCenterline(sm)
-        Using closer As New MessageBoxCloser()
-            Click(Button(sm, "Manage Imported Data"))
-            Dim md = Opened(Of Skyline.BSD_ManageImportedData)()
-            Dim list = Member(Of ListBoxControl)(md, "lsttables")
-            list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("SC_ELC POLE"))
-            Dim view = Member(Of DevExpress.XtraGrid.Views.Grid.GridView)(md, "GridImportV")
-            Assert.Equal(2, view.RowCount)
-            SelectImport(view, 1)
-            Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnDeleteSelection").PerformClick()
-            Assert.Equal(1L, CLng(Scalar("SELECT count(*) FROM [SC_ELC POLE]")))
         End Using
     End Sub
     ' NewProject's OK: a name already in the seed or a missing description keeps it off; a seed held open
