@@ -40,8 +40,8 @@ Public Class frmAttributeMatching
     Private Sub cboTableSource_TextChanged(sender As Object, e As EventArgs) Handles cboTableSource.TextChanged
         If interaction = True Then Return
         If radTabular.Checked Then
-            ' A label tag row must be selected, because SelectedRows(0) throws when none is.
-            Dim intselectedrow As Integer = Gridlabeltags.SelectedRows(0).Index
+            ' A label tag row must be selected; with none, the index is -1 and no fields load.
+            Dim intselectedrow As Integer = If(Gridlabeltags.SelectedRows.Count > 0, Gridlabeltags.SelectedRows(0).Index, -1)
             If intselectedrow > -1 Then
                 cbofield.Text = ""
                 cbofield.Enabled = True

@@ -561,6 +561,12 @@ Public Class GroupTests
         Ctl(Of CheckBox)(am, "chkuseUpperCase").Checked = True
         Assert.True(Skyline.Globals.UseUpperCaseForAttributes)
 
+        ' No tag row selected: typing a table loads no fields.
+        tags.ClearSelection()
+        Ctl(Of RadioButton)(am, "radTabular").Checked = True
+        Ctl(Of ComboBox)(am, "cboTableSource").Text = "Event_Crossing"
+        Assert.Null(Ctl(Of ComboBox)(am, "cbofield").DataSource)
+
         ' Table source: the tag's row, a table that carries entity handles, then one of its fields.
         Dim match = Sub(fieldName As String)
                         tags.Rows(0).Selected = True
