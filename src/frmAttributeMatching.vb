@@ -111,7 +111,7 @@ Public Class frmAttributeMatching
     Private Function SaveAttribute() As Boolean
         Dim un As Integer = -1
         Dim selattrib As String
-        If Gridlabeltags.SelectedRows(0).Index > un Then
+        If Gridlabeltags.SelectedRows.Count > 0 AndAlso Gridlabeltags.SelectedRows(0).Index > un Then
             selattrib = Globals.AttributeTags.Item(Gridlabeltags.SelectedRows(0).Index).tagname
             ' The row index is kept so that row can be selected again after the grid is rebound.
             un = Gridlabeltags.SelectedRows(0).Index

@@ -561,11 +561,17 @@ Public Class GroupTests
         Ctl(Of CheckBox)(am, "chkuseUpperCase").Checked = True
         Assert.True(Skyline.Globals.UseUpperCaseForAttributes)
 
-        ' No tag row selected: typing a table loads no fields.
+        ' No tag row selected: typing a table loads no fields, and choosing a plat item asks for the tag.
         tags.ClearSelection()
         Ctl(Of RadioButton)(am, "radTabular").Checked = True
         Ctl(Of ComboBox)(am, "cboTableSource").Text = "Event_Crossing"
         Assert.Null(Ctl(Of ComboBox)(am, "cbofield").DataSource)
+        Ctl(Of RadioButton)(am, "radPlat").Checked = True
+        Ctl(Of ComboBox)(am, "cboTableSource").SelectedIndex = 0
+        Using boxes As New Boxes()
+            GetType(ComboBox).GetMethod("OnSelectionChangeCommitted", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Ctl(Of ComboBox)(am, "cboTableSource"), {EventArgs.Empty})
+            Assert.Contains("Please select Attribute to Edit.", Assert.Single(boxes.Texts))
+        End Using
 
         ' Table source: the tag's row, a table that carries entity handles, then one of its fields.
         Dim match = Sub(fieldName As String)
