@@ -253,7 +253,7 @@ Public Class frmAttributeMatching
                     ' A tag is removed from every other keyword's choices, so each tag can be
                     ' mapped to only one keyword.
                     For i = 0 To Globals.attlisttoMatch.Count - 1
-                        If Globals.attlisttoMatch(i).AttName <> taginput Then
+                        If i <> tlkeywordrowindex Then
                             Dim attchoices As New ObservableCollection(Of String)
                             ' attchoices is the same collection object as MapChoices. Setting the
                             ' property to Nothing and back makes its setter run even though the
