@@ -277,12 +277,15 @@ Public Class frmAttributeMatching
                         Globals.attlisttoMatch(tlkeywordrowindex).MapValue = ""
                         Globals.attlisttoMatch(tlkeywordrowindex).IsMapped = False
 
-                    End If
-                    Globals.attlisttoMatch(0).MapChoices.Add(taginputmap)
-                    Dim tinfo As New Globals.taginfo
+                        ' The freed tag returns to every other keyword's choices, as it left them.
+                        For i = 0 To Globals.attlisttoMatch.Count - 1
+                            If i <> tlkeywordrowindex Then Globals.attlisttoMatch(i).MapChoices.Add(taginputmap)
+                        Next
+                        Dim tinfo As New Globals.taginfo
 
-                    tinfo.tagname = taginputmap
-                    Globals.AttributeTags.Add(tinfo)
+                        tinfo.tagname = taginputmap
+                        Globals.AttributeTags.Add(tinfo)
+                    End If
 
                 End If
                 ' The keyword grid is rebound the same way, and its row is selected again.
