@@ -284,7 +284,7 @@ Public Class frmAttributeMatching
                         Dim tinfo As New Globals.taginfo
 
                         tinfo.tagname = taginputmap
-                        Globals.AttributeTags.Add(tinfo)
+                        If Not IsNothing(Globals.AttributeTags) Then Globals.AttributeTags.Add(tinfo)
                     End If
 
                 End If
@@ -302,6 +302,7 @@ Public Class frmAttributeMatching
             Catch ex As System.Exception
                 ' The flag is reset on failure so later selections are not blocked.
                 isbusy = False
+                MsgBox(ex.Message, vbExclamation, "Match Attribute")
             End Try
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
