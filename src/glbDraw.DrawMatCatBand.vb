@@ -438,7 +438,7 @@ Partial Public Class glbDraw
             Dim BarBuffer As Double
             Dim LineRange As String
             Dim PolyWidth As Double
-            Dim ColorVal As String
+            Dim ColorVal As String = "Continuous"
             Dim UseSym As Boolean
             Dim EndPoint As Double
 
@@ -1035,6 +1035,12 @@ Partial Public Class glbDraw
                                 End If
                                 obj = Nothing
                             Else
+                                CLPt = DirectCast(ThisDrawing.Utility, AcadUtility).PolarPoint(InsPt, FDAngle, 0)
+                                CLPt1 = DirectCast(ThisDrawing.Utility, AcadUtility).PolarPoint(CLPt, FDAngle, PlanDist)
+                                aPts(0) = CLPt(0)
+                                aPts(1) = CLPt(1)
+                                aPts(2) = CLPt1(0)
+                                aPts(3) = CLPt1(1)
                                 obj = ThisDrawing.PaperSpace.AddLightWeightPolyline(aPts)
                                 If Not linestyle = "" Then
                                     obj.Layer = Trim(linestyle)
@@ -1048,7 +1054,7 @@ Partial Public Class glbDraw
                                 obj.SetWidth(0, PolyWidth * BarBuffer * SF, PolyWidth * BarBuffer * SF)
                                 obj.SetXData(BlockDefinition, BlockDefinitionValues)
                                 obj.Update()
-                                If Strings(9) = "True" Then
+                                If IsNothing(Strings) = False AndAlso Strings(9) = "True" Then
                                     UseSym = True
                                 Else
                                     UseSym = False

@@ -437,6 +437,28 @@ Public Class SheetsTests
         End Try
     End Sub
 
+    ' An event feature band draws each pipe on its own stretch, the pipes without a linear style too, first and last.
+    <Fact>
+    Public Sub EventFeatureBandDrawsPipesWithoutALinearStyleOnTheirOwnStretch()
+        Exec("INSERT INTO [LSYMTable] (LSYMID, Name, Layer, Color, Width, HatchScale, HatchPattern, LineType) VALUES (1, 'STEEL', 'PIPEBAND', '1', 0.1, 1, 'SOLID', 'Continuous')",
+             "INSERT INTO [MatBySheet] (SID, AID, MatCat, MatItem, SymID, BegSta, EndSta, BegEQSta, EndEQSta, MATEvent) VALUES " &
+             "(1, 1, 'PIPE', 'A', NULL, 0, 30, 0, 30, 0), (1, 1, 'PIPE', 'B', 1, 30, 60, 30, 60, 0), (1, 1, 'PIPE', 'C', NULL, 60, 100, 60, 100, 0)",
+             "INSERT INTO [UBANDSYMS] (SID, AID, Station, XDist) VALUES (1, 1, 0, 0), (1, 1, 30, 30), (1, 1, 60, 60), (1, 1, 100, 100)")
+        G("ThisDrawing") = Autodesk.AutoCAD.ApplicationServices.DocumentExtension.GetAcadDocument(Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument)
+        Call New Skyline.BSD_Settings().SaveSettings("AlignmentDB", "SheetExtract", "MatStationTextStyle", "1")
+        Dim sheets As New DataTable
+        For Each col In {"Beg_Sta", "End_Sta", "Beg_StaEQ", "End_StaEQ", "Scale"}
+            sheets.Columns.Add(col, GetType(Double))
+        Next
+        HostSession.ClearHistory()
+        Using closer As New CenterlineTests.MessageBoxCloser()
+            Call New Skyline.glbDraw().DrawMatCatBand(New Double(2) {}, True, "PIPE", "MATTEXT", 0.1, 1, 1.0, False, 0.08, 0S, 0S, New Double(2) {}, 0.0, 0S, 0.02, 0, True, New Double(2) {}, New Double(2) {}, 10.0, sheets.Rows.Add(0, 100, 0, 100, 10))
+            Assert.Empty(closer.Messages)
+        End Using
+        Dim spans = HostSession.History.Where(Function(l) l.StartsWith("LWPOLYLINE")).Select(Function(l) String.Join("-", Pts(l).Select(Function(p) p(0)))).ToArray()
+        Assert.Equal({"0-3", "3-6", "6-10"}, spans)
+    End Sub
+
     ' With no text styles chosen, the weld band labels sheet 1's weld with its station in the default text style, and the
     ' weld table writes in its own WELDTABLETEXT style.
     <Fact>
