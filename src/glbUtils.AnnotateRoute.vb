@@ -83,7 +83,7 @@ Partial Public Class glbUtils
         ' Returns 1 when every record is read and 0 when any database step fails.
         Return 1
 DbErrorHandler: 'error
-        rs.Close()
+        If rs.State = ObjectStateEnum.adStateOpen Then rs.Close()
         If DbaseConn.State = ObjectStateEnum.adStateOpen Then DbaseConn.Close()
         Return 0
     End Function

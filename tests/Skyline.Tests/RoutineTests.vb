@@ -591,6 +591,9 @@ Public Class RoutineTests
         Assert.Equal("VALVE", all(0, 0))
         Assert.Equal("VALVESYM", all(2, 0))
         Assert.Equal("0", all(7, 0))
+        ' A drawing database that cannot be opened reads nothing either.
+        G("DwgDB") = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & _dir & "/\Moved.mdb;Persist Security Info=False;"
+        Assert.Equal("Read Codes and Symbols: 0", Run(sm, "Read Codes and Symbols"))
     End Sub
 
     <Fact>
