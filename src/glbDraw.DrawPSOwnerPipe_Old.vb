@@ -213,9 +213,9 @@ Partial Public Class glbDraw
                         stasegstart = BSD_Acad_Utilities.ShiftXAtPoint(stasegstart, -(CDbl(ownTextStyleObj.Offset) * SF))
                         x1 = shtrow("beg_sta")
                         Dim begsta As String
-                        begsta = Format(Skyline_Globals.PropStasLst(0, 0), stastr)
+                        begsta = Format(If(show_stationing, Skyline_Globals.PropStasLst(0, 0), Skyline_Globals.PropEqStasLst(0, 0)), stastr)
                         If bOwnUseMp Then
-                            begsta = MpPfx & glbu1.FormatStrMP(Skyline_Globals.PropStasLst(0, 0), stastr, False, "", False) & MpSfx
+                            begsta = MpPfx & glbu1.FormatStrMP(If(show_stationing, Skyline_Globals.PropStasLst(0, 0), Skyline_Globals.PropEqStasLst(0, 0)), stastr, False, "", False) & MpSfx
                         End If
                         oText = BSD_Acad_Utilities.DrawText(stasegstart, (begsta), False, ownTextStyleObj, SF, rb, BSD_Cmath.D2R(90), acadTextAlignmentPt)
                         oText = Nothing

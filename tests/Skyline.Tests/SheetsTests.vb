@@ -138,12 +138,12 @@ Public Class SheetsTests
         Return l
     End Function
 
-    ' The ownership band of sheet 1 (0 to 100 at 1:10) over one parcel from 0+00 to 0+10 owned by owner, its stations in
-    ' the Stations style; settings are the band's settings, as key, value. The band's settings are also kept in the
+    ' The ownership band of sheet 1 (0 to 100 at 1:10) over one parcel from 0+00 to 0+10 (equation stations 10+00 to 10+10)
+    ' owned by owner, its stations in the Stations style; settings are the band's settings, as key, value. The band's settings are also kept in the
     ' registry, which outlives the test's database, so none are left there before or after.
     Private Sub DrawOwnerBand(owner As String, ParamArray settings() As String)
         Exec("INSERT INTO [Property] (PARCEL_ID, OwnerName, ShowPlanView) VALUES (1, '" & owner & "', 0)",
-             "INSERT INTO [PropLocation] (PARCEL_ID, AID, Station1, Station2, EQStation1, EQStation2, SlopeStation1, SlopeStation2) VALUES (1, 1, 0, 10, 0, 10, 0, 10)")
+             "INSERT INTO [PropLocation] (PARCEL_ID, AID, Station1, Station2, EQStation1, EQStation2, SlopeStation1, SlopeStation2) VALUES (1, 1, 0, 10, 1000, 1010, 0, 10)")
         Dim forget = Sub()
                          For Each section In {"PropertyBand", "PropertyStations"}
                              Try
@@ -508,6 +508,16 @@ Public Class SheetsTests
         Assert.InRange(low(1), ys.Min(), ys.Max())
         ' Its margin is half a line high, not half the two lines' height.
         Assert.True(ys.Max() - ys.Min() < 2.5 * (top(1) - low(1)))
+    End Sub
+
+    ' With the Stations setting off, every station label of the band is an equation station, the parcel's start too.
+    <Fact>
+    Public Sub OwnershipBandLabelsEquationStationsWhenStationsAreOff()
+        DrawOwnerBand("JOHN SMITH", "NoLines", "1", "Line1", "OwnerName", "DisplaySta", "True")
+        Dim labels = HostSession.History.Where(Function(l) l.StartsWith("TEXT") AndAlso l.Contains("+")).ToList()
+        Assert.Single(labels, Function(l) l.Contains("'10+00'"))
+        Assert.Single(labels, Function(l) l.Contains("'10+10'"))
+        Assert.Equal(2, labels.Count)
     End Sub
 
     ' A second band row whose bubble radius is no number stops the band after the first row's name was measured: the
