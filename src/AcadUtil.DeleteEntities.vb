@@ -368,9 +368,10 @@ Partial Public Module AcadUtil
                                             If tv.Value = xdataStr Then
                                                 Dim acEnti As Entity = item1.GetObject(OpenMode.ForWrite)
                                                 SelectByXData = acEnti
-                                                ' Exit Function leaves both Using blocks, releasing
-                                                ' the lock and disposing the transaction without
-                                                ' Commit.
+                                                ' Committed, not aborted, so a caller's own
+                                                ' transaction keeps the entity open; Exit Function
+                                                ' then leaves both Using blocks, releasing the lock.
+                                                acTrans.Commit()
                                                 Exit Function
                                             End If
                                     End Select
