@@ -315,6 +315,19 @@ L0:
             Dim tmpCol As Object
             Dim DbScale As Double
 
+            Try
+                ' The start number is read before the group row is written, so a start number
+                ' beyond the Integer range or not a number stops with nothing written.
+                tmpDwgNo = CInt(tbDWGNo.Text)
+            Catch myE As OverflowException
+                MsgBox("Start Drawing No. outside bounds of an integer! Please reduce length of value", MsgBoxStyle.Information, "New Group")
+                Exit Sub
+            Catch myE As InvalidCastException
+                MsgBox("Start Drawing No. must be a whole number.", MsgBoxStyle.Information, "New Group")
+                Exit Sub
+
+            End Try
+
             If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then
                 globalDbs.Open(DwgDB)
             End If
@@ -503,16 +516,6 @@ L0:
                 accumLen = BeginSSta
             End If
 
-            Try
-                ' The group row has already been saved when this check runs, so a start number
-                ' beyond the Integer range stops after the group exists but before any sheet rows
-                ' are written.
-                tmpDwgNo = CInt(tbDWGNo.Text)
-            Catch myE As OverflowException
-                MsgBox("Start Drawing No. outside bounds of an integer! Please reduce length of value", MsgBoxStyle.Information, "New Group")
-                Exit Sub
-
-            End Try
             Dim DWGIncr As Integer
             DWGIncr = CInt(tbDwgNoIncr.Text)
             ' Each sheet starts where the previous one ended. The first sheet is shortened by the

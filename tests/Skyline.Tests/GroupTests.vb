@@ -202,6 +202,16 @@ Public Class GroupTests
             Assert.Equal("30", Ctl(Of TextEdit)(ng, "tbinches").Text)
             Ctl(Of TextEdit)(ng, "tbScale").Text = "20"
             Ctl(Of TextEdit)(ng, "tbName").Text = "G-20"
+            ' A start number too large for an Integer, or not a number, stops before the group is written.
+            For Each bad In {"99999999999", "1A"}
+                Ctl(Of TextEdit)(ng, "tbDWGNo").Text = bad
+                Ctl(Of SimpleButton)(ng, "cmdOK").PerformClick()
+            Next
+            Assert.Equal(2, boxes.Texts.Count)
+            Assert.All(boxes.Texts, Sub(t) Assert.Contains("Start Drawing No.", t))
+            Assert.Equal(0, Rows("SELECT * FROM [Group]").Rows.Count)
+            boxes.Texts.Clear()
+            Ctl(Of TextEdit)(ng, "tbDWGNo").Text = "001"
             Ctl(Of SimpleButton)(ng, "cmdOK").PerformClick()
             Application.DoEvents()
             Assert.Empty(boxes.Texts)
