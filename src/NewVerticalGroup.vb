@@ -366,6 +366,16 @@ End Sub
             SaveSetting("AlignmentDB", "SheetExtract", "OverlapOption", CStr(obOverlap.Checked))
             SaveSetting("AlignmentDB", "SheetExtract", "ToEdgeOption", CStr(cbToEdge.Checked))
 
+            Try
+                ' Only OverflowException is handled here. Non-numeric text raises
+                ' InvalidCastException, which the outer Catch reports. In both cases no
+                ' group row has been written yet.
+                tempDwgNo = CInt(tbDWGNo.Text)
+            Catch ex As OverflowException
+                MsgBox("Start Drawing No. outside bounds of an integer! Please reduce length of value", MsgBoxStyle.Information, "New Vertical Group")
+                Exit Sub
+            End Try
+
             If globalDbs.State = 0 Then globalDbs.Open(DwgDB)
 
             ' The pattern width follows the length of the typed start number. Empty and
@@ -444,15 +454,6 @@ End Sub
             n = 0
             newDWGNo = 0
 
-            Try
-                ' Only OverflowException is handled here. Non-numeric text raises
-                ' InvalidCastException, which the outer Catch reports. In both cases the
-                ' group row above has already been written.
-                tempDwgNo = CInt(tbDWGNo.Text)
-            Catch ex As OverflowException
-                MsgBox("Start Drawing No. outside bounds of an integer! Please reduce length of value", MsgBoxStyle.Information, "New Vertical Group")
-                Exit Sub
-            End Try
             tempDwgNo = CInt(tbDWGNo.Text)
 
             For i As Integer = 0 To aIDsChecked.Length - 1

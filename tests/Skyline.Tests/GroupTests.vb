@@ -338,7 +338,18 @@ Public Class GroupTests
         Ctl(Of CheckEdit)(vg, "cbToEdge").Checked = False
         Ctl(Of SpinEdit)(vg, "tbOverlap").Focus()
         Ctl(Of SpinEdit)(vg, "tbOverlap").Controls(0).Text = ""
+        Dim start = Ctl(Of TextEdit)(vg, "tbDWGNo").Text
         Try
+            ' A start number too large for an Integer, or not a number, stops before the group is written.
+            Using boxes As New Boxes()
+                For Each bad In {"99999999999", "1A"}
+                    Ctl(Of TextEdit)(vg, "tbDWGNo").Text = bad
+                    Ctl(Of SimpleButton)(vg, "cmdGenerateTemp").PerformClick()
+                Next
+                Assert.Equal(2, boxes.Texts.Count)
+            End Using
+            Assert.Equal(0, Rows("SELECT * FROM [Group]").Rows.Count)
+            Ctl(Of TextEdit)(vg, "tbDWGNo").Text = start
             Using boxes As New Boxes()
                 Ctl(Of SimpleButton)(vg, "cmdGenerateTemp").PerformClick()
                 Application.DoEvents()
@@ -348,6 +359,7 @@ Public Class GroupTests
         Finally
             SaveSetting("AlignmentDB", "SheetExtract", "ToEdgeOption", "True")
             SaveSetting("AlignmentDB", "SheetExtract", "Overlap", "0.00")
+            SaveSetting("AlignmentDB", "SheetExtract", "DWGNo", start)
         End Try
 
         Dim grp = Rows("SELECT * FROM [Group]")
