@@ -61,6 +61,18 @@ Partial Public Class NewSmartGroup
         padBeg = tbBegDis.Text
         padEnd = tbEndDis.Text
 
+        Try
+            ' The start number is read before the group row is written, so leaving here writes
+            ' nothing.
+            OrigDwgNo = CInt(tbDWGNo.Text)
+        Catch ex As OverflowException
+            MsgBox("Start Drawing No. outside bounds of an integer! Please reduce length of value", vbInformation, "New Smart Group")
+            Exit Sub
+        Catch ex As InvalidCastException
+            MsgBox("Start Drawing No. must be a whole number.", vbInformation, "New Smart Group")
+            Exit Sub
+        End Try
+
         If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
 
         ' The mask depends only on how many characters were typed for the start number, not on its
@@ -245,21 +257,6 @@ Partial Public Class NewSmartGroup
                     "from [sheet]"
         If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
         pRs.Open(strSQL, globalDbs, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
-        Try
-            ' The group row is already written at this point, so leaving here keeps a group with
-            ' no sheet rows.
-            OrigDwgNo = CInt(tbDWGNo.Text)
-        Catch ex As OverflowException
-            pRs.Close()
-            FrmStatus.Hide()
-            MsgBox("Start Drawing No. outside bounds of an integer! Please reduce length of value", vbInformation, "New Smart Group")
-            Exit Sub
-        Catch ex As InvalidCastException
-            pRs.Close()
-            FrmStatus.Hide()
-            MsgBox("Start Drawing No. must be a whole number.", vbInformation, "New Smart Group")
-            Exit Sub
-        End Try
 
         With pRs
             For xx = 0 To (nSheet - 1)

@@ -292,8 +292,18 @@ Public Class GroupTests
         Click(sm, "New Smart Group")
         Dim sg = Opened(Of Skyline.NewSmartGroup)()
         Ctl(Of TextEdit)(sg, "tbScale").Text = "20"
-        Ctl(Of TextEdit)(sg, "tbDWGNo").Text = "00001"
         Try
+            ' A start number too large for an Integer, or not a number, stops before the group is written.
+            Using boxes As New Boxes()
+                For Each bad In {"99999999999", "1A"}
+                    Ctl(Of TextEdit)(sg, "tbDWGNo").Text = bad
+                    Ctl(Of SimpleButton)(sg, "cmdGenerateTemp").PerformClick()
+                Next
+                Assert.All(boxes.Texts, Sub(t) Assert.Contains("Start Drawing No.", t))
+                Assert.Equal(2, boxes.Texts.Count)
+            End Using
+            Assert.Equal(0, Rows("SELECT * FROM [Group]").Rows.Count)
+            Ctl(Of TextEdit)(sg, "tbDWGNo").Text = "00001"
             Using boxes As New Boxes()
                 Ctl(Of SimpleButton)(sg, "cmdGenerateTemp").PerformClick()
                 Application.DoEvents()
