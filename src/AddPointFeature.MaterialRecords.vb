@@ -53,10 +53,9 @@ Partial Public Class AddPointFeature
         Try
             If globalDbs.State = ADODB.ObjectStateEnum.adStateClosed Then globalDbs.Open(DwgDB)
             If Not materialExists Then
-                ' Doubles are written in the current culture's number format, so this SQL depends
-                ' on a period decimal separator. In a culture that uses a comma, 12.5 becomes
-                ' "12,5".
-                Dim strSQL As String = "INSERT INTO Material (AID, BegSta, EndSta, MatKey) VALUES (" & alignID & ", " & begsta & ", " & endsta & ", " & matKey & ")"
+                ' InvariantCulture keeps a "." decimal point in the SQL whatever the locale, so
+                ' 12.5 is not written as "12,5".
+                Dim strSQL As String = "INSERT INTO Material (AID, BegSta, EndSta, MatKey) VALUES (" & alignID & ", " & begsta.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & endsta.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & matKey & ")"
                 globalDbs.Execute(strSQL, recs)
                 ' The feature rows are linked only when exactly one Material row was inserted.
                 If recs = 1 Then

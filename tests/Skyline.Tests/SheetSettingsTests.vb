@@ -688,6 +688,20 @@ Public Class SheetSettingsTests
         Assert.Equal({10.0, 20.0, 0.375}, Rows("SELECT Beg_Sta, End_Sta, WT FROM FT_PIPE").Single().Select(Function(v) CDbl(v)))
         Assert.Equal({10.0, 20.0}, Rows("SELECT BegSta, EndSta FROM Material").Single().Select(Function(v) CDbl(v)))
         Assert.Equal({"0.375", "Pipe"}, Rows("SELECT MatDesc, MatCategory FROM MatDesc").Single().Select(Function(v) CStr(v)))
+
+        ' Under a culture with a decimal comma, fractional stations get their material row too.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            C(Of TextEdit)(f, "tbBegSta").Text = "30,5"
+            C(Of TextEdit)(f, "tbEndSta").Text = "40,25"
+            Using New Answering()
+                Click(f, "btnAdd")
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal({30.5, 40.25}, Rows("SELECT BegSta, EndSta FROM Material WHERE BegSta > 20").Single().Select(Function(v) CDbl(v)))
     End Sub
 
     <Fact>
