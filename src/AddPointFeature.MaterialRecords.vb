@@ -62,7 +62,7 @@ Partial Public Class AddPointFeature
                     GetLastInsertedMID(begsta, endsta)
                 End If
             Else
-                Dim strSQL As String = "UPDATE Material SET [Matkey] = " & matKey & " WHERE (BegSta = " & begsta & " AND EndSta = " & endsta & ")"
+                Dim strSQL As String = "UPDATE Material SET [Matkey] = " & matKey & " WHERE (BegSta = " & begsta.ToString(System.Globalization.CultureInfo.InvariantCulture) & " AND EndSta = " & endsta.ToString(System.Globalization.CultureInfo.InvariantCulture) & ")"
                 globalDbs.Execute(strSQL)
                 ' lastFTMID must already hold the existing Material MID; this relinks the feature
                 ' rows to it.
@@ -107,9 +107,9 @@ Partial Public Class AddPointFeature
                 If strFTType = "FT LINE EVENT" Then
                     ' The table name is bracketed but not escaped, so strTableName must not
                     ' contain "]".
-                    strSQL = "UPDATE [" & strTableName & "] SET [MID] = " & mid & " WHERE (Beg_Sta = " & begsta & " AND End_Sta = " & endsta & ") And Active <> 0"
+                    strSQL = "UPDATE [" & strTableName & "] SET [MID] = " & mid & " WHERE (Beg_Sta = " & begsta.ToString(System.Globalization.CultureInfo.InvariantCulture) & " AND End_Sta = " & endsta.ToString(System.Globalization.CultureInfo.InvariantCulture) & ") And Active <> 0"
                 Else
-                    strSQL = "UPDATE [" & strTableName & "] SET [MID] = " & mid & " WHERE (Station = " & begsta & ") And Active <> 0"
+                    strSQL = "UPDATE [" & strTableName & "] SET [MID] = " & mid & " WHERE (Station = " & begsta.ToString(System.Globalization.CultureInfo.InvariantCulture) & ") And Active <> 0"
                 End If
 
             Else

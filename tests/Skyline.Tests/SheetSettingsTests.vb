@@ -695,13 +695,15 @@ Public Class SheetSettingsTests
         Try
             C(Of TextEdit)(f, "tbBegSta").Text = "30,5"
             C(Of TextEdit)(f, "tbEndSta").Text = "40,25"
-            Using New Answering()
+            Using box As New Answering()
                 Click(f, "btnAdd")
+                Assert.Contains("Added new record into FT_PIPE", box.Messages.Single())
             End Using
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
         Assert.Equal({30.5, 40.25}, Rows("SELECT BegSta, EndSta FROM Material WHERE BegSta > 20").Single().Select(Function(v) CDbl(v)))
+        Assert.Equal(2L, CLng(Scalar("SELECT MID FROM FT_PIPE WHERE Beg_Sta > 20")))
     End Sub
 
     <Fact>
