@@ -47,11 +47,11 @@ Partial Public Class AddPointFeature
                 Dim sSql As String = ""
                 Dim rsStationCheck As New ADODB.Recordset
                 If strFTType = "FT LINE EVENT" Then
-                    ' Val reads only the leading number, so "12a" gives 12. Invariant formatting
-                    ' keeps a decimal point in the SQL whatever the locale.
-                    sSql = "Select FTID, MID From [" & strTableName & "] Where Beg_Sta = " & Val(tbBegSta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " And End_Sta = " & Val(tbEndSta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " And Active <> 0"
+                    ' CDbl reads the stations in the current culture, as the new row stores them.
+                    ' Invariant formatting keeps a decimal point in the SQL whatever the locale.
+                    sSql = "Select FTID, MID From [" & strTableName & "] Where Beg_Sta = " & CDbl(tbBegSta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " And End_Sta = " & CDbl(tbEndSta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " And Active <> 0"
                 Else
-                    sSql = "Select FTID, MID From [" & strTableName & "] Where Station = " & Val(tbBegSta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " And Active <> 0"
+                    sSql = "Select FTID, MID From [" & strTableName & "] Where Station = " & CDbl(tbBegSta.Text).ToString(System.Globalization.CultureInfo.InvariantCulture) & " And Active <> 0"
                 End If
 
                 rsStationCheck.Open(sSql, globalDbs, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockOptimistic)

@@ -699,11 +699,16 @@ Public Class SheetSettingsTests
                 Click(f, "btnAdd")
                 Assert.Contains("Added new record into FT_PIPE", box.Messages.Single())
             End Using
+            ' The same stations again are found: the user agrees to replace the row, which takes over its material.
+            Using box As New Answering(DialogResult.Yes)
+                Click(f, "btnAdd")
+                Assert.Contains("Station values aleady exists", box.Messages(0))
+            End Using
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
         Assert.Equal({30.5, 40.25}, Rows("SELECT BegSta, EndSta FROM Material WHERE BegSta > 20").Single().Select(Function(v) CDbl(v)))
-        Assert.Equal(2L, CLng(Scalar("SELECT MID FROM FT_PIPE WHERE Beg_Sta > 20")))
+        Assert.Equal({"2|False|2", "3|True|2"}, Rows("SELECT FTID, Active, MID FROM FT_PIPE WHERE Beg_Sta > 20 ORDER BY FTID").Select(Function(r) String.Join("|", r)))
     End Sub
 
     <Fact>
