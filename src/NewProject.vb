@@ -557,76 +557,86 @@ Friend Class NewProject
             'Open Recordset on base table
             rsaligns.Open("select top 1 * from [project]", dbs, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockOptimistic)
 
-            'Create new spot and fill with parameters
-            rsaligns.AddNew()
-            rsaligns.Fields("Name").Value = tbName.Text
-            rsaligns.Fields("Description").Value = tbDesc.Text
-            rsaligns.Fields("CreatedBy").Value = tbBy.Text
+            ' A projection number that is not a whole number, or a failed save, cancels the new
+            ' row and closes the seed; the message shows and the dialog stays open.
+            Try
+                'Create new spot and fill with parameters
+                rsaligns.AddNew()
+                rsaligns.Fields("Name").Value = tbName.Text
+                rsaligns.Fields("Description").Value = tbDesc.Text
+                rsaligns.Fields("CreatedBy").Value = tbBy.Text
 
-            rsaligns.Fields("Date_Created").Value = FormatDateTime(CDate(tbDate.Text), DateFormat.ShortDate)
-            rsaligns.Fields("Path").Value = tbPath.Text
+                rsaligns.Fields("Date_Created").Value = FormatDateTime(CDate(tbDate.Text), DateFormat.ShortDate)
+                rsaligns.Fields("Path").Value = tbPath.Text
 
-            ' Units codes 0 to 4 follow the order of defType saved by cmdDefaultType. Load maps
-            ' them back to option buttons the same way.
-            If obEnglish.Checked = True Then
-                rsaligns.Fields("Units").Value = 0
-                Skyline_Globals.ProjUnits = DefaultUnits.US_Feet
-            ElseIf obMetric.Checked = True Then
-                rsaligns.Fields("Units").Value = 1
-                Skyline_Globals.ProjUnits = DefaultUnits.Meters
-            ElseIf obInches.Checked = True Then
-                rsaligns.Fields("Units").Value = 2
-                Skyline_Globals.ProjUnits = DefaultUnits.US_Inches
-            ElseIf obBoth.Checked = True Then
-                rsaligns.Fields("Units").Value = 3
-                Skyline_Globals.ProjUnits = DefaultUnits.Percentage
-            Else
-                rsaligns.Fields("Units").Value = 4
-                Skyline_Globals.ProjUnits = DefaultUnits.Meters
-            End If
-
-            rsaligns.Fields("ProjType").Value = 1
-
-            If cbProjections.Text <> "" Then
-                rsaligns.Fields("Projection_Desc").Value = cbProjections.Text
-            Else
-                rsaligns.Fields("Projection_Desc").Value = "Unknown"
-            End If
-
-            If tbProjNo.Text <> "" Then
-                ' A leading "C" is dropped before conversion, so "C1234" is stored as 1234. CInt
-                ' needs the rest to be numeric.
-                If tbProjNo.Text.StartsWith("C") Then
-                    tbProjNo.Text.Substring(1)
-                    rsaligns.Fields("Projection_No").Value = CInt(tbProjNo.Text.Substring(1))
+                ' Units codes 0 to 4 follow the order of defType saved by cmdDefaultType. Load maps
+                ' them back to option buttons the same way.
+                If obEnglish.Checked = True Then
+                    rsaligns.Fields("Units").Value = 0
+                    Skyline_Globals.ProjUnits = DefaultUnits.US_Feet
+                ElseIf obMetric.Checked = True Then
+                    rsaligns.Fields("Units").Value = 1
+                    Skyline_Globals.ProjUnits = DefaultUnits.Meters
+                ElseIf obInches.Checked = True Then
+                    rsaligns.Fields("Units").Value = 2
+                    Skyline_Globals.ProjUnits = DefaultUnits.US_Inches
+                ElseIf obBoth.Checked = True Then
+                    rsaligns.Fields("Units").Value = 3
+                    Skyline_Globals.ProjUnits = DefaultUnits.Percentage
                 Else
-                    rsaligns.Fields("Projection_No").Value = CInt(tbProjNo.Text)
+                    rsaligns.Fields("Units").Value = 4
+                    Skyline_Globals.ProjUnits = DefaultUnits.Meters
                 End If
-            Else
-                rsaligns.Fields("Projection_No").Value = 0
-            End If
 
-            If LuDatum.EditValue <> "" Then
-                rsaligns.Fields("Projection_Datum").Value = LuDatum.EditValue
-            Else
-                rsaligns.Fields("Projection_Datum").Value = "Unknown"
-            End If
+                rsaligns.Fields("ProjType").Value = 1
+
+                If cbProjections.Text <> "" Then
+                    rsaligns.Fields("Projection_Desc").Value = cbProjections.Text
+                Else
+                    rsaligns.Fields("Projection_Desc").Value = "Unknown"
+                End If
+
+                If tbProjNo.Text <> "" Then
+                    ' A leading "C" is dropped before conversion, so "C1234" is stored as 1234. CInt
+                    ' needs the rest to be numeric.
+                    If tbProjNo.Text.StartsWith("C") Then
+                        tbProjNo.Text.Substring(1)
+                        rsaligns.Fields("Projection_No").Value = CInt(tbProjNo.Text.Substring(1))
+                    Else
+                        rsaligns.Fields("Projection_No").Value = CInt(tbProjNo.Text)
+                    End If
+                Else
+                    rsaligns.Fields("Projection_No").Value = 0
+                End If
+
+                If LuDatum.EditValue <> "" Then
+                    rsaligns.Fields("Projection_Datum").Value = LuDatum.EditValue
+                Else
+                    rsaligns.Fields("Projection_Datum").Value = "Unknown"
+                End If
 
 
-            If tbparam.Text <> "" Then
-                rsaligns.Fields("Projection_Param").Value = tbparam.Text
-            Else
-                rsaligns.Fields("Projection_Param").Value = "Unknown"
-            End If
+                If tbparam.Text <> "" Then
+                    rsaligns.Fields("Projection_Param").Value = tbparam.Text
+                Else
+                    rsaligns.Fields("Projection_Param").Value = "Unknown"
+                End If
 
-            If LuFile.EditValue <> "" Then
-                rsaligns.Fields("Projection_FileName").Value = LuFile.EditValue
-            Else
-                rsaligns.Fields("Projection_FileName").Value = "Unknown"
-            End If
+                If LuFile.EditValue <> "" Then
+                    rsaligns.Fields("Projection_FileName").Value = LuFile.EditValue
+                Else
+                    rsaligns.Fields("Projection_FileName").Value = "Unknown"
+                End If
 
-            'Update Database
-            rsaligns.Update()
+                'Update Database
+                rsaligns.Update()
+            Catch ex As Exception
+                rsaligns.CancelUpdate()
+                rsaligns.Close()
+                If dbs.State = 1 Then dbs.Close()
+                MsgBox(ex.Message)
+                Exit Sub
+            End Try
 
             ' Get ProjID because it AutoIncrements and I want to know what it is!
             NewProjid = rsaligns.Fields("Projid").Value

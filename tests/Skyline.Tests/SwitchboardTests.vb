@@ -918,7 +918,7 @@ Public Class SwitchboardTests
         End Using
     End Sub
     ' NewProject's OK: a name already in the seed or a missing description keeps it off; a seed held open
-    ' elsewhere stops the save with nothing written.
+    ' elsewhere, or a projection number that is not a whole number, stops the save with nothing written.
     <Fact>
     Public Sub NewProject_RefusesTakenNameAndLockedSeed()
         G("SeedPath") = _dir & "/\" : G("SeedFile") = "Skyline.mdb" : G("SeedExt") = ".mdb"
@@ -939,6 +939,11 @@ Public Class SwitchboardTests
         Using lock As New FileStream(_file, FileMode.Open, FileAccess.ReadWrite, FileShare.None), closer As New MessageBoxCloser()
             Click(ok)
             Assert.Equal({"Unable to Open Seed Exclusively! Cannot Create Project Database!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+        End Using
+        Ctl(Of TextEdit)(np, "tbProjNo").Text = "UTM"
+        Using closer As New MessageBoxCloser()
+            Click(ok)
+            Assert.Contains("UTM", closer.Messages.Single())
         End Using
         Assert.True(np.Visible)
         Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM Project WHERE Name = 'Line 3'")))
