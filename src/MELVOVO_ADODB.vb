@@ -28,8 +28,9 @@ Public Class MELVOVO_ADODB
         ConnObj = New ADODB.Connection()
 
         If Driver = DataBaseType.MsSQL Then
-            ' Database is fixed text, and the Boolean is written as "True" or "False".
-            Connstr = "Server=" & DatabaseName & ";Database=myDataBase;Trusted_Connection=" & TrustedConnection & ";"
+            ' The database is opened on the local server, and the Boolean is written as "True" or
+            ' "False".
+            Connstr = "Server=(local);Database=" & DatabaseName & ";Trusted_Connection=" & TrustedConnection & ";"
         ElseIf Driver = DataBaseType.Access Then
         ElseIf Driver = DataBaseType.Access2007 Then
         ElseIf Driver = DataBaseType.Orcale Then

@@ -137,6 +137,24 @@ Public Class DataTests
         End Using
     End Sub
 
+    ' MELVOVO_ADODB opens a SQL Server database by its name (SKYLINE_SQL_DIR/<name>.db).
+    <Fact>
+    Public Sub OpenAlignDBDatabaseOpensTheNamedSqlServerDatabase()
+        System.IO.File.Copy(Path.Combine(_dir, "Skyline.mdb"), Path.Combine(_dir, "SkyTest.db"))
+        Dim oldDir = Environment.GetEnvironmentVariable("SKYLINE_SQL_DIR")
+        Environment.SetEnvironmentVariable("SKYLINE_SQL_DIR", _dir)
+        Try
+            Using closer As New CenterlineTests.MessageBoxCloser()
+                Dim cn = New Skyline.MELVOVO_ADODB().OpenAlignDBDatabase("SkyTest", Skyline.MELVOVO_ADODB.DataBaseType.MsSQL)
+                Assert.Empty(closer.Messages)
+                Assert.Equal(ADODB.ObjectStateEnum.adStateOpen, cn.State)
+                cn.Close()
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("SKYLINE_SQL_DIR", oldDir)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub AddNewThenUpdateLeavesTheAutonumberInTheKeyField()
         ' As NewProject.FileBasedProject adds a project, then NewAlignment a centerline of it.
