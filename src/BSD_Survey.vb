@@ -212,7 +212,7 @@ Public Class BSD_Survey
 
                 strLine98 = False
 
-                Do Until strLine6 = "END"
+                Do Until strLine6 = "END" Or EOF(lngFileNum)
 
                     strLine4 = strLine6
                     strLine6 = LineInput(lngFileNum)
@@ -290,9 +290,9 @@ Public Class BSD_Survey
 
                         strAtt.Update()
 
-                        ' Reads up to ";<-- END". Only lines starting with the MenuItem marker
-                        ' become values.
-                        Do Until k = ";<-- END"
+                        ' Reads up to ";<-- END" or the end of the file. Only lines starting with
+                        ' the MenuItem marker become values.
+                        Do Until k = ";<-- END" Or EOF(lngFileNum)
                             k = LineInput(lngFileNum)
                             If InStr(1, k, ";<--   ""MenuItem"":=", vbTextCompare) = 1 Then
                                 ' Cuts at the first "|||", then removes the marker, quotes, "|"

@@ -471,6 +471,13 @@ Public Class RoutineTests
                      Rows("SELECT Attribute FROM [Attribute] WHERE Code = 'TREE' ORDER BY Attribute").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
         Assert.Equal({"Oak"}, Rows("SELECT [Value] FROM [MenuItems] WHERE Code = 'TREE' AND Attribute = 'SPECIES'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
         Assert.Equal({"8 SPECIES Menu", "9 TAG Text255"}, Rows("SELECT [Column] || ' ' || Attribute || ' ' || Dictionary FROM [Attribute] WHERE Code = 'TREE' AND [Column] > 7 ORDER BY [Column]").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+
+        ' A file that ends inside a menu block ends the import there, with the items read so far.
+        System.IO.File.WriteAllLines(file, {"PROCEDURE NewFeatureCode", "DESCRIPTION Pole", "MATCH ""POLE""",
+            ";<-- ATTRIBUTE MENU", ";<--   ""Type"":=""Menu""", ";<--   ""Name"":=""OWNER""", ";<--   ""MenuItem"":=""Power""|||"})
+        Call New Skyline.BSD_Survey().readFCLFile(file)
+        Assert.Equal({"8 OWNER Menu"}, Rows("SELECT [Column] || ' ' || Attribute || ' ' || Dictionary FROM [Attribute] WHERE Code = 'POLE' AND [Column] > 7").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Assert.Equal({"Power"}, Rows("SELECT [Value] FROM [MenuItems] WHERE Code = 'POLE'").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
     End Sub
 
     <Fact>
