@@ -1535,6 +1535,7 @@ Public Class BSD_Survey
                                     ' Any exception while writing the code counts as one error.
                                     ' The report below calls these duplicates.
                                     errx = errx + 1
+                                    If rs_codeimport.EditMode <> EditModeEnum.adEditNone Then rs_codeimport.CancelUpdate()
                                     ltemp.Clear()
                                     MItem.Clear()
                                     strCode = ""

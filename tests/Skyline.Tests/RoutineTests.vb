@@ -493,6 +493,16 @@ Public Class RoutineTests
         Assert.Equal({"EP", "TREE"}, codes.Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("Code"))).ToArray())
         Assert.Equal("LINE", CStr(codes.Rows(0)("EntityType")))
         Assert.Equal("POINT", CStr(codes.Rows(1)("EntityType")))
+
+        ' A code already there is counted as a duplicate; the codes after it are still added.
+        _pick = Path.Combine(_dir, "more.fxl")
+        System.IO.File.WriteAllText(_pick, "<?xml version=""1.0""?><FeatureCodeLibrary><FeatureDefinitions>" &
+            "<PointFeatureDefinition Code=""TREE"" Name=""Tree"" Category=""Veg""></PointFeatureDefinition>" &
+            "<PointFeatureDefinition Code=""FH"" Name=""Hydrant"" Category=""Water""></PointFeatureDefinition>" &
+            "</FeatureDefinitions></FeatureCodeLibrary>")
+        Run(sm, "Read FXL File")
+        Assert.Equal({"EP", "FH", "TREE"}, Rows("SELECT Code FROM [Code] ORDER BY Code").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))).ToArray())
+        Assert.Contains(_boxes, Function(b) b.Contains("1 Duplicate codes found"))
     End Sub
     <Fact>
     Public Sub XrefModelFile_AttachesTheChosenDrawingAsABlock()
