@@ -526,9 +526,9 @@ Public Class BSD_ManageImportedData
 
 
         Next i
-        ' ref holds the table of the last row processed; in the IMPORT view that is the row's
-        ' REFTABLE value (IMPORT when it has none), so the grid shows that table afterwards.
-        RefreshSCTable(ref)
+        ' The grid is reloaded from the table picked in the list, so its rows stay the ones the
+        ' list names for later deletes and toggles.
+        RefreshSCTable(field(0))
 
         MsgBox("Change Active status done. Please rescan sub code to reflect the changes. " & field(0).ToUpper & "!", MsgBoxStyle.Information)
         System.Threading.Thread.Sleep(500)

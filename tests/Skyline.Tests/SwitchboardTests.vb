@@ -902,8 +902,9 @@ Public Class SwitchboardTests
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnSetActive").PerformClick()
             Assert.Equal(0L, CLng(Scalar("SELECT Active FROM SC_TREE WHERE ImportID = 5")))
             Assert.Equal(0L, CLng(Scalar("SELECT Active FROM IMPORT WHERE IMPORTID = 5")))
+            ' The toggle keeps the grid on IMPORT, as the list says.
+            Assert.Equal(5, view.RowCount)
 
-            ' The toggle leaves the grid on the row's REFTABLE; Refresh and a new pick bring IMPORT back.
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnRefresh").PerformClick()
             list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("IMPORT "))
             view.ClearSelection()
