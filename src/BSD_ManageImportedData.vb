@@ -16,7 +16,8 @@ Public Class BSD_ManageImportedData
 
 
     ''' <summary>
-    ''' Also runs on Refresh, so the table list is rebuilt from the schema each time.
+    ''' Also runs on Refresh, so the table list is rebuilt from the schema each time and the grid
+    ''' is emptied until a table is picked again.
     ''' </summary>
     Private Sub BSD_ManageImportedData_Load(sender As Object, e As EventArgs) Handles MyBase.Load, btnRefresh.ItemClick
         SetFormTransparentcy(Me)
@@ -26,6 +27,7 @@ Public Class BSD_ManageImportedData
         If Bar1.IsLoading = False Then Bar1.Dispose()
         Try
             lsttables.Items.Clear()
+            GridImport.DataSource = Nothing
             objConnection.ConnectionString = DwgDB
             objConnection.Open()
             myTable = objConnection.GetSchema("Tables")
@@ -276,13 +278,14 @@ Public Class BSD_ManageImportedData
     End Sub
 
     ''' <summary>
-    ''' The popup opens only when the grid has rows. Clear Selection and Delete Selected are enabled
-    ''' only when at least one row is selected.
+    ''' The popup opens only when a table is picked and the grid has rows. Clear Selection and
+    ''' Delete Selected are enabled only when at least one row is selected.
     ''' </summary>
     Private Sub GridImportV_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles GridImportV.MouseDown
         If e.Button = MouseButtons.Right Then
             Dim strTable As String
             Dim field() As String
+            If lsttables.SelectedItem Is Nothing Then Exit Sub
             strTable = lsttables.SelectedItem.ToString
             field = strTable.Split("     ")
             If GridImportV.RowCount < 1 Then Exit Sub

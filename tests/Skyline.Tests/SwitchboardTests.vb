@@ -905,7 +905,12 @@ Public Class SwitchboardTests
             ' The toggle keeps the grid on IMPORT, as the list says.
             Assert.Equal(5, view.RowCount)
 
+            ' Refresh clears the pick and the grid with it, so a right-click or Delete then has no rows.
             Member(Of DevExpress.XtraBars.BarButtonItem)(md, "btnRefresh").PerformClick()
+            Dim rows = Member(Of DevExpress.XtraGrid.GridControl)(md, "GridImport").Controls(0)
+            GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(rows, {New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)})
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(rows, {New KeyEventArgs(Keys.Delete)})
+            Assert.Equal(5L, CLng(Scalar("SELECT count(*) FROM IMPORT")))
             list.SelectedIndex = list.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString().StartsWith("IMPORT "))
             view.ClearSelection()
             For Each id In {1, 3, 4}
@@ -915,7 +920,7 @@ Public Class SwitchboardTests
             Assert.Equal("2,5", CStr(Scalar("SELECT group_concat(IMPORTID) FROM (SELECT IMPORTID FROM IMPORT ORDER BY IMPORTID)")))
             Assert.Equal("2,5", CStr(Scalar("SELECT group_concat(ImportID) FROM (SELECT ImportID FROM SC_TREE ORDER BY ImportID)")))
             Assert.Equal(0L, CLng(Scalar("SELECT count(*) FROM [IMPORT-NOCODE]")))
-            Assert.Equal({"No Item Selected!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Delete records done in IMPORT!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
+            Assert.Equal({"No Item Selected!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "Change Active status done. Please rescan sub code to reflect the changes. IMPORT!", "No Item Selected!", "Delete records done in IMPORT!"}, closer.Messages.Select(Function(m) m.Split("|"c)(0)).ToArray())
         End Using
     End Sub
     ' NewProject's OK: a name already in the seed or a missing description keeps it off; a seed held open
