@@ -476,7 +476,6 @@ Public Class BSD_ManageImportedData
         Dim myrow() As Integer
         Dim actstatus As Boolean
         Dim actval As Integer
-        Dim ref As String
         Dim reftable As String
         myrow = GridImportV.GetSelectedRows()
         Dim strTable As String = lsttables.SelectedItem.ToString
@@ -501,13 +500,10 @@ Public Class BSD_ManageImportedData
 
                 If field(0).ToUpper = "IMPORT" Then
                     reftable = GridImportV.GetRowCellDisplayText(myrow(i), "REFTABLE")
-                    ref = reftable
 
                     ' These updates match ImportID only, with no ProjID condition, unlike the
                     ' deletes. A row with no REFTABLE has only its IMPORT row, as in DeleteSelected.
-                    If reftable = "" Or reftable = "Null" Then
-                        ref = field(0).ToUpper
-                    Else
+                    If reftable <> "" And reftable <> "Null" Then
                         strsql = "Update " & QuoteIdentifier(reftable) & " Set [Active] = " & actval & " Where ([ImportID] = " & importID & ")"
                         globalDbs.Execute(strsql)
                     End If
@@ -515,7 +511,6 @@ Public Class BSD_ManageImportedData
                     globalDbs.Execute(strsql1)
                 Else
                     importID = GridImportV.GetRowCellValue(myrow(i), "ImportID")
-                    ref = field(0).ToUpper
                     strsql = "Update " & QuoteIdentifier(field(0).ToUpper) & " Set [Active] = " & actval & " Where ([ImportID] = " & importID & ")"
                     globalDbs.Execute(strsql)
                     strsql = "Update [IMPORT] Set [Active] = " & actval & " Where [IMPORTID]= " & importID
